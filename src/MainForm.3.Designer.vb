@@ -1,0 +1,55 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents AutoScrollRightTimer As System.Windows.Forms.Timer
+    Friend WithEvents AutoScrollUpTimer As System.Windows.Forms.Timer
+    Friend WithEvents AutoScrollDownTimer As System.Windows.Forms.Timer
+    Friend WithEvents patchCanvasContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents patchCanvasContextMenuStrip_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents itemCanvasContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents itemCanvasContextMenuStrip_RangeAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents itemCanvasContextMenuStrip_RangeDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents programTimeLineCanvas As LedColorPlayer.customPanel
+    Friend WithEvents graphHScrollBar As System.Windows.Forms.HScrollBar
+    Friend WithEvents CustomPanel2 As LedColorPlayer.customPanel
+    Friend WithEvents timeLineBasePanel As LedColorPlayer.customPanel
+    Friend WithEvents backgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents ProgramNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents downGroupButton As System.Windows.Forms.Button
+    Friend WithEvents upGroupButton As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItem_Function_Convert As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents config As System.Windows.Forms.TabPage
+    Friend WithEvents ToolStripMenuItem_Function_Undo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem_Function_Redo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem_Function_ReplaceUserEffect As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SimulationControlPanel As LedColorPlayer.SimulationControlPanel
+    Friend WithEvents EventControl As LedColorPlayer.EventControl
+    Friend WithEvents SetupWindow As LedColorPlayer.SetupWindow
+    Friend WithEvents PatternSubTabCtrl As System.Windows.Forms.TabControl
+    Friend WithEvents PatternList As System.Windows.Forms.TabPage
+    Friend WithEvents downProgramButton As System.Windows.Forms.Button
+    Friend WithEvents upProgramButton As System.Windows.Forms.Button
+    Friend WithEvents copyProgramButton As System.Windows.Forms.Button
+    Friend WithEvents removeProgramButton As System.Windows.Forms.Button
+    Friend WithEvents addProgramButton As System.Windows.Forms.Button
+    Friend WithEvents ProgramListBox As System.Windows.Forms.ListBox
+    Friend WithEvents patternItemCanvasBase As System.Windows.Forms.TabPage
+    Friend WithEvents patternItemPanel As LedColorPlayer.customPanel
+    Friend WithEvents viewMainProgramTimeLine As LedColorPlayer.ProgramTimeLine
+    Friend WithEvents TimePatternButton_8 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_10 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_9 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_7 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_6 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_5 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_4 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_2 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_1 As System.Windows.Forms.RadioButton
+    Friend WithEvents TimePatternButton_0 As System.Windows.Forms.RadioButton
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents setupLibraryItemCanvas As LedColorPlayer.customPanel
+    Friend WithEvents CustomPanel1 As LedColorPlayer.customPanel
+    Friend WithEvents ColorOffsetGreenNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents colorOffsetBLabel As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,440 @@
+Imports System
+Imports System.Runtime.InteropServices
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    'Windows フォーム デザイナーで必要です。
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents RdmSaveCsvButton As System.Windows.Forms.Button
+    Friend WithEvents RdmSaveButton As System.Windows.Forms.Button
+    Friend WithEvents RdmTuCheckButton As System.Windows.Forms.Button
+    Friend WithEvents RdmConnectCheckButton As System.Windows.Forms.Button
+    Friend WithEvents RdmSearchButton As System.Windows.Forms.Button
+    Friend WithEvents RdmControl As RdmControl
+    Friend WithEvents ToolStripMenuItem_Function_CopyOtherProject As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TuSettingButton As System.Windows.Forms.Button
+    Friend WithEvents RdmSetTuComboBox As System.Windows.Forms.ComboBox
+    ''' <summary>
+    ''' The RDM workers follow the same rules as backgroundWorker. Each one runs a single job at a
+    ''' time and must not touch controls from DoWork.
+    ''' </summary>
+    Friend WithEvents RdmSearchBackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents RdmSaveTuBackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents RdmTuStatusBackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents RdmConnectStatusBackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents RdmGetDeviceLabelButton As System.Windows.Forms.Button
+    Friend WithEvents RdmGetDeviceLabelBackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents PatternViewGroupSettingButton As System.Windows.Forms.Button
+    Friend WithEvents RdmDeviceGetButton As System.Windows.Forms.Button
+    Friend WithEvents RdmDeviceGetBackgroundWorker As System.ComponentModel.BackgroundWorker
+
+#Region "変数定義"
+
+    ''' <summary>
+    ''' Class-level Dim fields are Private, so only code inside MainForm, in any of its partial
+    ''' files, can reach them.
+    ''' </summary>
+    Dim SYSTEM_CONNECTION As String
+    Dim SYSTEM_NOT_CONNECTION As String
+    Dim SYSTEM_VERSION_GET_FAILD As String
+    Dim colorHistoryFile As String
+    Dim fileHistoryFile As String
+    Dim debugFile As String
+
+    ''' <summary>
+    ''' This delegate field is Nothing until assigned. Invoking it while unset throws
+    ''' NullReferenceException.
+    ''' </summary>
+    Public deg_updateDelegate As updateDelegate
+
+    ''' <summary>
+    ''' This array is declared without a size, so it stays Nothing until ReDim or an assignment.
+    ''' Indexing it earlier throws NullReferenceException.
+    ''' </summary>
+    Public gbytRead_Buff() As Byte  'I/O  Buffer
+
+    ''' <summary>
+    ''' This is the show-command value for a normally sized, activated window, as passed to
+    ''' ShellExecute or ShowWindow.
+    ''' </summary>
+    Public Const SW_SHOWNORMAL As Integer = 1
+    ''' <summary>
+    ''' ShellExecute returns a value of 32 or less on failure, and these constants name those
+    ''' failure codes. Any larger return value means success.
+    ''' </summary>
+    Public Const SE_ERR_FNF As Long = 2
+    Public Const SE_ERR_PNF As Long = 3
+    Public Const SE_ERR_ACCESSDENIED As Long = 5
+    Public Const SE_ERR_OOM As Long = 8
+    Public Const SE_ERR_DLLNOTFOUND As Long = 32
+    Public Const SE_ERR_SHARE As Long = 26
+    Public Const SE_ERR_ASSOCINCOMPLETE As Long = 27
+    Public Const SE_ERR_DDETIMEOUT As Long = 28
+    Public Const SE_ERR_DDEFAIL As Long = 29
+    Public Const SE_ERR_DDEBUSY As Long = 30
+    Public Const SE_ERR_NOASSOC As Long = 31
+    ''' <summary>
+    ''' ShellExecute also returns this code when the target file is not a valid executable image.
+    ''' </summary>
+    Public Const ERROR_BAD_FORMAT As Long = 11
+
+    Dim deviceNotificationHandle As IntPtr
+    Public myDeviceDetected As Boolean
+    Dim myDeviceManagement As DeviceManagement
+    Dim myDevicePathName As String
+    Dim myWinUsbDevice As WinUsbDevice
+
+
+    '*********　パッチ設定関連 ********
+    Dim patchAddrMapData() As Integer
+
+    '*********　アイテム設定関連　********
+    Dim preItemCanvasToolTipStr As String
+    Dim itemCanvasToolTipStr As String
+    Dim itemCanvasToolTip As System.Windows.Forms.ToolTip
+
+    '*********　セットアップビュー関連 ********
+    Dim setupObjectNameTables() As String
+    Dim setupObjectImageNameTables() As String
+    Public setupObjectChannelNums() As Integer
+    Dim setupObjectChannelStrs() As String
+    Dim setupObjectSinCurveParams() As Integer
+    Dim setupObjectViewFlag() As Boolean
+    Public setupObjectAttr() As Integer
+    Public AnotherTexts() As String
+    Public setupObjectAnotherType() As Integer
+    Public simulateEndData() As Byte
+    Dim setupScaleTable() As Double
+
+    '*********　グループ設定関連　********
+    'インデックスとグループタイプとの対応
+    Public GroupTypeNameTables() As String
+    Dim GroupMaxTables() As Integer
+    Dim FixtureMaxTables() As Integer
+    Dim GroupInFixtureMaxTables() As Integer
+    Dim SceneMaxTables() As Integer
+    Dim ChaseMaxTables() As Integer
+    Dim WaveMaxTables() As Integer
+    Dim RandomMaxTables() As Integer
+    Dim LediocVersionTables() As String
+    Dim FixtureAttrMaxTable() As Integer
+
+    '*********  全体共通設定関連  ********
+    Friend frmMy As MainForm
+    Public isFormClosing As Boolean
+    Public loadComp As Boolean
+    Public syncObj As Object
+
+    '*********  TCP通信設定関連  ********
+    Dim tcpClient As Net.Sockets.TcpClient
+    Dim sock As Net.Sockets.Socket
+    Dim etherReceiveBuffer() As Byte
+    ''' <summary>
+    ''' Generic list fields start as Nothing. Add, Count or indexing before a New List is assigned
+    ''' throws NullReferenceException.
+    ''' </summary>
+    Dim etherReceiveCueBuffer As Generic.List(Of Byte)
+    Dim etherReceiveCueBufferWriteSize As Integer
+    Dim etherReceiveCueReservWriteSize As Integer
+    Dim etherReceiveCueList As Generic.List(Of Byte())
+    Dim receiveCount As Integer
+    Public tcpReceiveData() As Byte
+    Public fTcpTimeout As Boolean
+    ''' <summary>
+    ''' This is a System.Timers.Timer, so Elapsed fires on a thread-pool thread unless
+    ''' SynchronizingObject is set. A handler must not touch controls directly; it has to go through
+    ''' Invoke or BeginInvoke on the form.
+    ''' </summary>
+    Public tcpTimeoutTimer As System.Timers.Timer
+
+    Dim connectSettingIP As String
+    Dim connectIP As String
+    Dim connectSettingPort As Integer
+    Dim connectPort As Integer
+    Public connectType As Integer
+    Public fConnectEther As Boolean
+    Dim fWaitingVersion As Boolean
+    Public fEtherReceived As Boolean
+    Public ConnectErrorMessage As String
+
+    '*********  カラーパレット関連  ********
+    Dim firstStep As Integer
+    Dim fLunch As Boolean
+    Public fLoadingProject As Boolean
+    Public statusLabel As ToolStripStatusLabel
+    Public statusTimelineLabel As ToolStripStatusLabel
+
+    Public paletteWindow As ColorPaletteWindow
+    Public onePaletteWindow As OneChannelColorPalette
+    Public rgwPaletteWindow As RgwColorPalette
+    ''' <summary>
+    ''' Entries hold Integer() arrays by reference. Changing an array after it has been added also
+    ''' changes the stored history or user colour.
+    ''' </summary>
+    Public paletteHistory As Generic.List(Of Generic.List(Of Integer()))
+    Public paletteUserColor As Generic.List(Of Generic.List(Of Integer()))
+    Public projectVersion As String
+
+    Dim stream As IO.Stream
+    Dim openBinaryFilePath As String
+    Dim binaryWriter As IO.BinaryWriter
+    Public fCommunicateRecived As Boolean
+    Dim byteBuffer As ByteBuffer
+
+    '*********  タイムラインビュー関連  ********
+    Public filePath As String
+    Public ft As System.Drawing.Font
+    Dim palette_icon As Image
+    Dim mainMode As Integer
+
+    '時間軸関連変数
+    Public timeline_start As Integer        ' 可視範囲の時間（開始）
+    Public timeline_end As Integer          ' 可視範囲の時間（終了）
+    Public timeline_len As Integer          ' 可視範囲の長さ（時間）
+    Public indexOfTimeLineList As Integer
+    Public indexOfTimeLine As Integer
+
+    'オブジェクトの掴み処理用
+    Dim grabColor As Color
+    Dim isGrabEffect As Boolean
+    Dim grabColorPanel As customPanel
+    Dim grabObjectId As Integer
+    Dim grabTime As Integer
+    Dim grabCheck As Boolean
+    Dim grabBackUp_StartTime As Integer
+    Dim grabBackup_Duration As Integer
+    Dim grabBackup_EndTime As Integer
+    Dim grabObjectDir As Integer
+    Dim grabEndTime As Boolean
+    Dim grabEndDir As Integer
+
+    'スクロール操作
+    Dim mouseDownPoint As PointF
+    Dim mouseMovePoint As PointF
+    Public fTimerScrollRun As Boolean
+    Public timerScrollDir As Integer
+
+    'コピペ関連
+    Dim closeContextMenu As Boolean         ' コンテキストメニューを閉じたときにイベントが飛んでくるためイベント処理をやりすごす
+    Public copyColorObjectGroupType As Integer
+    ''' <summary>
+    ''' Elements are stored as references, so for reference types the pasted content follows any
+    ''' later change to the source objects.
+    ''' </summary>
+    Public copyColorObjectList As Generic.List(Of Object)
+    Public copyColorObjectLoopList As Generic.List(Of Generic.List(Of Integer))
+    Public fDragging As Boolean
+    Dim rangeRectPt_one As PointF
+    Dim rangeRectPt_two As PointF
+    Public copyDuration As Integer
+
+    '効果時進捗管理用変数
+    Public alwaysSimulate As Boolean
+    Public isSimulate As Boolean
+    Public readData() As Byte
+    Public simulateTotalCounter As Integer
+    Public fSimulateRestart As Boolean
+    Public fSimulateCommunication As Boolean
+    Public simulateEndTime As Integer
+    Public simulateStopTime As Integer
+
+    Public mainCanvasViewMode As Integer
+    ''' <summary>
+    ''' This defaults to 0.0. Dividing by it before it is set gives Infinity or NaN rather than an
+    ''' exception.
+    ''' </summary>
+    Public ms_width As Double
+    Public time_punc As Integer
+    Public num_punc As Integer
+    Public simulate_A_point As Integer
+    Public simulate_B_point As Integer
+
+    '*********  セットアップビュー関連  ********
+
+    '表示オブジェクトイメージ、座標、属性関連変数
+    Dim setupLibraryItems As Generic.List(Of SetupLibraryItem)
+    Public setupObjectImages As Generic.List(Of Image)
+    Dim setupObjectImageCoords As Generic.List(Of Integer)
+    Public setupCanvasObjects As Generic.List(Of setupObject)
+    Public setupCanvasGroupingObjects As Generic.List(Of Generic.List(Of Integer))
+    Dim setupLibraryItemSelectIndex As Integer
+    Dim setupLibraryItemGrabIndex As Integer
+    Dim setupCanvasItemGrabIndex As Integer
+
+    'スケール
+    Dim setupScale As Integer
+    Dim setupBgImage As Image
+    Dim setupBgImageAlpha As Double
+    Dim setupBgImageSize As Double
+    Dim setupBgImagePoint As PointF
+    Dim setupBgImageGrabMode As Integer
+    Dim setupDrawingScale As Double
+
+    'パッチビュー用変数
+    Dim patchXdrawNum As Integer
+    Dim patchYdrawNum As Integer
+    Dim patchRestNum As Integer
+    Dim patchGrabObject As setupObject
+    Dim grabGroupingFixtureIndex As Integer
+    Dim patchGrabIndex As Integer
+    Dim patchGrabObjectBufferIndex As Integer
+    Dim patchGrabMoveError As Boolean
+
+    '選択中グループに含まれるフィクスチャの配列内インデックス
+    Dim canvasClickObjectArrayIndex As Integer
+    Public rdmCanvasClickObjectArrayIndex As Integer
+    Public groupList As Generic.List(Of groupObject)
+
+    Public activeGroup As Integer
+
+    'セットアップビューにおける範囲選択用リスト
+    Dim rangeSetupObjects As Generic.List(Of setupObject)
+    Dim rangeSetupObjectBeforeCoords As Generic.List(Of Point)
+
+    'グラフィック操作用変数
+    Dim clickPoint As PointF
+    Dim clickObjectPoint As Point
+    Dim isGrabSetupObject As Boolean
+    Dim fDrawRangeRect As Boolean
+
+    'プロパティ操作コントロールの制御操作中かどうかのフラグ
+    Public fInputpropertyCtrl As Boolean
+
+    '*********　プログラムビュー関連　********
+    Public activeProgramIndex As Integer
+    Public groupProgramTimeLineList As Generic.List(Of ProgramTimeLine)
+    Public groupViewList As Generic.List(Of Integer)
+    Public programTimeLineListBase As Generic.List(Of Generic.List(Of ProgramObject))
+    Public smpteProgramTimelineListBase As Generic.List(Of Generic.List(Of ProgramObject))
+    Public smpteViewListBase As Generic.List(Of Generic.List(Of Integer))
+    Public programTimeLineNameList As Generic.List(Of String)
+    Public smpteProgramTimeLineNameList As Generic.List(Of String)
+    Public programTimeLineList As Generic.List(Of ProgramObject)
+    Public activeTimeline As Integer
+
+    'スクロール制御用 
+    Public scrollTimerMode As Integer
+
+    'アイテムパネル制御用
+    Dim grabItemPanel As customPanel
+
+    'プログラムへ挿入する時のグラフィック制御用
+    Public programPanelOutGrabObjectList As Generic.List(Of Integer)
+    Public programPanelOutGrabObjectListIndex As Integer
+    Public programPanelOutGrabObjectPanel As customPanel
+
+    'プログラムに挿入するテスト用
+    Dim simulateTimer As FdsTimer
+    Dim isGrabProgram As Boolean
+    Dim grabProgramId As Integer
+
+    ' プログラムループ操作用インデックス
+    Dim indexOfEventTimeLineList As Integer
+
+    'グラフィック操作用変数
+    Dim grabProgramPanel As Panel
+
+    '*********　アンドゥ・リドゥ制御用変数　********
+    Public fRunUnRedo As Boolean
+    ''' <summary>
+    ''' Undo and redo lists start as Nothing, so each must be created before the first push.
+    ''' </summary>
+    Public undoList As Generic.List(Of UnRedoObject)
+    Public redoList As Generic.List(Of UnRedoObject)
+
+    '*********　シミュレート関連変数　********
+    Dim fSimulateStartNoError As Boolean
+    Public userEffectList As Generic.List(Of Generic.List(Of Object))
+    Dim userEffectSelectIndex As Integer
+
+    'プロジェクト解析終了チェック用
+    Dim fCompletionAnalyzeProject As Boolean
+
+    Public activeTimePatternButtonName As String
+    Public setupPatternViewGroupIndex As Integer
+
+    '*********　その他設定　********
+    Public simulateMagnification As Double
+    Public fileHistory As Generic.List(Of String)
+    Public drawGraphShape As Integer
+    Public editMode As Integer
+    Public fTemplateView As Boolean
+
+    'グループ単位でeditモードでのシミュレート中リスト
+    Dim fixtureNowSimulateGroupList As Generic.List(Of Integer)
+
+    '*********　通信設定　********
+    Dim cmnWindow As CommunicationWindow
+    Dim cmnMode As Integer
+
+    'デバッグ情報ウィンドウ
+    Dim statusViewWindow As StateViewWindow
+
+    Dim fControllStatus As Boolean
+
+    'UsbMonitorチェック用データ
+    Public usbMonitorDat() As Byte
+
+    '本数設定
+    Dim chaseEffectNum As Integer
+    Dim waveEffectNum As Integer
+    Dim randomEffectNum As Integer
+
+    'ステップ通信チェック
+    Public fStepCommunicate As Boolean
+
+    '高解像度モニター検知チェック用倍数
+    Public windowWidthMag As Double
+    Public windowHeightMag As Double
+
+    'スクロール位置保持用変数
+    Dim setupCanvasScrollPoint As Point
+    Dim patchCanvasUniv1ScrollPoint As Point
+    Dim patchCanvasUniv2ScrollPoint As Point
+    Dim itemCanvasScrollPoint As Point
+    Dim patternItemsCanvasScrollPoint As Point
+    Dim eventItemsCanvasScrollPoint As Point
+    Dim configCanvasScrollPoint As Point
+
+    '選択中グループのフィクスチャーの色設定
+    Public fixtureSimulateFillColorList As Generic.List(Of Color)
+    Public fixtureSimulateFillColorAnotherList As Generic.List(Of Integer)
+
+    'ファームウェアバージョン
+    Public farmVersion As String
+
+    '分割コマンド受信用タイマー
+    Public splitReceiveTimeoutTimer As System.Timers.Timer
+
+    '*********　RDM機能関連　********
+    Public RdmDeviceList As Generic.List(Of Generic.List(Of RdmDeviceObject))
+    Public convertTargetLediocVersion As Integer
+    Public connectLediocVersionStr_base As String
+    Public connectLediocVersionStr As String
+    Public connectLediocVersion As Integer
+    Public fGetVersion As Boolean
+
+    ''' <summary>
+    ''' Bitmap holds a GDI+ handle. Replacing it without calling Dispose keeps the old handle alive
+    ''' until finalization.
+    ''' </summary>
+    Public rg_bmp As Bitmap
+    Public uw_bmp As Bitmap
+    Public uwPalette As TwoChannelColorPalette
+
+    Dim patternItemCanvasClickCnt As Integer
+    Dim patternItemCanvasClickObjectId As Integer
+
+    Dim projectAnalyzePatternDurationList As Generic.List(Of Integer)
+#End Region
+
+    ''' <summary>
+    ''' The Win32 GetDesktopWindow call takes no arguments and returns the handle of the desktop
+    ''' window.
+    ''' </summary>
+    Public Declare Function GetDesktopWindow Lib "USER32" () As Integer
+
+End Class
