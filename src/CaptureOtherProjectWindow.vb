@@ -403,37 +403,37 @@ Public Class CaptureOtherProjectWindow
                         ' and has no further bytes read.
                         i = colorObject.readByteBase(buffer, i, projectVersion)
                         Select Case colorObject.ObjectType
-                            Case EffectType.SIMPLE
+                            Case EFFECT_TYPE.SIMPLE
                                 Dim scObj As New SimpleColorEffect(colorObject)
                                 i = scObj.readByte(buffer, i, projectVersion)
                                 ' Objects are added in file order, which
                                 ' getProgramTimeLineDuration relies on.
                                 .noCheckAddColorObject(scObj)
-                            Case EffectType.RANDOMUPDATE
+                            Case EFFECT_TYPE.RANDOM_FLASH
                                 Dim rfObj As New RandomFlashEffect(colorObject)
                                 i = rfObj.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(rfObj)
-                            Case EffectType.COLORUPDATE
+                            Case EFFECT_TYPE.COLOR_FLASH
                                 Dim cfObj As New ColorFlashEffect(colorObject)
                                 i = cfObj.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(cfObj)
-                            Case EffectType.USERSIMPLECOLOR
+                            Case EFFECT_TYPE.USER_SIMPLE
                                 Dim sccObj As New UserSimpleColorEffect(colorObject)
                                 i = sccObj.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(sccObj)
-                            Case EffectType.RAINBOWFADE
+                            Case EFFECT_TYPE.RAINBOW
                                 Dim newRainbowObject As New RainbowEffect(colorObject)
                                 i = newRainbowObject.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(newRainbowObject)
-                            Case EffectType.CHASE
+                            Case EFFECT_TYPE.CHASE
                                 Dim newChaseObject As New ChaseEffect(colorObject)
                                 i = newChaseObject.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(newChaseObject)
-                            Case EffectType.WAVE
+                            Case EFFECT_TYPE.WAVE
                                 Dim newWaveObject As New WaveEffect(colorObject)
                                 i = newWaveObject.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(newWaveObject)
-                            Case EffectType.RANDOMEFFECT
+                            Case EFFECT_TYPE.RANDOM
                                 Dim newRandomObject As New RandomEffect(colorObject)
                                 i = newRandomObject.readByte(buffer, i, projectVersion)
                                 .noCheckAddColorObject(newRandomObject)
@@ -988,7 +988,7 @@ Public Class CaptureOtherProjectWindow
                     End If
                     For j = 0 To .colorObjectList.Count - 1
                         Select Case Common.getEffectType(.colorObjectList(j))
-                            Case EffectType.COLORUPDATE, EffectType.RANDOMEFFECT
+                            Case EFFECT_TYPE.COLOR_FLASH, EFFECT_TYPE.RANDOM
                                 ' A negative UserColorFlag means no user color is referenced.
                                 ' Otherwise it is a position in the source list for this group
                                 ' type.
@@ -1001,13 +1001,13 @@ Public Class CaptureOtherProjectWindow
                                         addUserColorList(currentGroupObject.groupType).Add(uObj)
                                     End If
                                 End If
-                                If Common.getEffectType(.colorObjectList(j)) = EffectType.RANDOMEFFECT Then
+                                If Common.getEffectType(.colorObjectList(j)) = EFFECT_TYPE.RANDOM Then
 
                                     ' Random effects count toward their limit in addition to the
                                     ' color check above.
                                     addRandomNum += 1
                                 End If
-                            Case EffectType.USERSIMPLECOLOR
+                            Case EFFECT_TYPE.USER_SIMPLE
                                 ' A user simple color always references a user color, so no
                                 ' negative check is made.
                                 destuserColorObject = userEffectList(currentGroupObject.groupType)(.colorObjectList(j).UserEffectIndex)
@@ -1015,7 +1015,7 @@ Public Class CaptureOtherProjectWindow
                                     uObj = New UserSimpleColorEffectBase(destuserColorObject)
                                     addUserColorList(currentGroupObject.groupType).Add(uObj)
                                 End If
-                            Case EffectType.RAINBOWFADE, EffectType.CHASE
+                            Case EFFECT_TYPE.RAINBOW, EFFECT_TYPE.CHASE
                                 For counter = 0 To .colorObjectList(j).UserColorFlags.Count - 1
                                     If .colorObjectList(j).UserColorFlags(counter) >= 0 Then
                                         destuserColorObject = userEffectList(currentGroupObject.groupType)(.colorObjectList(j).UserColorFlags(counter))
@@ -1025,12 +1025,12 @@ Public Class CaptureOtherProjectWindow
                                         End If
                                     End If
                                 Next
-                                If Common.getEffectType(.colorObjectList(j)) = EffectType.CHASE Then
+                                If Common.getEffectType(.colorObjectList(j)) = EFFECT_TYPE.CHASE Then
                                     ' Only chase counts toward a limit here. Rainbow fades are
                                     ' checked for colors only.
                                     addChaseNum += 1
                                 End If
-                            Case EffectType.WAVE
+                            Case EFFECT_TYPE.WAVE
                                 If .colorObjectList(j).MoveColorUserColor >= 0 Then
                                     destuserColorObject = userEffectList(currentGroupObject.groupType)(.colorObjectList(j).MoveColorUserColor)
                                     If Me.addUserColorListIndexOf(currentGroupObject.groupType, destuserColorObject) = -1 Then
@@ -1131,7 +1131,7 @@ Public Class CaptureOtherProjectWindow
                         ' indexes rewritten from source positions to destination positions.
                         Dim destObject = newProgramObject.colorObjectList(j)
                         Select Case Common.getEffectType(captureObject)
-                            Case EffectType.COLORUPDATE, EffectType.RANDOMEFFECT
+                            Case EFFECT_TYPE.COLOR_FLASH, EFFECT_TYPE.RANDOM
                                 ' Negative means no color.
                                 If captureObject.UserColorFlag >= 0 Then
                                     ' This is a source position.
@@ -1152,7 +1152,7 @@ Public Class CaptureOtherProjectWindow
                                         destObject.UserColorFlag = main.userEffectList(currentGroupObject.groupType).Count - 1
                                     End If
                                 End If
-                            Case EffectType.USERSIMPLECOLOR
+                            Case EFFECT_TYPE.USER_SIMPLE
                                 ' This is a source position.
                                 addUserColor = userEffectList(currentGroupObject.groupType)(captureObject.UserEffectIndex)
                                 Dim tmp As Integer = searchDestUserColor(currentGroupObject.groupType, addUserColor)
@@ -1164,7 +1164,7 @@ Public Class CaptureOtherProjectWindow
                                     ' effect index.
                                     destObject.userEffectIndex = main.userEffectList(currentGroupObject.groupType).Count - 1
                                 End If
-                            Case EffectType.CHASE, EffectType.RAINBOWFADE
+                            Case EFFECT_TYPE.CHASE, EFFECT_TYPE.RAINBOW
                                 For counter As Integer = 0 To captureObject.UserColorFlags.Count - 1
                                     ' Negative slots are skipped.
                                     If captureObject.UserColorFlags(counter) >= 0 Then
@@ -1181,7 +1181,7 @@ Public Class CaptureOtherProjectWindow
                                         End If
                                     End If
                                 Next
-                            Case EffectType.WAVE
+                            Case EFFECT_TYPE.WAVE
                                 ' Negative means no color.
                                 If captureObject.MoveColorUserColor >= 0 Then
                                     ' This is a source position.

@@ -83,13 +83,13 @@ Public Class ColorFlashEffectPropertyControl
             For sp = 0 To ep Step 1
                 writeFlag = True
                 cellName = CELL_STR_TABLE(sp)
-                ' Row 9 is added only for single-colour and RGB-separate groups, its label taking
+                ' Row 9 is added only for RGBW and RGW groups, its label taking
                 ' the first letter of the primary colour name; for other groups the grid ends at
                 ' row 8.
                 If sp = 9 Then
-                    If programList.groupType = Common.GroupType.BACE_SINGLE_COLOR Then
+                    If programList.groupType = Def.FIXTURE_ATTRIBUTE.RGBW Then
                         cellName &= Common.PrimaryColorName(programList.anotherType).Substring(0, 1)
-                    ElseIf programList.groupType = Common.GroupType.BACE_RGB_SEPARATE Then
+                    ElseIf programList.groupType = Def.FIXTURE_ATTRIBUTE.RGW Then
                         cellName &= Common.PrimaryColorName(programList.anotherType).Substring(0, 1)
                     Else
                         writeFlag = False
@@ -111,21 +111,21 @@ Public Class ColorFlashEffectPropertyControl
             ' Row 5 is changed only through the pickers opened by double-click.
             .Rows(5).Cells(1).ReadOnly = True
 
-            If Common.getPaletteType(programList.groupType) = BACE_COLOR_MODE_ALL Then
+            If Common.getPaletteType(programList.groupType) = PALETTE_TYPE.FULL Then
                 .Rows(6).Cells(1).Value = obj.BaseColor.R
                 .Rows(7).Cells(1).Value = obj.BaseColor.G
                 .Rows(8).Cells(1).Value = obj.BaseColor.B
-                If programList.groupType = Common.GroupType.BACE_SINGLE_COLOR Then
+                If programList.groupType = Def.FIXTURE_ATTRIBUTE.RGBW Then
                     .Rows(9).Cells(1).Value = obj.Another
                 End If
-            ElseIf paletteType = BACE_COLOR_MODE_RGW Then
+            ElseIf paletteType = PALETTE_TYPE.RGW Then
                 .Rows(6).Cells(1).Value = obj.BaseColor.R
                 .Rows(7).Cells(1).Value = obj.BaseColor.G
                 .Rows(8).Cells(1).Value = obj.BaseColor.B
                 ' RGW mode hides row 8, leaving R, G and the extra channel in row 9.
                 .Rows(8).Visible = False
                 .Rows(9).Cells(1).Value = obj.Another
-            ElseIf paletteType = BACE_COLOR_MODE_UW Then
+            ElseIf paletteType = PALETTE_TYPE.UW Then
                 .Rows(6).Cells(1).Value = obj.BaseColor.R
                 .Rows(7).Cells(1).Value = obj.BaseColor.G
                 ' Umber/White mode reuses rows 6 and 7 for the umber and white levels stored in R
@@ -183,7 +183,7 @@ Public Class ColorFlashEffectPropertyControl
             Else
                 ' Row 5 in the value column is drawn as a colour swatch instead of text.
                 If (e.RowIndex = 5) Then
-                    If Common.getPaletteType(programList.groupType) = BACE_COLOR_MODE_UW Then
+                    If Common.getPaletteType(programList.groupType) = PALETTE_TYPE.UW Then
                         ' In Umber/White mode the swatch fills with umber at the level held in R;
                         ' the white level held in G is shown as the small centre square.
                         cellColor = Common.getColorFromLavel(Common.getUmberColor(), viewObject.BaseColor.R)
@@ -197,11 +197,11 @@ Public Class ColorFlashEffectPropertyControl
                     g.FillRectangle(New SolidBrush(cellColor), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
                     g.DrawRectangle(Pens.White, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
 
-                    If paletteType = BACE_COLOR_MODE_UW Then
+                    If paletteType = PALETTE_TYPE.UW Then
                         cellColor = Common.getColorFromLavel(Color.White, viewObject.BaseColor.G)
                         g.FillRectangle(New SolidBrush(cellColor), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                         g.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
-                    ElseIf (paletteType = BACE_COLOR_MODE_ALL And programList.anotherType <> -1) Or paletteType = BACE_COLOR_MODE_RGW Then
+                    ElseIf (paletteType = PALETTE_TYPE.FULL And programList.anotherType <> -1) Or paletteType = PALETTE_TYPE.RGW Then
                         g.FillRectangle(New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.Another)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                         g.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     End If
@@ -563,7 +563,7 @@ Public Class ColorFlashEffectPropertyControl
                         If dialog.isUseColorPalette() = False Then
                             paintFlag = False
                             Using usercolor As New ChoiseUserColorWindow
-                                usercolor.setUserColorInfo(settingView.userEffectList, programList.anotherType, (paletteType = BACE_COLOR_MODE_ALL And programList.anotherType <> -1) Or paletteType = BACE_COLOR_MODE_RGW, paletteType)
+                                usercolor.setUserColorInfo(settingView.userEffectList, programList.anotherType, (paletteType = PALETTE_TYPE.FULL And programList.anotherType <> -1) Or paletteType = PALETTE_TYPE.RGW, paletteType)
                                 usercolor.StartPosition = FormStartPosition.CenterParent
                                 If usercolor.ShowDialog() = DialogResult.OK Then
                                     ' Undo record type 4 layout: index, 0, old flag, old colour
@@ -625,7 +625,7 @@ Public Class ColorFlashEffectPropertyControl
                             unredoObj.parameterBuffer.Add(viewObject.Another)
                             settingView.addUndoObject(unredoObj)
                         End If
-                    ElseIf (paletteType = BACE_COLOR_MODE_RGW) Then
+                    ElseIf (paletteType = PALETTE_TYPE.RGW) Then
                         main.rgwPaletteWindow.groupId = programList.myId
                         main.rgwPaletteWindow.setColorParam(oldColor, another, main.paletteHistory(programList.groupType), main.paletteUserColor(programList.groupType))
                         If (main.rgwPaletteWindow.ShowDialog() = DialogResult.OK) Then
@@ -639,7 +639,7 @@ Public Class ColorFlashEffectPropertyControl
                             unredoObj.parameterBuffer.Add(viewObject.Another)
                             settingView.addUndoObject(unredoObj)
                         End If
-                    ElseIf (paletteType = BACE_COLOR_MODE_UW) Then
+                    ElseIf (paletteType = PALETTE_TYPE.UW) Then
                         main.uwPalette.groupId = programList.myId
                         main.uwPalette.setColorParam(oldColor, another, main.paletteHistory(programList.groupType), main.paletteUserColor(programList.groupType))
                         If (main.uwPalette.ShowDialog() = DialogResult.OK) Then

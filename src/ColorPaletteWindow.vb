@@ -550,6 +550,32 @@ Public Class ColorPaletteWindow
 #End Region
 
 #Region "カーソルとテキストのアップデート"
+    '指定色の位置へカラーパレットのカーソルを移動
+    ''' <summary>
+    ''' Reads the palette image, drawn at the panel's size as palette_Paint draws it, pixel by
+    ''' pixel inside the wheel and puts the cursor on the first pixel nearest to the colour.
+    ''' </summary>
+    Private Sub updatePaletteCursorFromColor(ByVal c As Color)
+        Dim minDist As Integer = Integer.MaxValue
+        Dim dist As Integer
+        Dim px As Color
+        Using bmp As New Bitmap(paletteImage, pallette.Width, pallette.Height)
+            For y As Integer = 0 To bmp.Height - 1
+                For x As Integer = 0 To bmp.Width - 1
+                    If (x - PALETTE_HALF_WIDTH) * (x - PALETTE_HALF_WIDTH) + (y - PALETTE_HALF_HEIGHT) * (y - PALETTE_HALF_HEIGHT) <= PALETTE_HALF_WIDTH * PALETTE_HALF_WIDTH Then
+                        px = bmp.GetPixel(x, y)
+                        dist = (CInt(px.R) - c.R) * (CInt(px.R) - c.R) + (CInt(px.G) - c.G) * (CInt(px.G) - c.G) + (CInt(px.B) - c.B) * (CInt(px.B) - c.B)
+                        If dist < minDist Then
+                            minDist = dist
+                            cursorPoint = New Point(x, y)
+                        End If
+                    End If
+                Next
+            Next
+        End Using
+        pallette.Refresh()
+    End Sub
+
     'カラーパレット内のカーソル操作
     Private Sub updatePalleteCursor(ByVal baseX As Integer, ByVal baseY As Integer)
         Dim o As New Point(PALETTE_HALF_WIDTH, PALETTE_HALF_HEIGHT) '中心点

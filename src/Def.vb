@@ -320,6 +320,12 @@ Public Class Def
         PLAY
         STOP_
     End Enum
+    '/// シミュレート開始・停止パラメータ
+    Public Enum SimulateStatus
+        START = 0
+        [STOP] = 1
+        RESTART = 2
+    End Enum
     Public Enum VIEW_OBJECT_TYPE
         BASE = 0
         DUMMY

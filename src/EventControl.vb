@@ -1053,9 +1053,9 @@ Public Class EventControl
             Next
 
 
-            ' COM needs myDeviceDetected and Ether needs fConnectEther; either way alwaysSimulate
+            ' USB needs myDeviceDetected and Ether needs fConnectEther; either way alwaysSimulate
             ' must also be set.
-            Me.fSimulateCommunication = (If(main.connectType = Def.CONNECT_TYPE.COM, main.myDeviceDetected, main.fConnectEther)) And main.alwaysSimulate
+            Me.fSimulateCommunication = (If(main.connectType = Def.CONNECT_TYPE.USB, main.myDeviceDetected, main.fConnectEther)) And main.alwaysSimulate
             If Me.fSimulateCommunication Then
                 Me.ConnectErrorMessage = ""
                 Me.openCommunicationWindow()
@@ -1170,7 +1170,7 @@ Public Class EventControl
             Next
 
 
-            Me.fSimulateCommunication = (If(main.connectType = Def.CONNECT_TYPE.COM, main.myDeviceDetected, main.fConnectEther)) And main.alwaysSimulate
+            Me.fSimulateCommunication = (If(main.connectType = Def.CONNECT_TYPE.USB, main.myDeviceDetected, main.fConnectEther)) And main.alwaysSimulate
             If Me.fSimulateCommunication Then
                 Me.ConnectErrorMessage = ""
                 Me.openCommunicationWindow()
@@ -1583,8 +1583,8 @@ Public Class EventControl
                             Me.fSimulateStartNoError = False
                             Exit While
                         End If
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
-                            ' ReDim with upper bound 5 gives a 6-byte reply buffer. In every COM
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
+                            ' ReDim with upper bound 5 gives a 6-byte reply buffer. In every USB
                             ' poll of this loop, byte 1 equal to 0 is the ready answer.
                             ReDim readData(5)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
@@ -1597,14 +1597,14 @@ Public Class EventControl
                                 Me.fSimulateStartNoError = False
                                 Exit While
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             'Etherの場合PatchからSend開始
                             mode = mode + 1
                         End If
                     Case 1
                         'put address packet
                         patchBinary = main.createPatchBinary
-                        If main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        If main.connectType = Def.CONNECT_TYPE.LAN Then
                             ' Clear the receive flag before sending, so that a reply left over
                             ' from an earlier step is not read as the answer to this packet.
                             main.fEtherReceived = False
@@ -1617,7 +1617,7 @@ Public Class EventControl
                         '機器からの通信開始が成功している場合のみ次の通信を実行する
                         'Patchユニットが準備出来ているかをチェック
                         'チェック完了後GROUPデータ転送開始
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
                             If readData(1) = &H0 Then
@@ -1626,7 +1626,7 @@ Public Class EventControl
                             Else
                                 '機器からNGが帰ってきた場合
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             ' Ether polling pattern shared by states 2, 5, 7, 10, 14, 17, 19, 22,
                             ' 24 and 26. The first bytes of tcpReceiveData are an ASCII reply tag,
                             ' and the byte after it is a status. A reply with any other tag leaves
@@ -1676,7 +1676,7 @@ Public Class EventControl
                         main.startTimeoutTimer()
                         mode = mode + 1
                     Case 5
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
                             If readData(1) = &H0 Then
@@ -1686,7 +1686,7 @@ Public Class EventControl
                                     mode = mode - 1
                                 End If
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -1722,7 +1722,7 @@ Public Class EventControl
                     Case 6
                         'put color on/offset data packet
                         patchBinary = main.createColorOffsetBinary
-                        If main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        If main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.fEtherReceived = False
                         End If
                         main.sendColorOffsetData(main.setupCanvasObjects.Count, patchBinary)
@@ -1730,12 +1730,12 @@ Public Class EventControl
                         main.startTimeoutTimer()
                         mode = mode + 1
                     Case 7
-                        ' On COM the color offset data gets no acknowledgement; only Ether waits
+                        ' On USB the color offset data gets no acknowledgement; only Ether waits
                         ' for a reply here.
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             mode = mode + 1
 
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -1773,7 +1773,7 @@ Public Class EventControl
                         chaseEffectNum = 0
                         mode = mode + 1
                     Case 9
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
                             If readData(1) = &H0 Then
@@ -1781,7 +1781,7 @@ Public Class EventControl
                                 readEnableErrorCount = 0
                             Else
                                 readEnableErrorCount = readEnableErrorCount + 1
-                                ' COM status polls allow 200 consecutive not-ready answers before
+                                ' USB status polls allow 200 consecutive not-ready answers before
                                 ' giving up; a ready answer resets the count.
                                 If readEnableErrorCount > 200 Then
                                     timeOut = True
@@ -1794,15 +1794,15 @@ Public Class EventControl
                                 Me.fSimulateStartNoError = False
                                 Exit While
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.sendEtherGetControllerStatus()
                             main.startTimeoutTimer()
                             mode = mode + 1
                         End If
                     Case 10
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             mode = mode + 1
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -1868,7 +1868,7 @@ Public Class EventControl
                         For i1 = 0 To Me.main.programTimeLineListBase.Count - 1
                             For i2 = 0 To Me.main.programTimeLineListBase(i1).Count - 1
                                 For i3 = 0 To Me.main.programTimeLineListBase(i1)(i2).colorObjectList.Count - 1
-                                    If Common.getEffectType(Me.main.programTimeLineListBase(i1)(i2).colorObjectList(i3)) = Def.FIXTURE_EFFECT.effect_pattern_chase Then
+                                    If Common.getEffectType(Me.main.programTimeLineListBase(i1)(i2).colorObjectList(i3)) = Def.EFFECT_TYPE.CHASE Then
                                         chaseEffectCount = chaseEffectCount + 1
                                         If chaseEffectCount > loopOffset Then
                                             sendData = Me.main.programTimeLineListBase(i1)(i2).colorObjectList(i3).chaseEffectData.toArray
@@ -1911,9 +1911,9 @@ Public Class EventControl
                         main.startTimeoutTimer()
                         mode = mode + 1
                     Case 14
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
-                            ' Every COM poll in the effect states pauses 20 ms before reading the
+                            ' Every USB poll in the effect states pauses 20 ms before reading the
                             ' status.
                             System.Threading.Thread.Sleep(20)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
@@ -1940,7 +1940,7 @@ Public Class EventControl
                                     Exit While
                                 End If
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -2019,7 +2019,7 @@ Public Class EventControl
                         End If
                     Case 16
                         'Wav effect総数をセットしたらデータ転送
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             System.Threading.Thread.Sleep(20)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
@@ -2034,15 +2034,15 @@ Public Class EventControl
                                     Exit While
                                 End If
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.sendEtherGetControllerStatus()
                             main.startTimeoutTimer()
                             mode = mode + 1
                         End If
                     Case 17
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             mode = mode + 1
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -2091,7 +2091,7 @@ Public Class EventControl
                             Dim j, k As Integer
                             For j = 0 To Me.main.programTimeLineListBase(programIndex).Count - 1
                                 For k = 0 To Me.main.programTimeLineListBase(programIndex)(j).colorObjectList.Count - 1
-                                    If Common.getEffectType(Me.main.programTimeLineListBase(programIndex)(j).colorObjectList(k)) = Def.FIXTURE_EFFECT.effect_pattern_wave Then
+                                    If Common.getEffectType(Me.main.programTimeLineListBase(programIndex)(j).colorObjectList(k)) = Def.EFFECT_TYPE.WAVE Then
                                         waveEffectCount = waveEffectCount + 1
                                         If waveEffectCount > loopOffset Then
                                             sendData = Me.main.programTimeLineListBase(programIndex)(j).colorObjectList(k).EffectData.toArray
@@ -2117,7 +2117,7 @@ Public Class EventControl
                         mode = mode + 1
 
                     Case 19
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             System.Threading.Thread.Sleep(20)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
@@ -2141,7 +2141,7 @@ Public Class EventControl
                                     Exit While
                                 End If
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -2212,7 +2212,7 @@ Public Class EventControl
 
                     Case 21
                         'set random effect number
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             System.Threading.Thread.Sleep(20)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
@@ -2227,16 +2227,16 @@ Public Class EventControl
                                     Exit While
                                 End If
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.sendEtherGetControllerStatus()
                             main.startTimeoutTimer()
                             mode = mode + 1
                         End If
 
                     Case 22
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             mode = mode + 1
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -2285,7 +2285,7 @@ Public Class EventControl
                             Dim j, k As Integer
                             For j = 0 To Me.main.programTimeLineListBase(programIndex).Count - 1
                                 For k = 0 To Me.main.programTimeLineListBase(programIndex)(j).colorObjectList.Count - 1
-                                    If Common.getEffectType(Me.main.programTimeLineListBase(programIndex)(j).colorObjectList(k)) = Def.FIXTURE_EFFECT.effect_pattern_random Then
+                                    If Common.getEffectType(Me.main.programTimeLineListBase(programIndex)(j).colorObjectList(k)) = Def.EFFECT_TYPE.RANDOM Then
                                         randomEffectCount = randomEffectCount + 1
                                         If randomEffectCount > loopOffset Then
                                             sendData = Me.main.programTimeLineListBase(programIndex)(j).colorObjectList(k).EffectData.toArray
@@ -2309,7 +2309,7 @@ Public Class EventControl
                         mode = mode + 1
 
                     Case 24
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             System.Threading.Thread.Sleep(20)
                             main.sendReadTransfer(readData, 1, 0, 0, CUShort(readData.Length))
@@ -2333,7 +2333,7 @@ Public Class EventControl
                                     Exit While
                                 End If
                             End If
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -2380,7 +2380,7 @@ Public Class EventControl
 
                         'シミュレートスタート状態をボードに通知
                         'send prepare simulate
-                        If main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        If main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.fEtherReceived = False
                         End If
                         ' RESTART is sent when playback resumes from a position other than the
@@ -2391,11 +2391,11 @@ Public Class EventControl
                         main.startTimeoutTimer()
                         mode = mode + 1
                     Case 26
-                        If main.connectType = Def.CONNECT_TYPE.COM Then
-                            ' COM needs no answer to the start notice, so the handshake ends here
+                        If main.connectType = Def.CONNECT_TYPE.USB Then
+                            ' USB needs no answer to the start notice, so the handshake ends here
                             ' as a success.
                             Exit While
-                        ElseIf main.connectType = Def.CONNECT_TYPE.ETHER Then
+                        ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             main.updateEtherReceiveData()
                             If main.fEtherReceived Then
                                 fData = True
@@ -2430,7 +2430,7 @@ Public Class EventControl
 
                 End Select
                 ' This check runs after every state. The handshake ends only when both the Ether
-                ' flag and the COM device flag are False.
+                ' flag and the USB device flag are False.
                 If Not main.fConnectEther And Not main.myDeviceDetected Then
                     ConnectErrorMessage = "コントローラとの通信が切断されました。"
                     Me.fSimulateStartNoError = False
@@ -3132,14 +3132,14 @@ Public Class EventControl
     End Sub
 
     ''' <summary>
-    ''' Converts an internal time to the displayed clock. Under ADD_8H it adds 8 hours and wraps at
+    ''' Converts an internal time to the displayed clock. Under EIGHT it adds 8 hours and wraps at
     ''' 24 h, so internal 0 shows as 08:00 and internal 18:00 shows as 02:00. In other modes the
     ''' value comes back unchanged.
     ''' </summary>
     Public Function getConsideringDayAcrossDisplayTimeNum(ByVal time) As Object
         Dim localTime As Integer = time
 
-        If Me.dayAcrossMode = Def.DayAcrossMode.ADD_8H Then
+        If Me.dayAcrossMode = Def.DayAcrossMode.EIGHT Then
             Dim startTime As Integer = Common.timeCodeStringToInteger("08:00:00.0", Me.time_punc)
             Dim endTime As Integer = Common.timeCodeStringToInteger("24:00:00.0", Me.time_punc)
             localTime += startTime
@@ -3153,13 +3153,13 @@ Public Class EventControl
     End Function
 
     ''' <summary>
-    ''' Inverse of getConsideringDayAcrossDisplayTimeNum: under ADD_8H it subtracts 8 hours and
+    ''' Inverse of getConsideringDayAcrossDisplayTimeNum: under EIGHT it subtracts 8 hours and
     ''' wraps below 0, so displayed 02:00 becomes internal 18:00.
     ''' </summary>
     Public Function getConsideringDayAcrossTimeNum(ByVal time) As Object
         Dim localTime As Integer = time
 
-        If Me.dayAcrossMode = Def.DayAcrossMode.ADD_8H Then
+        If Me.dayAcrossMode = Def.DayAcrossMode.EIGHT Then
             Dim startTime As Integer = Common.timeCodeStringToInteger("08:00:00.0", Me.time_punc)
             Dim endTime As Integer = Common.timeCodeStringToInteger("24:00:00.0", Me.time_punc)
             localTime -= startTime

@@ -141,7 +141,7 @@ Public Class EventObject
         buffer.AddRange(BitConverter.GetBytes(Me.StartTime))
         buffer.AddRange(BitConverter.GetBytes(Me.EndTime))
 
-        b = Text.Encoding.UTF8.GetBytes(Me.Name)
+        b = System.Text.Encoding.UTF8.GetBytes(Me.Name)
         ' The name is cut to 20 UTF-8 bytes and padded with spaces. Seven three-byte characters
         ' make 21 bytes, so the seventh is cut after its second byte.
         For index = 0 To 19

@@ -184,7 +184,7 @@ Partial Class eventObjectPropertyControl
 
             'コントロールのUndoはセルの値を変更しようとした時
             'セルの実データを変更する前に格納
-            undoObject.controlType = MainForm.PControlTypes.ObjectPro
+            undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.CHANGE_PROPERTY
             '選択データ数
             undoObject.objectBuffer.Add(viewObject)
             'コントロールの設定に必要なパラメータを逆方向への変更後の情報で格納する

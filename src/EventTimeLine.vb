@@ -223,6 +223,14 @@ Partial Public Class EventTimeLine
         updateAreaRectangle()
     End Sub
 
+    ''' <summary>
+    ''' Keeps the graph's bounds in this row and the previous ones.
+    ''' </summary>
+    Public Sub updateAreaRectangle()
+        beforGraphAreaRect = graphAreaRect
+        graphAreaRect = eventTimeLineGraphObject.Bounds
+    End Sub
+
     Public Sub setTitle(setTitle As String)
         myTitle = setTitle
         nameTextBox.Text = myTitle

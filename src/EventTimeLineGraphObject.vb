@@ -173,7 +173,7 @@ Public Class EventTimeLineGraphObject
 
         Dim fEightMode As Boolean = False
         If eventCtrl IsNot Nothing Then
-            fEightMode = (eventCtrl.dayAcrossMode = DayAcrossModes.EightMode)
+            fEightMode = (eventCtrl.dayAcrossMode = DayAcrossMode.EIGHT)
         End If
 
         ' With time_punc 10, eight mode shows the start of its display day as 08:00.
@@ -1753,7 +1753,7 @@ Public Class EventTimeLineGraphObject
                     ' count and then, for each loop, its member count followed by its member
                     ' indices. MouseUp fills slots 2, 4 and 6 at release.
                     mouseHistoryObject = New UnRedoObject()
-                    Me.mouseHistoryObject.controlType = UnRedoObject.ControlTypes.ActionEventObjectTime
+                    Me.mouseHistoryObject.controlType = EVENT_UNREDO_CTRL_TYPE.MOUSE_CTRL
 
                     '''ActionEventObjectTime!parameterBuffer(0)はobjectBufferのIndexとeventObjectListのIndexを対応させる配列
 
@@ -1840,7 +1840,7 @@ Public Class EventTimeLineGraphObject
 
                 ' Same seven-slot record as the range grab, for one object.
                 mouseHistoryObject = New UnRedoObject()
-                Me.mouseHistoryObject.controlType = UnRedoObject.ControlTypes.ActionEventObjectTime
+                Me.mouseHistoryObject.controlType = EVENT_UNREDO_CTRL_TYPE.MOUSE_CTRL
 
                 mouseHistoryObject.objectBuffer.Add(eventTimeLine.eventObjectList(selectObjectId))
                 mouseHistoryObject.parameterBuffer.Add(selectObjectId)
@@ -2137,7 +2137,7 @@ Public Class EventTimeLineGraphObject
                 ' No undo record is made while an undo or redo is being replayed.
                 If eventSetting.fRunUnRedo = False Then
                     undoObject = New UnRedoObject()
-                    undoObject.controlType = UnRedoObject.ControlTypes.EventObjectCreate
+                    undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.SET_OBJECT
                     undoObject.parameterBuffer.Add(eventTimeLine.eventObjectList.IndexOf(newEventObject))
                     undoObject.objectBuffer.Add(newEventObject)
 
@@ -2242,7 +2242,7 @@ Public Class EventTimeLineGraphObject
 
             If eventSetting.fRunUnRedo = False Then
                 undoObject = New UnRedoObject()
-                undoObject.controlType = UnRedoObject.ControlTypes.EventObjectCreate
+                undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.SET_OBJECT
                 For i As Integer = 0 To eventObjectList.Count - 1
                     undoObject.parameterBuffer.Add(eventTimeLine.eventObjectList.IndexOf(DirectCast(eventObjectList(i), EventObject)))
                 Next
@@ -2291,7 +2291,7 @@ Public Class EventTimeLineGraphObject
         End If
 
         undoObject = New UnRedoObject()
-        undoObject.controlType = UnRedoObject.ControlTypes.EventObjectRemove
+        undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.REMOVE_OBJECT
 
         ' The undo record is built before anything is removed, while the indices and loop layout
         ' are still current.
@@ -2408,7 +2408,7 @@ Public Class EventTimeLineGraphObject
             Return
         End If
 
-        undoObject.controlType = UnRedoObject.ControlTypes.EventTimelineLoopSettingRemove
+        undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.REMOVE_LOOP
 
         ' The loop's position and members are stored so undo can put it back at the same index.
         undoObject.parameterBuffer.Add(delLoopIndex)
@@ -2462,7 +2462,7 @@ Public Class EventTimeLineGraphObject
                 eventTimeLine.eventLoopList(eventTimeLine.eventLoopList.Count - 1).Add(selectIndecis(registListCounter))
             Next
 
-            undoObject.controlType = UnRedoObject.ControlTypes.EventTimelineLoopSetting
+            undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.ADD_LOOP
             undoObject.parameterBuffer.Add(eventTimeLine.eventLoopList.Count - 1)
             undoObject.parameterBuffer.Add(eventTimeLine.eventLoopList(eventTimeLine.eventLoopList.Count - 1).Count)
             undoObject.parameterBuffer.AddRange(selectIndecis)
@@ -2517,7 +2517,7 @@ Public Class EventTimeLineGraphObject
                 eventTimeLine.eventLoopList(eventTimeLine.eventLoopList.Count - 1).Add(rangeObjectList(registListCounter))
             Next
 
-            undoObject.controlType = UnRedoObject.ControlTypes.EventTimelineLoopSetting
+            undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.ADD_LOOP
             undoObject.parameterBuffer.Add(eventTimeLine.eventLoopList.Count - 1)
             undoObject.parameterBuffer.Add(eventTimeLine.eventLoopList(eventTimeLine.eventLoopList.Count - 1).Count)
             undoObject.parameterBuffer.AddRange(rangeObjectList)
@@ -2561,14 +2561,14 @@ Public Class EventTimeLineGraphObject
 
         Using tmpWindow As ObjectStartTimeSettingWindow = New ObjectStartTimeSettingWindow()
             tmpWindow.setTimePunc(eventCtrl.time_punc)
-            tmpWindow.setDayAcrossEightMode(eventCtrl.dayAcrossMode = DayAcrossModes.EightMode)
+            tmpWindow.setDayAcrossEightMode(eventCtrl.dayAcrossMode = DayAcrossMode.EIGHT)
 
             ' The order before the sort is snapshotted so undo slot 0 can be translated to the new
             ' index afterwards.
             For i = 0 To eventTimeLine.eventObjectList.Count - 1
                 beforIndexOfObjectList.Add(eventTimeLine.eventObjectList(i))
             Next
-            undoObject.controlType = UnRedoObject.ControlTypes.ActionEventObjectTime
+            undoObject.controlType = EVENT_UNREDO_CTRL_TYPE.MOUSE_CTRL
 
             If rangeObjectList.Count = 0 Then
                 loopObjectList.Add(eventTimeLine.eventObjectList(selectObjectId).StartTime)

@@ -73,12 +73,12 @@ Partial Public Class MainForm
                                 fSimulateStartNoError = False
                                 Exit Do
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             status += 1
                         End If
                     Case 1
                         patchBinary = createPatchBinary()
-                        If connectType = CONNECT_TYPE.ETHER Then
+                        If connectType = CONNECT_TYPE.LAN Then
                             ' The flag is cleared before sending, so a reply flag left over from
                             ' an earlier exchange is not taken as the answer to this send.
                             fEtherReceived = False
@@ -96,7 +96,7 @@ Partial Public Class MainForm
                             If readData(1) = 0 Then
                                 status += 1
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -161,7 +161,7 @@ Partial Public Class MainForm
                                     status -= 1
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -196,7 +196,7 @@ Partial Public Class MainForm
                         End If
                     Case 6
                         patchBinary = createColorOffsetBinary()
-                        If connectType = CONNECT_TYPE.ETHER Then
+                        If connectType = CONNECT_TYPE.LAN Then
                             fEtherReceived = False
                         End If
                         Threading.Thread.Sleep(10)
@@ -208,7 +208,7 @@ Partial Public Class MainForm
                         ' straight on.
                         If connectType = CONNECT_TYPE.USB Then
                             status += 1
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -264,7 +264,7 @@ Partial Public Class MainForm
                                     Exit Do
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             ' Over Ethernet, readiness is requested explicitly and the answer is
                             ' read in the next step.
                             sendEtherGetControllerStatus()
@@ -275,7 +275,7 @@ Partial Public Class MainForm
                         'check ready ok
                         If connectType = CONNECT_TYPE.USB Then
                             status += 1
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -403,7 +403,7 @@ Partial Public Class MainForm
                                     Exit Do
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -483,7 +483,7 @@ Partial Public Class MainForm
                                     Exit Do
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             sendEtherGetControllerStatus()
                             startTimeoutTimer()
                             status += 1
@@ -492,7 +492,7 @@ Partial Public Class MainForm
                         'check ready ok
                         If connectType = CONNECT_TYPE.USB Then
                             status += 1
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -582,7 +582,7 @@ Partial Public Class MainForm
                                     Exit Do
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -648,7 +648,7 @@ Partial Public Class MainForm
                                     Exit Do
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             sendEtherGetControllerStatus()
                             startTimeoutTimer()
                             status += 1
@@ -657,7 +657,7 @@ Partial Public Class MainForm
                         'check ready ok
                         If connectType = CONNECT_TYPE.USB Then
                             status += 1
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -743,7 +743,7 @@ Partial Public Class MainForm
                                     Exit Do
                                 End If
                             End If
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -789,7 +789,7 @@ Partial Public Class MainForm
                             End If
                         End If
                     Case 24
-                        If connectType = CONNECT_TYPE.ETHER Then
+                        If connectType = CONNECT_TYPE.LAN Then
                             fEtherReceived = False
                         End If
                         sendSimulateParameter(groupList.Count, If(fSimulateRestart, 2, 0))
@@ -801,7 +801,7 @@ Partial Public Class MainForm
                             ' Over USB the start counts as complete once the parameters are sent;
                             ' no reply is awaited.
                             Exit Do
-                        ElseIf connectType = CONNECT_TYPE.ETHER Then
+                        ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
                             If fEtherReceived Then
                                 fNextStep = True
@@ -973,6 +973,21 @@ Partial Public Class MainForm
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Whether the connected controller (version as "2.6.0" gives 260) can take this project's
+    ''' simulation. Below FARM_VER_UPPER_LIMIT group numbers go out as one byte
+    ''' (sendSimulateParameter, sendGroupData), so more than 255 groups can't be sent. On False the
+    ''' reason is shown here; the callers only stop the start.
+    ''' </summary>
+    Public Function checkPossibleRunSimulate(ByVal version As Integer) As Boolean
+        If version < FARM_VER_UPPER_LIMIT AndAlso groupList.Count > 255 Then
+            Common.showOkDialog("", "接続中の機器(" & connectLediocVersionStr & ")はグループ数が255を超えるプロジェクトをシミュレート出来ません。" & vbCrLf & _
+                                "(現在のグループ数:" & groupList.Count & ")")
+            Return False
+        End If
+        Return True
+    End Function
 
     ''' <summary>
     ''' One colour entry per fixture, in setupCanvasObjects order, the same order as the address

@@ -402,7 +402,7 @@ Partial Public Class MainForm
         '再生動作用のタイマー
         If simulateTimer Is Nothing Then
             simulateTimer = New FdsTimer(100.0, True) 'デフォルト１０FS
-            AddHandler simulateTimer.Elapsed, AddressOf simulate_work_handler
+            AddHandler simulateTimer.Elapsed, AddressOf simulateTick
         End If
         simulateTimer.Start()
     End Sub

@@ -263,7 +263,7 @@ Partial Public Class MainForm
         For i As Integer = 0 To programTimeLineListBase.Count - 1
             For j As Integer = 0 To programTimeLineListBase(i).Count - 1
                 For k As Integer = 0 To programTimeLineListBase(i)(j).colorObjectList.Count - 1
-                    If getEffectType(programTimeLineListBase(i)(j).colorObjectList(k)) = EffectType.Effect_Chase Then
+                    If getEffectType(programTimeLineListBase(i)(j).colorObjectList(k)) = EFFECT_TYPE.CHASE Then
                         If programTimeLineListBase(i)(j).colorObjectList(k).ColorTable.Count > 20 Then
                             showOkDialog("", "パターン[" & programTimeLineNameList(i) & "]" & _
                                          "のグループ[" & groupList(j).name & "]" & _
@@ -339,7 +339,7 @@ Partial Public Class MainForm
         For i As Integer = 0 To programTimeLineListBase.Count - 1
             For j As Integer = 0 To programTimeLineListBase(i).Count - 1
                 For k As Integer = 0 To programTimeLineListBase(i)(j).colorObjectList.Count - 1
-                    If getEffectType(programTimeLineListBase(i)(j).colorObjectList(k)) = EffectType.Effect_Wave Then
+                    If getEffectType(programTimeLineListBase(i)(j).colorObjectList(k)) = EFFECT_TYPE.WAVE Then
                         ' Effect numbers follow program, then group, then object order, and are
                         ' counted separately for each effect type.
                         programTimeLineListBase(i)(j).colorObjectList(k).createEffectPlayData(groupList(j), effectNum, 1.0F)
@@ -388,7 +388,7 @@ Partial Public Class MainForm
         For i As Integer = 0 To programTimeLineListBase.Count - 1
             For j As Integer = 0 To programTimeLineListBase(i).Count - 1
                 For k As Integer = 0 To programTimeLineListBase(i)(j).colorObjectList.Count - 1
-                    If getEffectType(programTimeLineListBase(i)(j).colorObjectList(k)) = EffectType.Effect_Random Then
+                    If getEffectType(programTimeLineListBase(i)(j).colorObjectList(k)) = EFFECT_TYPE.RANDOM Then
                         programTimeLineListBase(i)(j).colorObjectList(k).createEffectPlayData(groupList(j), effectNum, 1.0F)
                         binary.AddRange(programTimeLineListBase(i)(j).colorObjectList(k).EffectData.ToArray)
                         programTimeLineListBase(i)(j).colorObjectList(k).clearEffectData()

@@ -610,4 +610,15 @@ BLOCK_CONTINUE:
 
     End Function
 
+    ''' <summary>
+    ''' Warns, without stopping the conversion, when a group carrying flash effects holds more than
+    ''' 512 fixtures.
+    ''' </summary>
+    Private Sub groupInFixtureIsOver512(ByVal groupIndex As Integer)
+        If groupList(groupIndex).items.Count > 512 Then
+            showOkDialog("警告", "グループ[" & groupList(groupIndex).name & "]のフィクスチャ数(" & groupList(groupIndex).items.Count & ")が512を超えています。" & vbCrLf & _
+                         "フラッシュエフェクトはLEDiocで再生しても上手く動かない可能性があります。")
+        End If
+    End Sub
+
 End Class

@@ -457,4 +457,67 @@ Partial Public Class MainForm
         Return True
     End Function
 
+    ''' <summary>
+    ''' Indices in EventControl.eventTimeLineList of the scenes that play on at least one day on
+    ''' which the RDM schedule runs. The days of a leap year are walked one by one.
+    ''' </summary>
+    Private Function getPlaySceneList(ByVal rdmTimeLine As RdmEventTimeLine) As List(Of Integer)
+        Dim playSceneList As New List(Of Integer)
+        Dim day As Date
+        For i As Integer = 0 To EventControl.eventTimeLineList.Count - 1
+            Dim evl As EventTimeLine = EventControl.eventTimeLineList(i)
+            For d As Integer = 0 To 365
+                day = New Date(2000, 1, 1).AddDays(d)
+                If isPlayDay(day, rdmTimeLine.fUseCalender, rdmTimeLine.startMonth, rdmTimeLine.startDay, rdmTimeLine.endMonth, rdmTimeLine.endDay, rdmTimeLine.week) AndAlso _
+                   isPlayDay(day, evl.fUseCalender, evl.startMonth, evl.startDay, evl.endMonth, evl.endDay, evl.week) Then
+                    playSceneList.Add(i)
+                    Exit For
+                End If
+            Next
+        Next
+        Return playSceneList
+    End Function
+
+    ''' <summary>
+    ''' Whether a scene or RDM schedule with these settings runs on day. Months and days are 0-based
+    ''' and week(0) is Monday to week(6) Sunday, as in the timelines. With the calendar on, the day
+    ''' must lie in the range (a range may wrap past the year end); a single-day range ignores the
+    ''' weekdays and a range with no weekday set runs every day. With the calendar off, the
+    ''' weekday must be set.
+    ''' </summary>
+    Private Function isPlayDay(ByVal day As Date, ByVal useCalender As Boolean, ByVal startMonth As Integer, ByVal startDay As Integer, ByVal endMonth As Integer, ByVal endDay As Integer, ByVal week() As Boolean) As Boolean
+        Dim md As Integer = (day.Month - 1) * 100 + (day.Day - 1)
+        Dim st As Integer = startMonth * 100 + startDay
+        Dim ed As Integer = endMonth * 100 + endDay
+        Dim weekOn As Boolean = week((CInt(day.DayOfWeek) + 6) Mod 7)
+        If useCalender Then
+            If st = ed Then Return md = st
+            If st < ed AndAlso (md < st OrElse md > ed) Then Return False
+            If st > ed AndAlso md < st AndAlso md > ed Then Return False
+            Return weekOn OrElse Array.IndexOf(week, True) = -1
+        End If
+        Return weekOn
+    End Function
+
+    ''' <summary>
+    ''' Lists the scene objects that lie across the new day boundary when the base time changes:
+    ''' those starting at or before time and ending after time + 1 (time is 15:59:59.9 or
+    ''' 07:59:59.9 in the current internal time, label the boundary as shown). "" when none.
+    ''' </summary>
+    Public Function checkSceneAcrossDay(ByVal time As Integer, ByVal label As String) As String
+        Dim message As String = ""
+        For i As Integer = 0 To EventControl.eventTimeLineList.Count - 1
+            Dim evl As EventTimeLine = EventControl.eventTimeLineList(i)
+            For j As Integer = 0 To evl.eventObjectList.Count - 1
+                Dim ev As EventObject = evl.eventObjectList(j)
+                If ev.StartTime <= time AndAlso ev.EndTime > time + 1 Then
+                    If message <> "" Then message = message & vbCrLf
+                    message = message & "シーン[" & evl.myTitle & "]の[" & Common.timeCodeIntegerToString(EventControl.getConsideringDayAcrossDisplayTimeNum(ev.StartTime), EventControl.time_punc, "H:m:s:f", False) & _
+                              "]に配置されているパターン[" & programTimeLineNameList(ev.Index) & "]が" & label & "を跨いでいます。"
+                End If
+            Next
+        Next
+        Return message
+    End Function
+
 End Class

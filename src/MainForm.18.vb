@@ -229,8 +229,61 @@ Partial Public Class MainForm
 
     End Sub
 
+    ''' <summary>
+    ''' ユーザーカラーはグループタイプごとにあるので、ユーザーカラーのあるタイプごとに置換元と置換先を選ぶ。
+    ''' 全タイプを選び終えてから、全パターンのそのタイプのグループで置換元を参照するオブジェクトを置換先に付け替える。
+    ''' 途中でキャンセルすると何も変えない。
+    ''' </summary>
     Private Sub ToolStripMenuItem_Function_ReplaceUserEffect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Function_ReplaceUserEffect.Click
+        Dim replaceList As New List(Of Integer())   '{グループタイプ, 置換元, 置換先}
 
+        For type As Integer = 0 To userEffectList.Count - 1
+            If userEffectList(type).Count = 0 Then Continue For
+            Using window As New ReplaceUserEffectWindow
+                window.StartPosition = FormStartPosition.CenterParent
+                window.Text &= " [" & GroupTypeNameTables(type + 1) & "]"
+                window.setComboBoxItems(userEffectList(type))
+                If window.ShowDialog() <> DialogResult.OK Then Exit Sub
+                replaceList.Add(New Integer() {type, window.getBaseIndex(), window.getToIndex()})
+            End Using
+        Next
+        If replaceList.Count = 0 Then
+            showOkDialog("", "ユーザーカラーが作成されていません。")
+            Exit Sub
+        End If
+
+        For Each r As Integer() In replaceList
+            If r(1) = r(2) Then Continue For
+            Dim list As List(Of Object) = userEffectList(r(0))
+            For patternIdx As Integer = 0 To programTimeLineListBase.Count - 1
+                For lineIdx As Integer = 0 To programTimeLineListBase(patternIdx).Count - 1
+                    If groupList(lineIdx).groupType <> r(0) Then Continue For
+                    For Each colorObj As Object In programTimeLineListBase(patternIdx)(lineIdx).colorObjectList
+                        Select Case getEffectType(colorObj)
+                            Case EFFECT_TYPE.USER_SIMPLE
+                                If colorObj.UserEffectIndex = r(1) Then
+                                    colorObj.UserEffectIndex = r(2)
+                                    colorObj.BaseColor = list(r(2)).BaseColor
+                                    colorObj.Another = list(r(2)).Another
+                                End If
+                            Case EFFECT_TYPE.COLOR_FLASH, EFFECT_TYPE.RANDOM
+                                If colorObj.UserColorFlag = r(1) Then colorObj.UserColorFlag = r(2)
+                                colorObj.updateUserColor(list)
+                            Case EFFECT_TYPE.RAINBOW, EFFECT_TYPE.CHASE
+                                For i As Integer = 0 To colorObj.UserColorFlags.Count - 1
+                                    If colorObj.UserColorFlags(i) = r(1) Then colorObj.UserColorFlags(i) = r(2)
+                                Next
+                                colorObj.updateUserColor(list)
+                            Case EFFECT_TYPE.WAVE
+                                If colorObj.MoveColorUserColor = r(1) Then colorObj.MoveColorUserColor = r(2)
+                                If colorObj.AfterColorUserColor = r(1) Then colorObj.AfterColorUserColor = r(2)
+                                colorObj.updateUserColor(list)
+                        End Select
+                    Next
+                Next
+            Next
+        Next
+        refreshAllTimeline()
     End Sub
 
     Private Sub ToolStripMenuItem_File_LoadSetupBg_Click(ByVal sender As Object, ByVal e As EventArgs)

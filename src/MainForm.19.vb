@@ -166,6 +166,25 @@ Partial Public Class MainForm
         Return SYSTEM_VERSION_GET_FAILD
     End Function
 
+    '接続中コントローラのバージョン取得 "5.3.0(2)" → _base "5.3.0(2)", Str "5.3.0", 数値 530 (失敗時 0)
+    Public Sub updateConnectedLediocVersion()
+        connectLediocVersionStr_base = sendGetVersion()
+        If connectLediocVersionStr_base = SYSTEM_VERSION_GET_FAILD Then
+            connectLediocVersionStr = SYSTEM_VERSION_GET_FAILD
+            connectLediocVersion = 0
+        Else
+            connectLediocVersionStr = connectLediocVersionStr_base.Split("("c)(0)
+            connectLediocVersion = Integer.Parse(connectLediocVersionStr.Replace(".", ""))
+        End If
+    End Sub
+
+    '全機能の対応バージョン(FARM_VER_DAYACROSS)に満たないコントローラへの警告
+    Public Sub showConnectedLediocVersionWarning()
+        If connectLediocVersion < FARM_VER_DAYACROSS Then
+            showOkDialog("", "接続中のコントローラのバージョン(" + connectLediocVersionStr_base + ")は" + vbCrLf + "一部の機能に対応していません。")
+        End If
+    End Sub
+
     Sub sendSimulateData(ByVal simDat As Byte())
 
         Dim sendDat As List(Of Byte) = New List(Of Byte)

@@ -5,7 +5,7 @@ Partial Public Class MainForm
     ''' Any of the palette windows or the icon may be Nothing, so each is checked before Dispose.
     ''' Each field is then cleared so later code sees Nothing rather than a disposed object.
     ''' </summary>
-    Private Sub MainForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         If Not paletteWindow Is Nothing Then
             paletteWindow.Dispose()
         End If

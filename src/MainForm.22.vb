@@ -116,6 +116,48 @@ Partial Public Class MainForm
     End Function
 
     ''' <summary>
+    ''' What in the project the chosen target (convertTargetLediocVersion) can't take, one line
+    ''' each, "" when nothing. Lines with 続行不可 stop the conversion: counts over the target's
+    ''' tables (the convert pads to them and does not cut), and the 08:00 base below
+    ''' FARM_VER_DAYACROSS (convertScene corrects the time only from V_5_2_0). The other lines name
+    ''' what the conversion leaves out. The target's version number comes from its LediocVersions
+    ''' name: V_3_2_0 gives 320.
+    ''' </summary>
+    Private Function checkProjectForTargetLediocVersion() As String
+        Dim msg As New List(Of String)
+        Dim targetVer As Integer = Integer.Parse([Enum].GetName(GetType(LediocVersions), convertTargetLediocVersion).Replace("V_", "").Replace("_", ""))
+
+        If setupCanvasObjects.Count > FixtureMaxTables(convertTargetLediocVersion) Then
+            msg.Add("[続行不可] フィクスチャ数(" & setupCanvasObjects.Count & ")がターゲットバージョンでの設定可能最大数(" & FixtureMaxTables(convertTargetLediocVersion) & ")を超えています。")
+        End If
+        If groupList.Count > GroupMaxTables(convertTargetLediocVersion) Then
+            msg.Add("[続行不可] グループ数(" & groupList.Count & ")がターゲットバージョンでの設定可能最大数(" & GroupMaxTables(convertTargetLediocVersion) & ")を超えています。")
+        End If
+        For Each grp As groupObject In groupList
+            If grp.items.Count > GroupInFixtureMaxTables(convertTargetLediocVersion) Then
+                msg.Add("[続行不可] グループ[" & grp.name & "]のフィクスチャ数(" & grp.items.Count & ")がターゲットバージョンでの設定可能最大数(" & GroupInFixtureMaxTables(convertTargetLediocVersion) & ")を超えています。")
+            End If
+        Next
+        If EventControl.eventTimeLineList.Count > SceneMaxTables(convertTargetLediocVersion) Then
+            msg.Add("[続行不可] シーン数(" & EventControl.eventTimeLineList.Count & ")がターゲットバージョンでの設定可能最大数(" & SceneMaxTables(convertTargetLediocVersion) & ")を超えています。")
+        End If
+        If targetVer < FARM_VER_DAYACROSS AndAlso EventControl.dayAcrossMode = DayAcrossMode.EIGHT Then
+            msg.Add("[続行不可] ターゲットバージョンは基点時間08:00に対応していません。基点時間を00:00に変更してください。")
+        End If
+        If targetVer < FARM_VER_NEWEFF AndAlso getAllWaveEffectNum() + getAllRandomEffectNum() > 0 Then
+            msg.Add("ウェーブエフェクト・ランダムエフェクトはターゲットバージョンに対応していない為コンバートされません。")
+        End If
+        If targetVer < FARM_VER_AREA AndAlso SetupWindow.isUseAreaSetting Then
+            msg.Add("エリア設定はターゲットバージョンに対応していない為コンバートされません。")
+        End If
+        If convertTargetLediocVersion < LediocVersions.V_4_0_0 AndAlso RdmControl.eventTimeLineList.Exists(Function(rdm) rdm.eventObjectList.Count > 0) Then
+            msg.Add("RDMスケジュールはターゲットバージョンに対応していない為コンバートされません。")
+        End If
+
+        Return String.Join(vbCrLf, msg)
+    End Function
+
+    ''' <summary>
     ''' 10240 bytes.
     ''' </summary>
     Public Function getLanPacketSize() As Integer

@@ -488,6 +488,26 @@ Partial Public Class MainForm
         RdmGetDeviceLabelBackgroundWorker.RunWorkerAsync()
     End Sub
 
+    'CSV出力
+    Private Sub RdmSaveCsvButton_Click(sender As Object, e As EventArgs) Handles RdmSaveCsvButton.Click
+        ' The button is shown only on the two universe tabs, so activeUnivList is 0 or 1 here.
+        Dim dgv As DataGridView = If(RdmControl.activeUnivList = 0, RdmControl.RdmUniv1DataGridView, RdmControl.RdmUniv2DataGridView)
+
+        Using dialog As New SaveFileDialog()
+            dialog.Filter = "CSVファイル|*.csv"
+            If dialog.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+                Exit Sub
+            End If
+
+            ' One header line from the grid's column titles, then one line per row as displayed.
+            Dim csvStr As String = String.Join(",", dgv.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText)) & vbCrLf
+            For Each row As DataGridViewRow In dgv.Rows
+                csvStr += String.Join(",", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value)) & vbCrLf
+            Next
+            writeCsvFile(dialog.FileName, csvStr)
+        End Using
+    End Sub
+
     '画面表示の変更
     Public Sub switchRdmControlPanelVisible(flag As Boolean)
         ' The RDM panel and the active timeline label are shown alternately, never together.

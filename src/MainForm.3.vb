@@ -10,7 +10,7 @@ Partial Public Class MainForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks>フォームロード</remarks>
-    Private Sub MainForm_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub MainForm_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
         'アプリケーション例外スロー時のイベントハンドラを追加
         AddHandler Application.ThreadException, AddressOf Application_ThreadException
         ' Application.ThreadException covers exceptions on the UI thread. UnhandledException
@@ -27,7 +27,7 @@ Partial Public Class MainForm
         windowHeightMag = Me.Size.Height / 610
 
         '初期設定
-        setEditMode(EDITMODE.CURSOR)
+        setEditMode(Def.EDIT_MODE.REAL_TIME)
         ToolStripMenuItem_Setting_GraphShape_Ellipse.Checked = False
         ToolStripMenuItem_Setting_GraphShape_TrueCircle.Checked = True
         drawGraphShape = 0
@@ -38,7 +38,7 @@ Partial Public Class MainForm
         paletteWindow = New ColorPaletteWindow(Me)
         ' palette.png must sit next to the executable. Image.FromFile throws if it is missing, and
         ' so does every library image loaded below.
-        paletteWindow.setImage(Image.FromFile(GetExePath() + "\palette.png"))
+        paletteWindow.setImage(Image.FromFile(Path.Combine(GetExePath(), "palette.png")))
 
         onePaletteWindow = New OneChannelColorPalette(Me)
         rgwPaletteWindow = New RgwColorPalette(Me)
@@ -106,7 +106,7 @@ Partial Public Class MainForm
         Me.fTimerScrollRun = False
         scrollTimer.Interval = 300
         scrollTimer.Enabled = True
-        palette_icon = Image.FromFile(GetExePath() + "\palette.png")
+        palette_icon = Image.FromFile(Path.Combine(GetExePath(), "palette.png"))
         setupCanvas.ContextMenuStrip = setupCanvasContextMenuStrip
         patchCanvas_One.ContextMenuStrip = patchCanvasContextMenuStrip
         patchCanvas_Two.ContextMenuStrip = patchCanvasContextMenuStrip
@@ -148,7 +148,7 @@ Partial Public Class MainForm
         Dim itemCount As Integer = 0
         Dim lineCount As Integer = 0
         For objectIdx = 0 To setupObjectImageNameTables.Length - 1
-            setupObjectImages.Add(Image.FromFile(GetExePath() + "\" + setupObjectImageNameTables(objectIdx)))
+            setupObjectImages.Add(Image.FromFile(Path.Combine(GetExePath(), setupObjectImageNameTables(objectIdx))))
             setupLibraryItems.Add(New SetupLibraryItem())
             setupLibraryItems(objectIdx).Name = "SetupLibraryItem_" + CStr(objectIdx + 1)
             ' itemCount is reset after every visible item, so each visible item starts a new row
@@ -161,10 +161,10 @@ Partial Public Class MainForm
 
             setupLibraryItems(objectIdx).Visible = setupObjectViewFlag(objectIdx)
 
-            AddHandler setupLibraryItems(objectIdx).ctrlMouseDown, AddressOf setupLibraryItemMouseDown
-            AddHandler setupLibraryItems(objectIdx).ctrlMouseDoubleClick, AddressOf setupLibraryItemDoubleClick
-            AddHandler setupLibraryItems(objectIdx).ctrlMouseMove, AddressOf setupLibraryItemMouseMove
-            AddHandler setupLibraryItems(objectIdx).ctrlMouseUp, AddressOf setupLibraryItemMouseUp
+            AddHandler setupLibraryItems(objectIdx).ctrlMouseDown, AddressOf SetupLibraryItems_MouseDown
+            AddHandler setupLibraryItems(objectIdx).ctrlMouseDoubleClick, AddressOf SetupLibraryItems_MouseDoubleClick
+            AddHandler setupLibraryItems(objectIdx).ctrlMouseMove, AddressOf SetupLibraryItems_MouseMove
+            AddHandler setupLibraryItems(objectIdx).ctrlMouseUp, AddressOf SetupLibraryItems_MouseUp
 
             If setupObjectViewFlag(objectIdx) = True Then
                 itemCount += 1
@@ -207,7 +207,7 @@ Partial Public Class MainForm
         Next
 
         'デフォルトグループ追加
-        addNewGroupObject(General.GROUP, Nothing, "NEW GROUP", True)
+        addNewGroupObject(1, Nothing, "NEW GROUP", True)
 
         'デフォルトプログラムリスト追加
         addNewProgramList(True)
@@ -462,14 +462,14 @@ Partial Public Class MainForm
         tcpTimeoutTimer = New System.Timers.Timer()
         tcpTimeoutTimer.Interval = 5000
         'timerイベントイベントハンドラ登録
-        AddHandler tcpTimeoutTimer.Elapsed, AddressOf tcpTimeoutEvent
+        AddHandler tcpTimeoutTimer.Elapsed, AddressOf TimeoutCallback
 
         'LediocVer5.0.3ドットの内部処理にて送信した電文を
         '処理できるAndroid端末がとても遅いため、受信処理を遅らせる
         splitReceiveTimeoutTimer = New System.Timers.Timer()
         splitReceiveTimeoutTimer.Interval = 5000
         'timerイベントイベントハンドラ登録
-        AddHandler splitReceiveTimeoutTimer.Elapsed, AddressOf splitReceiveTimeoutEvent
+        AddHandler splitReceiveTimeoutTimer.Elapsed, AddressOf splitReceiveTimeoutCallback
 
 
         receiveCount = 0
@@ -564,12 +564,12 @@ Partial Public Class MainForm
     End Sub
 
     'フォームのシェイプ終了時
-    Private Sub MainForm_Shown(sender As Object, e As System.EventArgs)
+    Private Sub MainForm_Shown(sender As Object, e As System.EventArgs) Handles Me.Shown
         fLunch = True
     End Sub
 
     '終了時確認メッセージ（デザインから追記ではイベントがつかなかったのでコードから追加）
-    Private Sub MainForm_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub MainForm_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim fsim As Boolean
         fsim = isSimulate
         'シミュレートし続ける設定であればここでシミュレートを止める
@@ -781,7 +781,7 @@ Partial Public Class MainForm
 
     '[2018/12/14]
     '特定キーが押された時の処理を記述
-    Private Sub MainForm_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub MainForm_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim commandAppended As Boolean = False
 
         If e.Control Then

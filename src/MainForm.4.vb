@@ -898,7 +898,7 @@ Partial Public Class MainForm
                         ' The image is copied to a new Bitmap and saved as JPEG under the
                         ' extension-less name "setupBG".
                         Dim tempBgImage As Bitmap = New Bitmap(setupBgImage)
-                        tempBgImage.Save(.getProjectPath & "\Project\" & "setupBG", Imaging.ImageFormat.Jpeg)
+                        tempBgImage.Save((.getProjectPath & "\Project\" & "setupBG").Replace("\"c, Path.DirectorySeparatorChar), Imaging.ImageFormat.Jpeg)
                         tempBgImage.Dispose()
                     End If
 

@@ -7,6 +7,51 @@ Partial Public Class MainForm
 #Region "セットアップキャンバスコントロール"
 
     ''' <summary>
+    ''' セットアップキャンバス上でクリックが降りた時に、パラメータを設定します。
+    ''' </summary>
+    Private Sub setupCanvas_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles setupCanvas.MouseDown
+        Dim hitObj As setupObject = Nothing
+        Call Setup.Select()
+        ' Where fixtures overlap, the last one hit (drawn on top) is taken.
+        For i As Integer = 0 To setupCanvasObjects.Count() - 1
+            Dim obj As setupObject = setupCanvasObjects(i)
+            Dim r As New Rectangle(CInt(obj.x * setupDrawingScale), CInt(obj.y * setupDrawingScale), CInt(setupObjectImages.Item(obj.itemId).Width * setupDrawingScale), CInt(setupObjectImages.Item(obj.itemId).Height * setupDrawingScale))
+            If r.Contains(e.Location) Then
+                hitObj = obj
+            End If
+        Next
+
+        If hitObj Is Nothing Then
+            ' 空き領域クリック: the selection is cleared and a range band starts here.
+            rangeSetupObjects.Clear()
+            rangeSetupObjectBeforeCoords.Clear()
+            rangeRectPt_one = e.Location
+            fDragging = True
+        Else
+            ' A click inside the current range selection keeps it, so the whole range moves.
+            If rangeSetupObjects.IndexOf(hitObj) = -1 Then
+                rangeSetupObjects.Clear()
+                rangeSetupObjects.Add(hitObj)
+            End If
+            ' MouseUp reads one start position per selected fixture, in the same order.
+            rangeSetupObjectBeforeCoords.Clear()
+            For Each obj As setupObject In rangeSetupObjects
+                rangeSetupObjectBeforeCoords.Add(New Point(CInt(obj.x), CInt(obj.y)))
+            Next
+            clickPoint = e.Location
+            isGrabSetupObject = True
+        End If
+
+        If rangeSetupObjects.Count = 1 Then
+            Call setSetupObjectColorOffsetControl(setupObjectAttr(hitObj.itemId), hitObj.colorOffset, hitObj.colorOffsetAnother)
+        Else
+            Call disableColorOffsetControl()
+        End If
+
+        Call refreshSetupView()
+    End Sub
+
+    ''' <summary>
     ''' セットアップキャンバス上でマウスが移動した時に、パラメータを設定します。
     ''' </summary>
     Private Sub setupCanvas_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles setupCanvas.MouseMove
@@ -330,7 +375,7 @@ Partial Public Class MainForm
                                 ' its type then changes and, after confirmation, its pattern data
                                 ' is cleared on every timeline. A group that already has members
                                 ' only accepts fixtures of its own type.
-                                If groupList(activeGroup).items.Count = 0 And groupList(activeGroup).groupType <> setupObjectAttr.Item(setupCanvasObjects(i).itemId) Then
+                                If groupList(activeGroup).items.Count = 0 And groupList(activeGroup).groupType <> setupObjectAttr(setupCanvasObjects(i).itemId) Then
                                     If showOkCancelDialog("", "グループタイプが変更されます。" & vbCrLf & "パターンデータが削除されますが宜しいですか？") = Windows.Forms.DialogResult.Cancel Then
                                         Exit Sub
                                     Else
@@ -342,7 +387,7 @@ Partial Public Class MainForm
                                         Call SmpteEventControl.checkRemoveAndUpdateDurationEvent()
                                     End If
                                 Else
-                                    If groupList(activeGroup).groupType <> setupObjectAttr.Item(setupCanvasObjects(i).itemId) Then
+                                    If groupList(activeGroup).groupType <> setupObjectAttr(setupCanvasObjects(i).itemId) Then
                                         Call showOkDialog("", "グループに登録済みのフィクスチャとタイプが違うフィクスチャは登録できません。")
                                         Exit Sub
                                     End If
@@ -351,7 +396,7 @@ Partial Public Class MainForm
                                 groupList(activeGroup).items.Add(setupCanvasObjects(i))
                                 ' The first fixture added sets the group's type information.
                                 If groupList(activeGroup).items.Count() = 1 Then
-                                    Call updateGroupTypeInfo(activeGroup, setupObjectAttr.Item(setupCanvasObjects(i).itemId), setupObjectAnotherType.Item(setupCanvasObjects(i).itemId))
+                                    Call updateGroupTypeInfo(activeGroup, setupObjectAttr(setupCanvasObjects(i).itemId), setupObjectAnotherType(setupCanvasObjects(i).itemId))
                                 End If
                             Else
                                 Call showOkDialog("", "設定可能な最大数[" & 1024 & "]を超えています。")
@@ -587,12 +632,12 @@ Partial Public Class MainForm
             ' With patchXdrawNum 16, row 1 column 2 is index 18 on the first tab and 530 on the
             ' second.
             Dim addrIndex As Integer = (indicatorY * patchXdrawNum + indicatorX) + (If(patchUnivTabControl.SelectedIndex = 0, 0, 512))
-            Dim itemDmxSize As Integer = setupObjectChannelNums.Item(rangeSetupObjects.Item(0).itemId)
+            Dim itemDmxSize As Integer = setupObjectChannelNums(rangeSetupObjects.Item(0).itemId)
             ' A grouping needs room for the channels of all its members, taken as the first
             ' member's channel count times the member count.
             If grabGroupingFixtureIndex <> -1 Then
                 ' ｸﾞﾙｰﾌﾟ化済みフィクスチャから操作中
-                itemDmxSize = setupObjectChannelNums.Item(rangeSetupObjects.Item(0).itemId) * setupCanvasGroupingObjects.Item(grabGroupingFixtureIndex).Count
+                itemDmxSize = setupObjectChannelNums(rangeSetupObjects.Item(0).itemId) * setupCanvasGroupingObjects.Item(grabGroupingFixtureIndex).Count
             End If
             ' The fixture's last channel must stay below univNum. With univNum 512 and 3 channels
             ' the highest start is 509, occupying 509 to 511.
@@ -605,7 +650,7 @@ Partial Public Class MainForm
                 For i = 0 To itemDmxSize - 1
                     ' A cell is free when it is -1 or already held by the first selected fixture,
                     ' so a fixture can be moved onto cells it partly occupies.
-                    If patchAddrMapData.Item(addrIndex + i) <> -1 And patchAddrMapData.Item(addrIndex + i) <> rangeSetupObjects.Item(0).arrayIndex Then
+                    If patchAddrMapData(addrIndex + i) <> -1 And patchAddrMapData(addrIndex + i) <> rangeSetupObjects.Item(0).arrayIndex Then
                         Call showOkDialog("", "指定された位置に配置を行えませんでした。")
                         mvFlg = False
                         Call rangeSetupObjects.Clear()
@@ -713,6 +758,16 @@ Partial Public Class MainForm
 
     Private Sub patternItemPanel_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles patternItemPanel.MouseWheel
         patternItemPanel.Refresh()
+    End Sub
+
+    '表示グループの設定
+    Private Sub PatternViewGroupSettingButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PatternViewGroupSettingButton.Click
+        Using w As New PatternViewGroupSettingWindow
+            w.setGroupList(groupList, groupViewList)
+            If w.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                groupViewList = w.getViewList()
+            End If
+        End Using
     End Sub
 #End Region
 

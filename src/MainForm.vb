@@ -37,18 +37,20 @@ Partial Public Class MainForm
     ''' Class-level Dim fields are Private, so only code inside MainForm, in any of its partial
     ''' files, can reach them.
     ''' </summary>
-    Dim SYSTEM_CONNECTION As String
-    Dim SYSTEM_NOT_CONNECTION As String
-    Dim SYSTEM_VERSION_GET_FAILD As String
-    Dim colorHistoryFile As String
-    Dim fileHistoryFile As String
-    Dim debugFile As String
+    Dim SYSTEM_CONNECTION As String = "接続中"
+    Dim SYSTEM_NOT_CONNECTION As String = "未接続"
+    Dim SYSTEM_VERSION_GET_FAILD As String = "バージョン取得失敗"
+    Dim colorHistoryFile As String = "ColorHistory.dat"
+    Dim fileHistoryFile As String = "FileHistory.dat"
+    Dim debugFile As String = "debug.log"
 
     ''' <summary>
-    ''' This delegate field is Nothing until assigned. Invoking it while unset throws
-    ''' NullReferenceException.
+    ''' Posted by GetReceivedBulkData to run updateDelegateWork on the UI thread.
     ''' </summary>
-    Public deg_updateDelegate As updateDelegate
+    Public deg_updateDelegate As updateDelegate = AddressOf updateDelegateWork
+
+    Public Delegate Sub ReadFromDeviceDelegate(ByRef buffer As Byte(), ByRef bytesRead As UInteger, ByRef success As Boolean)
+    Public Delegate Sub simulateTickDelegate()
 
     ''' <summary>
     ''' This array is declared without a size, so it stays Nothing until ReDim or an assignment.
@@ -83,63 +85,66 @@ Partial Public Class MainForm
 
     Dim deviceNotificationHandle As IntPtr
     Public myDeviceDetected As Boolean
-    Dim myDeviceManagement As DeviceManagement
+    Dim myDeviceManagement As New DeviceManagement
     Dim myDevicePathName As String
-    Dim myWinUsbDevice As WinUsbDevice
+    Dim myWinUsbDevice As New WinUsbDevice
 
 
     '*********　パッチ設定関連 ********
-    Dim patchAddrMapData() As Integer
+    Dim patchAddrMapData(Def.UNIV_MAX * Def.PATCH_ADDRESS_MAX - 1) As Integer
 
     '*********　アイテム設定関連　********
     Dim preItemCanvasToolTipStr As String
     Dim itemCanvasToolTipStr As String
-    Dim itemCanvasToolTip As System.Windows.Forms.ToolTip
+    Dim itemCanvasToolTip As New System.Windows.Forms.ToolTip
 
     '*********　セットアップビュー関連 ********
-    Dim setupObjectNameTables() As String
-    Dim setupObjectImageNameTables() As String
-    Public setupObjectChannelNums() As Integer
-    Dim setupObjectChannelStrs() As String
-    Dim setupObjectSinCurveParams() As Integer
-    Dim setupObjectViewFlag() As Boolean
-    Public setupObjectAttr() As Integer
+    '器具種別(itemId)ごとの表。4(FIXTURE_1CH_WHITE)は5(FIXTURE_4CH_WHITE)の配置で4灯まとめて置かれる
+    Dim setupObjectNameTables() As String = {"RGB", "RGBW", "W", "SW", "1CH WHITE", "4CH WHITE", "RGW", "UW"}
+    Dim setupObjectImageNameTables() As String = {"fixture_rgb.png", "fixture_rgbw.png", "fixture_w.png", "fixture_sw.png", "fixture_1ch_white.png", "fixture_4ch_white.png", "fixture_rgw.png", "fixture_uw.png"}
+    Public setupObjectChannelNums() As Integer = {3, 4, 1, 1, 1, 4, 3, 2}
+    Dim setupObjectChannelStrs() As String = {"3ch", "4ch", "1ch", "1ch", "1ch", "4ch", "3ch", "2ch"}
+    Dim setupObjectSinCurveParams() As Integer = {0, 0, 0, 0, 0, 0, 0, 0}
+    Dim setupObjectViewFlag() As Boolean = {True, True, True, True, False, True, True, True}
+    'Def.FIXTURE_ATTRIBUTE
+    Public setupObjectAttr() As Integer = {0, 1, 2, 3, 2, 2, 4, 5}
     Public AnotherTexts() As String
-    Public setupObjectAnotherType() As Integer
+    'Def.ANOTHER_TYPE
+    Public setupObjectAnotherType() As Integer = {-1, 0, 0, -1, 0, 0, 0, -1}
     Public simulateEndData() As Byte
-    Dim setupScaleTable() As Double
+    'SetupScaleTrackBarの位置(0～10、既定5 = 1.0)ごとの倍率
+    Dim setupScaleTable() As Double = {0.5, 0.6, 0.7, 0.8, 0.9, 1.0, 1.2, 1.4, 1.6, 1.8, 2.0}
 
     '*********　グループ設定関連　********
     'インデックスとグループタイプとの対応
-    Public GroupTypeNameTables() As String
-    Dim GroupMaxTables() As Integer
-    Dim FixtureMaxTables() As Integer
-    Dim GroupInFixtureMaxTables() As Integer
+    Public GroupTypeNameTables() As String = {"未設定", "RGB", "RGBW", "W", "SW", "RGW", "UW"}
+    '以下はDef.LediocVersionsごと
+    Dim GroupMaxTables() As Integer = {Def.GROUP_MAX, Def.GROUP_MAX, Def.GROUP_MAX, Def.GROUP_MAX, Def.GROUP_MAX}
+    Dim FixtureMaxTables() As Integer = {Def.SETUP_FIXTURE_MAX, Def.SETUP_FIXTURE_MAX, Def.SETUP_FIXTURE_MAX, Def.SETUP_FIXTURE_MAX, Def.SETUP_FIXTURE_MAX}
+    Dim GroupInFixtureMaxTables() As Integer = {Def.GROUP_ITEM_MAX, Def.GROUP_ITEM_MAX, Def.GROUP_ITEM_MAX, Def.GROUP_ITEM_MAX, Def.GROUP_ITEM_MAX}
     Dim SceneMaxTables() As Integer
-    Dim ChaseMaxTables() As Integer
-    Dim WaveMaxTables() As Integer
-    Dim RandomMaxTables() As Integer
-    Dim LediocVersionTables() As String
-    Dim FixtureAttrMaxTable() As Integer
+    Dim ChaseMaxTables() As Integer = {Def.PRJ_CHASE_MAX, Def.PRJ_CHASE_MAX, Def.PRJ_CHASE_MAX, Def.PRJ_CHASE_MAX, Def.PRJ_CHASE_MAX}
+    Dim WaveMaxTables() As Integer = {Def.PRJ_WAVE_MAX, Def.PRJ_WAVE_MAX, Def.PRJ_WAVE_MAX, Def.PRJ_WAVE_MAX, Def.PRJ_WAVE_MAX}
+    Dim RandomMaxTables() As Integer = {Def.PRJ_RANDOM_MAX, Def.PRJ_RANDOM_MAX, Def.PRJ_RANDOM_MAX, Def.PRJ_RANDOM_MAX, Def.PRJ_RANDOM_MAX}
+    Dim LediocVersionTables() As String = {"2.2.4", "3.2.0", "4.0.0", "5.0.0", "5.2.0"}
+    '色履歴ファイルのバージョン(Def.HISTORY_DAT_VERSION)ごとの器具属性数(Def.FIXTURE_ATTRIBUTE.MAX)
+    Dim FixtureAttrMaxTable() As Integer = {6, 6, 6, 6, 6}
 
     '*********  全体共通設定関連  ********
     Friend frmMy As MainForm
     Public isFormClosing As Boolean
     Public loadComp As Boolean
-    Public syncObj As Object
+    Public syncObj As New Object
 
     '*********  TCP通信設定関連  ********
     Dim tcpClient As Net.Sockets.TcpClient
     Dim sock As Net.Sockets.Socket
-    Dim etherReceiveBuffer() As Byte
-    ''' <summary>
-    ''' Generic list fields start as Nothing. Add, Count or indexing before a New List is assigned
-    ''' throws NullReferenceException.
-    ''' </summary>
-    Dim etherReceiveCueBuffer As Generic.List(Of Byte)
+    '1回の受信の上限(これを超えるフレームは分割受信でつなげる)
+    Dim etherReceiveBuffer(1024 * 10 - 1) As Byte
+    Dim etherReceiveCueBuffer As New Generic.List(Of Byte)
     Dim etherReceiveCueBufferWriteSize As Integer
     Dim etherReceiveCueReservWriteSize As Integer
-    Dim etherReceiveCueList As Generic.List(Of Byte())
+    Dim etherReceiveCueList As New Generic.List(Of Byte())
     Dim receiveCount As Integer
     Public tcpReceiveData() As Byte
     Public fTcpTimeout As Boolean
@@ -174,8 +179,8 @@ Partial Public Class MainForm
     ''' Entries hold Integer() arrays by reference. Changing an array after it has been added also
     ''' changes the stored history or user colour.
     ''' </summary>
-    Public paletteHistory As Generic.List(Of Generic.List(Of Integer()))
-    Public paletteUserColor As Generic.List(Of Generic.List(Of Integer()))
+    Public paletteHistory As New Generic.List(Of Generic.List(Of Integer()))
+    Public paletteUserColor As New Generic.List(Of Generic.List(Of Integer()))
     Public projectVersion As String
 
     Dim stream As IO.Stream
@@ -224,8 +229,8 @@ Partial Public Class MainForm
     ''' Elements are stored as references, so for reference types the pasted content follows any
     ''' later change to the source objects.
     ''' </summary>
-    Public copyColorObjectList As Generic.List(Of Object)
-    Public copyColorObjectLoopList As Generic.List(Of Generic.List(Of Integer))
+    Public copyColorObjectList As New Generic.List(Of Object)
+    Public copyColorObjectLoopList As New Generic.List(Of Generic.List(Of Integer))
     Public fDragging As Boolean
     Dim rangeRectPt_one As PointF
     Dim rangeRectPt_two As PointF
@@ -255,11 +260,11 @@ Partial Public Class MainForm
     '*********  セットアップビュー関連  ********
 
     '表示オブジェクトイメージ、座標、属性関連変数
-    Dim setupLibraryItems As Generic.List(Of SetupLibraryItem)
-    Public setupObjectImages As Generic.List(Of Image)
+    Dim setupLibraryItems As New Generic.List(Of SetupLibraryItem)
+    Public setupObjectImages As New Generic.List(Of Image)
     Dim setupObjectImageCoords As Generic.List(Of Integer)
-    Public setupCanvasObjects As Generic.List(Of setupObject)
-    Public setupCanvasGroupingObjects As Generic.List(Of Generic.List(Of Integer))
+    Public setupCanvasObjects As New Generic.List(Of setupObject)
+    Public setupCanvasGroupingObjects As New Generic.List(Of Generic.List(Of Integer))
     Dim setupLibraryItemSelectIndex As Integer
     Dim setupLibraryItemGrabIndex As Integer
     Dim setupCanvasItemGrabIndex As Integer
@@ -286,13 +291,13 @@ Partial Public Class MainForm
     '選択中グループに含まれるフィクスチャの配列内インデックス
     Dim canvasClickObjectArrayIndex As Integer
     Public rdmCanvasClickObjectArrayIndex As Integer
-    Public groupList As Generic.List(Of groupObject)
+    Public groupList As New Generic.List(Of groupObject)
 
     Public activeGroup As Integer
 
     'セットアップビューにおける範囲選択用リスト
-    Dim rangeSetupObjects As Generic.List(Of setupObject)
-    Dim rangeSetupObjectBeforeCoords As Generic.List(Of Point)
+    Dim rangeSetupObjects As New Generic.List(Of setupObject)
+    Dim rangeSetupObjectBeforeCoords As New Generic.List(Of Point)
 
     'グラフィック操作用変数
     Dim clickPoint As PointF
@@ -305,10 +310,10 @@ Partial Public Class MainForm
 
     '*********　プログラムビュー関連　********
     Public activeProgramIndex As Integer
-    Public groupProgramTimeLineList As Generic.List(Of ProgramTimeLine)
-    Public groupViewList As Generic.List(Of Integer)
-    Public programTimeLineListBase As Generic.List(Of Generic.List(Of ProgramObject))
-    Public smpteProgramTimelineListBase As Generic.List(Of Generic.List(Of ProgramObject))
+    Public groupProgramTimeLineList As New Generic.List(Of ProgramTimeLine)
+    Public groupViewList As New Generic.List(Of Integer)
+    Public programTimeLineListBase As New Generic.List(Of Generic.List(Of ProgramObject))
+    Public smpteProgramTimelineListBase As New Generic.List(Of Generic.List(Of ProgramObject))
     Public smpteViewListBase As Generic.List(Of Generic.List(Of Integer))
     Public programTimeLineNameList As Generic.List(Of String)
     Public smpteProgramTimeLineNameList As Generic.List(Of String)
@@ -322,7 +327,7 @@ Partial Public Class MainForm
     Dim grabItemPanel As customPanel
 
     'プログラムへ挿入する時のグラフィック制御用
-    Public programPanelOutGrabObjectList As Generic.List(Of Integer)
+    Public programPanelOutGrabObjectList As New Generic.List(Of Integer)
     Public programPanelOutGrabObjectListIndex As Integer
     Public programPanelOutGrabObjectPanel As customPanel
 
@@ -339,15 +344,12 @@ Partial Public Class MainForm
 
     '*********　アンドゥ・リドゥ制御用変数　********
     Public fRunUnRedo As Boolean
-    ''' <summary>
-    ''' Undo and redo lists start as Nothing, so each must be created before the first push.
-    ''' </summary>
-    Public undoList As Generic.List(Of UnRedoObject)
-    Public redoList As Generic.List(Of UnRedoObject)
+    Public undoList As New Generic.List(Of UnRedoObject)
+    Public redoList As New Generic.List(Of UnRedoObject)
 
     '*********　シミュレート関連変数　********
     Dim fSimulateStartNoError As Boolean
-    Public userEffectList As Generic.List(Of Generic.List(Of Object))
+    Public userEffectList As New Generic.List(Of Generic.List(Of Object))
     Dim userEffectSelectIndex As Integer
 
     'プロジェクト解析終了チェック用
@@ -358,13 +360,13 @@ Partial Public Class MainForm
 
     '*********　その他設定　********
     Public simulateMagnification As Double
-    Public fileHistory As Generic.List(Of String)
+    Public fileHistory As New Generic.List(Of String)
     Public drawGraphShape As Integer
     Public editMode As Integer
     Public fTemplateView As Boolean
 
     'グループ単位でeditモードでのシミュレート中リスト
-    Dim fixtureNowSimulateGroupList As Generic.List(Of Integer)
+    Dim fixtureNowSimulateGroupList As New Generic.List(Of Integer)
 
     '*********　通信設定　********
     Dim cmnWindow As CommunicationWindow
@@ -400,8 +402,8 @@ Partial Public Class MainForm
     Dim configCanvasScrollPoint As Point
 
     '選択中グループのフィクスチャーの色設定
-    Public fixtureSimulateFillColorList As Generic.List(Of Color)
-    Public fixtureSimulateFillColorAnotherList As Generic.List(Of Integer)
+    Public fixtureSimulateFillColorList As New Generic.List(Of Color)
+    Public fixtureSimulateFillColorAnotherList As New Generic.List(Of Integer)
 
     'ファームウェアバージョン
     Public farmVersion As String

@@ -347,7 +347,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 
         resizePatchCanvasPanel()
 
@@ -418,7 +418,7 @@ Partial Public Class MainForm
 
         Dim unRedoObj As New UnRedoObject
 
-        unRedoObj.controlType = UnRedoObject.ControlTypeList.setFixtureObjectAddress
+        unRedoObj.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
 
         unRedoObj.objectBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex))
 
@@ -585,19 +585,19 @@ Partial Public Class MainForm
 
         Select Case unredoObj.controlType
 
-            Case UnRedoObject.ControlTypeList.setFixtureObject
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_SET
                 retUnredoObj = runSetFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.removeFixtureObject
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_REMOVE
                 retUnredoObj = runRemoveFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.moveFixtureObject
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_MOVE
                 retUnredoObj = runMoveFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.setFixtureObjectOffset
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_COLOR_OFFSET
                 retUnredoObj = runSetOffsetFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.setFixtureObjectAddress
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
                 retUnredoObj = runSetAddrFixtureObjectUnRedoCommand(unredoObj)
 
         End Select
@@ -631,19 +631,19 @@ Partial Public Class MainForm
 
         Select Case unredoObj.controlType
 
-            Case UnRedoObject.ControlTypeList.setFixtureObject
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_SET
                 retUnredoObj = runSetFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.removeFixtureObject
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_REMOVE
                 retUnredoObj = runRemoveFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.moveFixtureObject
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_MOVE
                 retUnredoObj = runMoveFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.setFixtureObjectOffset
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_COLOR_OFFSET
                 retUnredoObj = runSetOffsetFixtureObjectUnRedoCommand(unredoObj)
 
-            Case UnRedoObject.ControlTypeList.setFixtureObjectAddress
+            Case MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
                 retUnredoObj = runSetAddrFixtureObjectUnRedoCommand(unredoObj)
 
         End Select
@@ -687,7 +687,7 @@ Partial Public Class MainForm
 
         Dim unRedoBefore As New UnRedoObject
 
-        unRedoBefore.controlType = UnRedoObject.ControlTypeList.removeFixtureObject
+        unRedoBefore.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_REMOVE
         unRedoBefore.objectBuffer.AddRange(unredoObj.objectBuffer)
         unRedoBefore.parameterBuffer.AddRange(unredoObj.parameterBuffer)
 
@@ -707,7 +707,7 @@ Partial Public Class MainForm
 
         Dim unRedoBefore As New UnRedoObject
 
-        unRedoBefore.controlType = UnRedoObject.ControlTypeList.setFixtureObject
+        unRedoBefore.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_SET
         unRedoBefore.objectBuffer.AddRange(unredoObj.objectBuffer)
         unRedoBefore.parameterBuffer.AddRange(unredoObj.parameterBuffer)
 
@@ -742,7 +742,7 @@ Partial Public Class MainForm
 
         CntStart = 0
 
-        unRedoBefore.controlType = UnRedoObject.ControlTypeList.moveFixtureObject
+        unRedoBefore.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_MOVE
         unRedoBefore.objectBuffer.AddRange(unredoObj.objectBuffer)
 
         ' Five ints per object: index, x to apply, other x, y to apply, other y. The returned
@@ -785,7 +785,7 @@ Partial Public Class MainForm
 
         Dim CntStart As Integer
 
-        unRedoBefore.controlType = UnRedoObject.ControlTypeList.setFixtureObjectOffset
+        unRedoBefore.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_COLOR_OFFSET
         unRedoBefore.objectBuffer.AddRange(unredoObj.objectBuffer)
 
         CntStart = 0
@@ -822,7 +822,7 @@ Partial Public Class MainForm
 
         Dim CntStart As Integer
 
-        unRedoBefore.controlType = UnRedoObject.ControlTypeList.setFixtureObjectAddress
+        unRedoBefore.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
         unRedoBefore.objectBuffer.AddRange(unredoObj.objectBuffer)
 
         CntStart = 0

@@ -47,7 +47,7 @@ Partial Class PatternViewGroupSettingWindow
         '
         'okButton
         '
-        Me.okButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.okButton.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.okButton.Location = New System.Drawing.Point(225, 288)
         Me.okButton.Name = "okButton"
         Me.okButton.Size = New System.Drawing.Size(75, 23)

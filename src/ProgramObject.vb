@@ -25,32 +25,32 @@ Public Class ProgramObject
         For i = 0 To colorObjectList.Count - 1
 
             Select Case getEffectType(colorObjectList(i))
-                Case effectConstNum.SimpleColorEffect
+                Case EFFECT_TYPE.SIMPLE
                     ' Each entry is rebuilt through its type's constructor from the source object.
                     ' The result keeps the same order and count, so loop positions still apply to
                     ' it.
-                    obj = New SimpleColorEffect(colorObjectList(i))
+                    obj = New SimpleColorEffect(CType(colorObjectList(i), SimpleColorEffect))
 
-                Case effectConstNum.RandomFlashEffect
-                    obj = New RandomFlashEffect(colorObjectList(i))
+                Case EFFECT_TYPE.RANDOM_FLASH
+                    obj = New RandomFlashEffect(CType(colorObjectList(i), RandomFlashEffect))
 
-                Case effectConstNum.ColorFlashEffect
-                    obj = New ColorFlashEffect(colorObjectList(i))
+                Case EFFECT_TYPE.COLOR_FLASH
+                    obj = New ColorFlashEffect(CType(colorObjectList(i), ColorFlashEffect))
 
-                Case effectConstNum.UserSimpleColorEffect
-                    obj = New UserSimpleColorEffect(colorObjectList(i))
+                Case EFFECT_TYPE.USER_SIMPLE
+                    obj = New UserSimpleColorEffect(CType(colorObjectList(i), UserSimpleColorEffect))
 
-                Case effectConstNum.RainbowEffect
-                    obj = New RainbowEffect(colorObjectList(i))
+                Case EFFECT_TYPE.RAINBOW
+                    obj = New RainbowEffect(CType(colorObjectList(i), RainbowEffect))
 
-                Case effectConstNum.ChaseEffect
-                    obj = New ChaseEffect(colorObjectList(i))
+                Case EFFECT_TYPE.CHASE
+                    obj = New ChaseEffect(CType(colorObjectList(i), ChaseEffect))
 
-                Case effectConstNum.WaveEffect
-                    obj = New WaveEffect(colorObjectList(i))
+                Case EFFECT_TYPE.WAVE
+                    obj = New WaveEffect(CType(colorObjectList(i), WaveEffect))
 
-                Case effectConstNum.RandomEffect
-                    obj = New RandomEffect(colorObjectList(i))
+                Case EFFECT_TYPE.RANDOM
+                    obj = New RandomEffect(CType(colorObjectList(i), RandomEffect))
 
             End Select
 
@@ -81,7 +81,7 @@ Public Class ProgramObject
             sortColorObjectList()
 
             'ランダムフラッシュの場合対象がないためここで終了する
-            If et = effectConstNum.SimpleColorEffect Or et = effectConstNum.UserSimpleColorEffect Then
+            If et = EFFECT_TYPE.SIMPLE Or et = EFFECT_TYPE.USER_SIMPLE Then
                 targetIndex = colorObjectList.IndexOf(obj)
 
                 ' The first entry has no predecessor to take a fade-in colour from.
@@ -327,7 +327,7 @@ Public Class ProgramObject
         ' The upper bound is fixed when the loop starts, so the copies appended here are not
         ' scanned again.
         For i = 0 To colorObjectList.Count - 1
-            If getEffectType(colorObjectList(i)) = effectConstNum.UserSimpleColorEffect Then
+            If getEffectType(colorObjectList(i)) = EFFECT_TYPE.USER_SIMPLE Then
                 Dim usc As UserSimpleColorEffect = colorObjectList(i)
                 If usc.UserEffectIndex = baseIndex Then
                     Dim newSimpleObj As New UserSimpleColorEffect(usc)
@@ -341,7 +341,7 @@ Public Class ProgramObject
         ' The old entries are removed only after all copies exist. Iterating backwards keeps
         ' RemoveAt from skipping entries.
         For i = colorObjectList.Count - 1 To 0 Step -1
-            If getEffectType(colorObjectList(i)) = effectConstNum.UserSimpleColorEffect Then
+            If getEffectType(colorObjectList(i)) = EFFECT_TYPE.USER_SIMPLE Then
                 Dim usc As UserSimpleColorEffect = colorObjectList(i)
                 If usc.UserEffectIndex = baseIndex Then
                     colorObjectList.RemoveAt(i)

@@ -87,6 +87,14 @@ Partial Public Class ProgramTimeLine
         updateAreaRectangle()
     End Sub
 
+    ''' <summary>
+    ''' Keeps the graph panel's bounds, as updatePanelSize left them, and the previous ones.
+    ''' </summary>
+    Public Sub updateAreaRectangle()
+        beforGraphAreaRect = graphAreaRect
+        graphAreaRect = graphAreaPanel.Bounds
+    End Sub
+
 
     Public Sub setName(ByVal setName As String)
         myName = setName

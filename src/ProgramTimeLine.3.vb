@@ -101,7 +101,7 @@ Partial Public Class ProgramTimeLine
                     wnd = Nothing
                 ElseIf paletteType = 0 Then
                     main.startGroupSimulate()
-                    Dim wnd As OneColorPalette = main.onePaletteWindow
+                    Dim wnd As OneChannelColorPalette = main.onePaletteWindow
                     wnd.groupId = myId
                     wnd.setColorParam(editColorObject.Another, main.paletteHistory(groupType), main.paletteUserColor(groupType), anotherType)
                     If wnd.ShowDialog() = Windows.Forms.DialogResult.OK Then

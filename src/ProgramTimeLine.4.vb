@@ -121,21 +121,21 @@ Partial Public Class ProgramTimeLine
                 '-----------------------------------------------------------------------------
                 'エフェクト属性の振り分け
                 Select Case getEffectType(getContaintsViewObjectRet)
-                    Case EffectType.simpleFlag, EffectType.fade
+                    Case EFFECT_TYPE.SIMPLE, EFFECT_TYPE.USER_SIMPLE
                         If getContaintsViewObjectRet.FadeInTime > 0 Then
                             preSetToolTipStr = "フェードイン:" & timeCodeIntegerToString(getContaintsViewObjectRet.FadeInTime, main.time_punc, "H:m:s:f", False)
                         End If
-                    Case EffectType.randomFlush
+                    Case EFFECT_TYPE.RANDOM_FLASH
                         preSetToolTipStr = "ランダムフラッシュエフェクト"
-                    Case EffectType.colorFlush
+                    Case EFFECT_TYPE.COLOR_FLASH
                         preSetToolTipStr = "カラーフラッシュエフェクト"
-                    Case EffectType.rainbow
+                    Case EFFECT_TYPE.RAINBOW
                         preSetToolTipStr = "レインボーエフェクト"
-                    Case EffectType.chase
+                    Case EFFECT_TYPE.CHASE
                         preSetToolTipStr = "チェイスエフェクト"
-                    Case EffectType.wave
+                    Case EFFECT_TYPE.WAVE
                         preSetToolTipStr = "ウェーブエフェクト"
-                    Case EffectType.random
+                    Case EFFECT_TYPE.RANDOM
                         preSetToolTipStr = "ランダムエフェクト"
                 End Select
                 '-----------------------------------------------------------------------------
@@ -420,7 +420,7 @@ Partial Public Class ProgramTimeLine
                                             flgShortObjectExist = False
                                         End If
                                         '色列を超える長さに拡張できない場合
-                                        If getEffectType(colorObjectList(grabObjectIdList(j))) = EffectType.rainbow _
+                                        If getEffectType(colorObjectList(grabObjectIdList(j))) = EFFECT_TYPE.RAINBOW _
                                             AndAlso getLoopNum < colorObjectList(grabObjectIdList(j)).ColorTable.Count Then
                                             flgShortObjectExist = False
                                         End If
@@ -497,7 +497,7 @@ Partial Public Class ProgramTimeLine
                                             flgShortObjectExist = False
                                         End If
                                         '色列を超える長さに拡張できない場合
-                                        If getEffectType(colorObjectList(grabObjectIdList(j))) = EffectType.rainbow _
+                                        If getEffectType(colorObjectList(grabObjectIdList(j))) = EFFECT_TYPE.RAINBOW _
                                             AndAlso getLoopNum < colorObjectList(grabObjectIdList(j)).ColorTable.Count Then
                                             flgShortObjectExist = False
                                         End If

@@ -75,29 +75,29 @@ Partial Public Class ProgramTimeLine
         'エフェクトの重なりチェック
         If checkColorObjectTimeIntersects(obj.StartTime, obj.EndTime, -1) Then
             'エフェクトが重なっているため登録不可
-            Return ADD_EFFECT_FAIL_REASON.DUPLICATE_TIME_RANGE
+            Return ADD_TIMELINE_OBJ_RESULT.INTERSECT
         End If
 
         'プログラムタイムラインに追加可能なエフェクトのタイムラインより後ろに設置されているか
         If obj.EndTime > main.timeline_len Then
-            Return ADD_EFFECT_FAIL_REASON.OVER_TIME
+            Return ADD_TIMELINE_OBJ_RESULT.OVER_TIME
         End If
 
         'オーバー設置チェック
         If getEffectType(obj) = EFFECT_TYPE.CHASE Then
             ' The count passed in is the one effect about to be added.
             If main.isOverChaseNum(1) Then
-                Return ADD_EFFECT_FAIL_REASON.LIMIT_CHASE_NUM
+                Return ADD_TIMELINE_OBJ_RESULT.OVER_CHASE_MAX
             End If
         End If
         If getEffectType(obj) = EFFECT_TYPE.WAVE Then
             If main.isOverWaveNum(1) Then
-                Return ADD_EFFECT_FAIL_REASON.LIMIT_WAVE_NUM
+                Return ADD_TIMELINE_OBJ_RESULT.OVER_WAVE_MAX
             End If
         End If
         If getEffectType(obj) = EFFECT_TYPE.RANDOM Then
             If main.isOverRandomNum(1) Then
-                Return ADD_EFFECT_FAIL_REASON.LIMIT_RANDOM_NUM
+                Return ADD_TIMELINE_OBJ_RESULT.OVER_RANDOM_MAX
             End If
         End If
 
@@ -117,7 +117,7 @@ Partial Public Class ProgramTimeLine
         Call sortColorObjectList()
 
         'オブジェクト追加後の処理(フェードタイム0以外の場合のフェードタイムの位置の色を設定する処理。この処理はオブジェクトが追加された後なので別処理にて行う)
-        If effectType = EFFECT_TYPE.SIMPLE_COLOR Or effectType = EFFECT_TYPE.USER_SIMPLE_COLOR Then 'シンプルカラーエフェクトは特別な処理
+        If effectType = EFFECT_TYPE.SIMPLE Or effectType = EFFECT_TYPE.USER_SIMPLE Then 'シンプルカラーエフェクトは特別な処理
             ' The index is looked up after the sort, because sorting can move the new object away
             ' from the end.
             retIndex = colorObjectList.IndexOf(obj)
@@ -159,7 +159,7 @@ Partial Public Class ProgramTimeLine
         If Not parrent Is Nothing Then
             Call parrent.updateProjectEffectNumLabel()
         End If
-        ' 0 is the success result; each failure returns an ADD_EFFECT_FAIL_REASON value.
+        ' 0 is the success result; each failure returns an ADD_TIMELINE_OBJ_RESULT value.
         Return 0
     End Function
 
@@ -241,7 +241,7 @@ Partial Public Class ProgramTimeLine
 
     Private Sub graphAreaPanelContextMenuStrip_Opening(sender As Object, e As CancelEventArgs) Handles graphAreaPanelContextMenuStrip.Opening
         ' The menu opens only in effect edit mode.
-        If ctrlMode <> CONTROL_MODE.EFFECT_EDIT Then
+        If ctrlMode <> 2 Then
             e.Cancel = True
             Exit Sub
         End If
@@ -273,10 +273,10 @@ Partial Public Class ProgramTimeLine
                     Exit For
                 End If
             Next
-            If getEffectType(colorObjectList(selectObjectId)) = EFFECT_TYPE.USER_SIMPLE_COLOR Then 'シンプルカラーエフェクト
+            If getEffectType(colorObjectList(selectObjectId)) = EFFECT_TYPE.USER_SIMPLE Then 'シンプルカラーエフェクト
                 graphAreaPanelContextMenuStrip_ConvertToSimpleColorEffect.Enabled = True
             End If
-            If (main.userEffectList.Count > 0) AndAlso (getEffectType(colorObjectList(selectObjectId)) = EFFECT_TYPE.USER_SIMPLE_COLOR Or getEffectType(colorObjectList(selectObjectId)) = EFFECT_TYPE.SIMPLE_COLOR) Then 'ユーザーシンプルカラーエフェクト
+            If (main.userEffectList.Count > 0) AndAlso (getEffectType(colorObjectList(selectObjectId)) = EFFECT_TYPE.USER_SIMPLE Or getEffectType(colorObjectList(selectObjectId)) = EFFECT_TYPE.SIMPLE) Then 'ユーザーシンプルカラーエフェクト
                 graphAreaPanelContextMenuStrip_ConvertToUserEffect.Enabled = True
             End If
         End If
@@ -289,10 +289,10 @@ Partial Public Class ProgramTimeLine
 
             ' One matching effect anywhere in the range is enough to enable a conversion.
             For i = 0 To rangeObjectList.Count - 1
-                If getEffectType(colorObjectList(rangeObjectList(i))) = EFFECT_TYPE.USER_SIMPLE_COLOR Then 'シンプルカラーエフェクト
+                If getEffectType(colorObjectList(rangeObjectList(i))) = EFFECT_TYPE.USER_SIMPLE Then 'シンプルカラーエフェクト
                     graphAreaPanelContextMenuStrip_ConvertToSimpleColorEffect.Enabled = True
                 End If
-                If (main.userEffectList.Count > 0) AndAlso (getEffectType(colorObjectList(rangeObjectList(i))) = EFFECT_TYPE.USER_SIMPLE_COLOR Or getEffectType(colorObjectList(rangeObjectList(i))) = EFFECT_TYPE.SIMPLE_COLOR) Then 'ユーザーシンプルカラーエフェクト
+                If (main.userEffectList.Count > 0) AndAlso (getEffectType(colorObjectList(rangeObjectList(i))) = EFFECT_TYPE.USER_SIMPLE Or getEffectType(colorObjectList(rangeObjectList(i))) = EFFECT_TYPE.SIMPLE) Then 'ユーザーシンプルカラーエフェクト
                     graphAreaPanelContextMenuStrip_ConvertToUserEffect.Enabled = True
                 End If
             Next
@@ -362,13 +362,13 @@ Partial Public Class ProgramTimeLine
             idx = pTime + calcTime
 
             Select Case getEffectType(main.copyColorObjectList(i))
-                Case EFFECT_TYPE.SIMPLE_COLOR
+                Case EFFECT_TYPE.SIMPLE
                     retObj = New SimpleColorEffect(CType(main.copyColorObjectList(i), SimpleColorEffect))
-                Case EFFECT_TYPE.FLASH1
+                Case EFFECT_TYPE.RANDOM_FLASH
                     retObj = New RandomFlashEffect(CType(main.copyColorObjectList(i), RandomFlashEffect))
-                Case EFFECT_TYPE.FLASH2
+                Case EFFECT_TYPE.COLOR_FLASH
                     retObj = New ColorFlashEffect(CType(main.copyColorObjectList(i), ColorFlashEffect))
-                Case EFFECT_TYPE.USER_SIMPLE_COLOR
+                Case EFFECT_TYPE.USER_SIMPLE
                     retObj = New UserSimpleColorEffect(CType(main.copyColorObjectList(i), UserSimpleColorEffect))
                 Case EFFECT_TYPE.RAINBOW
                     retObj = New RainbowEffect(CType(main.copyColorObjectList(i), RainbowEffect))
@@ -409,7 +409,7 @@ Partial Public Class ProgramTimeLine
         If rangeObjectList.Count = 0 Then
             If selectObjectId > -1 Then
                 ef = colorObjectList(selectObjectId)
-                If getEffectType(ef) = EFFECT_TYPE.USER_SIMPLE_COLOR Then 'ユーザーシンプルカラーエフェクト
+                If getEffectType(ef) = EFFECT_TYPE.USER_SIMPLE Then 'ユーザーシンプルカラーエフェクト
                     se = New SimpleColorEffect(CType(ef, UserSimpleColorEffect))
                     ' The new object replaces the old one at the same index, so the effect keeps
                     ' its place in the list.
@@ -420,7 +420,7 @@ Partial Public Class ProgramTimeLine
         Else
             For i = 0 To rangeObjectList.Count - 1
                 ef = colorObjectList(rangeObjectList(i))
-                If getEffectType(ef) = EFFECT_TYPE.USER_SIMPLE_COLOR Then 'ユーザーシンプルカラーエフェクト
+                If getEffectType(ef) = EFFECT_TYPE.USER_SIMPLE Then 'ユーザーシンプルカラーエフェクト
                     se = New SimpleColorEffect(CType(ef, UserSimpleColorEffect))
                     colorObjectList(colorObjectList.IndexOf(ef)) = se
                     chFlag = True
@@ -462,14 +462,14 @@ Partial Public Class ProgramTimeLine
                     If selectObjectId > -1 Then
                         ef = colorObjectList(selectObjectId)
                         Select Case getEffectType(ef)
-                            Case EFFECT_TYPE.SIMPLE_COLOR 'シンプルカラーエフェクト
+                            Case EFFECT_TYPE.SIMPLE 'シンプルカラーエフェクト
                                 uf = New UserSimpleColorEffect(CType(ef, SimpleColorEffect))
                                 uf.UserEffectIndex = toIndex
                                 uf.BaseColor = parrent.userEffectList(toIndex).BaseColor
                                 uf.Another = parrent.userEffectList(toIndex).Another
                                 colorObjectList(colorObjectList.IndexOf(ef)) = uf
                                 chFlag = True
-                            Case EFFECT_TYPE.USER_SIMPLE_COLOR 'ユーザーシンプルカラーエフェクト
+                            Case EFFECT_TYPE.USER_SIMPLE 'ユーザーシンプルカラーエフェクト
                                 ef.UserEffectIndex = toIndex
                                 ef.BaseColor = parrent.userEffectList(toIndex).BaseColor
                                 chFlag = True
@@ -479,14 +479,14 @@ Partial Public Class ProgramTimeLine
                     For i = 0 To rangeObjectList.Count - 1
                         ef = colorObjectList(rangeObjectList(i))
                         Select Case getEffectType(ef)
-                            Case EFFECT_TYPE.SIMPLE_COLOR 'シンプルカラーエフェクト
+                            Case EFFECT_TYPE.SIMPLE 'シンプルカラーエフェクト
                                 uf = New UserSimpleColorEffect(CType(ef, SimpleColorEffect))
                                 uf.UserEffectIndex = toIndex
                                 uf.BaseColor = parrent.userEffectList(toIndex).BaseColor
                                 uf.Another = parrent.userEffectList(toIndex).Another
                                 colorObjectList(colorObjectList.IndexOf(ef)) = uf
                                 chFlag = True
-                            Case EFFECT_TYPE.USER_SIMPLE_COLOR 'ユーザーシンプルカラーエフェクト
+                            Case EFFECT_TYPE.USER_SIMPLE 'ユーザーシンプルカラーエフェクト
                                 ef.UserEffectIndex = toIndex
                                 ef.BaseColor = parrent.userEffectList(toIndex).BaseColor
                                 chFlag = True

@@ -51,12 +51,12 @@ Partial Public Class ProgramTimeLineSetting
             Select Case getEffectType(colorObj)
                 ' Line effects and unknown types change nothing, but their six entries are still
                 ' consumed and echoed so later records stay aligned.
-                Case effectType.LineEffect '線段
+                Case EFFECT_TYPE.USER_SIMPLE_BASE '線段
 
-                Case effectType.FadeEffect '彩亮變化+脈波變化
+                Case EFFECT_TYPE.SIMPLE '彩亮變化+脈波變化
                     ' The same headerIndex means different properties for each effect and palette
                     ' type, so check the matching Select before renumbering a column.
-                    If getPaletteType(programTimeLine.groupType) = paletteType.NewWave Then
+                    If getPaletteType(programTimeLine.groupType) = PALETTE_TYPE.SW Then
                         Select Case headerIndex
                             Case 1 '開始時間
                                 colorObj.StartTime = iStartTime
@@ -108,7 +108,7 @@ Partial Public Class ProgramTimeLineSetting
                             Case Else
                         End Select
                     End If
-                Case effectType.ChaseEffect '追逐效果
+                Case EFFECT_TYPE.USER_SIMPLE '追逐效果
                     Select Case headerIndex
                         ' Chase effects number their columns one higher than the other effects:
                         ' start is 2, duration 3, end 4.
@@ -135,7 +135,7 @@ Partial Public Class ProgramTimeLineSetting
                             Call updateUserEffectParameter(False)
                         Case Else
                     End Select
-                Case effectType.SampleEffect '取樣彩亮
+                Case EFFECT_TYPE.COLOR_FLASH '取樣彩亮
                     Select Case headerIndex
                         Case 1 '開始時間
                             colorObj.StartTime = iStartTime
@@ -159,7 +159,7 @@ Partial Public Class ProgramTimeLineSetting
                             colorObj.TimeRate = iStartTime
                         Case Else
                     End Select
-                Case effectType.PulseEffect '脈波變化
+                Case EFFECT_TYPE.RANDOM_FLASH '脈波變化
                     Select Case headerIndex
                         Case 1 '開始時間
                             colorObj.StartTime = iStartTime
@@ -174,7 +174,7 @@ Partial Public Class ProgramTimeLineSetting
                             colorObj.TimeRate = iStartTime
                         Case Else
                     End Select
-                Case effectType.KeyEffect 'Key彩亮模式
+                Case EFFECT_TYPE.RAINBOW 'Key彩亮模式
                     Select Case headerIndex
                         Case 1 '開始時間
                             colorObj.StartTime = iStartTime
@@ -211,7 +211,7 @@ Partial Public Class ProgramTimeLineSetting
                             colorObj.ColorTable(propertyMax) = Color.FromArgb(iStartTime)
                             colorObj.AnotherTable(propertyMax) = iEndTime
                     End Select
-                Case effectType.GroupEffect '群組彩亮
+                Case EFFECT_TYPE.CHASE '群組彩亮
                     Select Case headerIndex
                         Case 1 '開始時間
                             colorObj.StartTime = iStartTime

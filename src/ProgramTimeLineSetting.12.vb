@@ -423,7 +423,8 @@ Partial Public Class ProgramTimeLineSetting
                         parameterIndex += (u * 3)
 
                     Case 7
-                        programTimeLine.colorObjectList(commandIndex).unRemoveUserColor(unredoObj.parameterBuffer)
+                        ' The wave's record holds no list position, only its four links.
+                        unredoObj.objectBuffer(i).unRemoveUserColor(unredoObj.parameterBuffer.GetRange(parameterIndex, 4))
                         parameterIndex += 4
 
                     Case 8

@@ -112,7 +112,7 @@ Partial Public Class ProgramTimeLineSetting
         ft = New Font("MS UI Gothic", 8)
         ' Image.FromFile throws if palette.png is missing next to the executable, and the file
         ' stays locked while palette_icon is alive.
-        palette_icon = Image.FromFile(Common.GetExePath() + "\palette.png")
+        palette_icon = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "palette.png"))
         ' The palette is scaled once to the select panel's current size. A later resize of that
         ' panel does not redraw this bitmap.
         palette_bmp = New Bitmap(simpleColorEffectSelectPanel.Width, simpleColorEffectSelectPanel.Height)
@@ -131,22 +131,22 @@ Partial Public Class ProgramTimeLineSetting
         For i As Integer = 0 To programTimeLine.colorObjectList.Count - 1
             Dim tmp2 As Object = Nothing
             Select Case Common.getEffectType(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.COLORING
-                    tmp2 = New SimpleColorEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.RANDOM_FLASH
-                    tmp2 = New RandomFlashEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.COLOR_FLASH
-                    tmp2 = New ColorFlashEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.ANOTHER
-                    tmp2 = New UserSimpleColorEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.RAINBOW
-                    tmp2 = New RainbowEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.CHASE
-                    tmp2 = New ChaseEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.WAVE
-                    tmp2 = New WaveEffect(programTimeLine.colorObjectList(i))
-                Case EFFECT_YPE.RANDOM
-                    tmp2 = New RandomEffect(programTimeLine.colorObjectList(i))
+                Case EFFECT_TYPE.SIMPLE
+                    tmp2 = New SimpleColorEffect(CType(programTimeLine.colorObjectList(i), SimpleColorEffect))
+                Case EFFECT_TYPE.RANDOM_FLASH
+                    tmp2 = New RandomFlashEffect(CType(programTimeLine.colorObjectList(i), RandomFlashEffect))
+                Case EFFECT_TYPE.COLOR_FLASH
+                    tmp2 = New ColorFlashEffect(CType(programTimeLine.colorObjectList(i), ColorFlashEffect))
+                Case EFFECT_TYPE.USER_SIMPLE
+                    tmp2 = New UserSimpleColorEffect(CType(programTimeLine.colorObjectList(i), UserSimpleColorEffect))
+                Case EFFECT_TYPE.RAINBOW
+                    tmp2 = New RainbowEffect(CType(programTimeLine.colorObjectList(i), RainbowEffect))
+                Case EFFECT_TYPE.CHASE
+                    tmp2 = New ChaseEffect(CType(programTimeLine.colorObjectList(i), ChaseEffect))
+                Case EFFECT_TYPE.WAVE
+                    tmp2 = New WaveEffect(CType(programTimeLine.colorObjectList(i), WaveEffect))
+                Case EFFECT_TYPE.RANDOM
+                    tmp2 = New RandomEffect(CType(programTimeLine.colorObjectList(i), RandomEffect))
             End Select
             If Not tmp2 Is Nothing Then
                 programTimeLineColorObjectBackUp.Add(tmp2)
@@ -198,12 +198,12 @@ Partial Public Class ProgramTimeLineSetting
 
         ' Index 2 is removed before index 1 because removing 1 first would shift the later tab
         ' down and the wrong tab would go.
-        If Common.getPaletteType(programTimeLine.groupType) = PaletteType.FLASH_SINGLE Then
+        If Common.getPaletteType(programTimeLine.groupType) = PALETTE_TYPE.SW Then
             'パレットが一色しか登録できないグループ
             PatternSubTabCtrl.TabPages.RemoveAt(2)
             PatternSubTabCtrl.TabPages.RemoveAt(1)
 
-        ElseIf Common.getPaletteType(programTimeLine.groupType) = PaletteType.COMMON_SINGLE Then
+        ElseIf Common.getPaletteType(programTimeLine.groupType) = PALETTE_TYPE.ONE Then
             'パレットが複数登録できないエフェクト
             RandomFlashSelectPanel.Visible = False
             RainbowSelectPanel.Visible = False

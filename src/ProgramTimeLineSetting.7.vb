@@ -66,7 +66,7 @@ Partial Public Class ProgramTimeLineSetting
 
                         If mode = 1 Then
                             '対象オブジェクトを単色に変換
-                            simpleEffect = New SimpleColorEffect(colorObject)
+                            simpleEffect = New SimpleColorEffect(CType(colorObject, UserSimpleColorEffect))
                             ' Replaces the object in its own slot, so the list count and the
                             ' positions of other entries stay the same during the loop.
                             programTimeLine.colorObjectList(programTimeLine.colorObjectList.IndexOf(colorObject)) = simpleEffect

@@ -1135,21 +1135,21 @@ Partial Public Class ProgramTimeLineSetting
                     Case 0  'シンプルカラーエフェクト
                         ' Each case adds a newly constructed object built from the backup entry,
                         ' never the backup entry itself.
-                        bufcolorObject = New SimpleColorEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New SimpleColorEffect(CType(programTimeLineColorObjectBackUp(loopindex), SimpleColorEffect))
                     Case 1  'ランダムフラッシュエフェクト
-                        bufcolorObject = New RandomFlashEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New RandomFlashEffect(CType(programTimeLineColorObjectBackUp(loopindex), RandomFlashEffect))
                     Case 2  'カラーフラッシュエフェクト
-                        bufcolorObject = New ColorFlashEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New ColorFlashEffect(CType(programTimeLineColorObjectBackUp(loopindex), ColorFlashEffect))
                     Case 3  'ユーザーシンプルカラーエフェクト
-                        bufcolorObject = New UserSimpleColorEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New UserSimpleColorEffect(CType(programTimeLineColorObjectBackUp(loopindex), UserSimpleColorEffect))
                     Case 5  'レインボーエフェクト
-                        bufcolorObject = New RainbowEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New RainbowEffect(CType(programTimeLineColorObjectBackUp(loopindex), RainbowEffect))
                     Case 6
-                        bufcolorObject = New ChaseEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New ChaseEffect(CType(programTimeLineColorObjectBackUp(loopindex), ChaseEffect))
                     Case 7  'waveエフェクト
-                        bufcolorObject = New WaveEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New WaveEffect(CType(programTimeLineColorObjectBackUp(loopindex), WaveEffect))
                     Case 8  'ランダムエフェクト
-                        bufcolorObject = New RandomEffect(programTimeLineColorObjectBackUp(loopindex))
+                        bufcolorObject = New RandomEffect(CType(programTimeLineColorObjectBackUp(loopindex), RandomEffect))
 
                 End Select
                 If bufcolorObject IsNot Nothing Then

@@ -58,13 +58,13 @@ Partial Public Class ProgramTimeLine
                 ' same i, so the two lists must stay parallel and of equal length.
                 For i = 0 To grabObjectFadePercentageList.Count - 1
                     obj = colorObjectList.Item(grabObjectIdList.Item(i))
-                    If getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.FADE Then
+                    If getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.CHASE Then
                         obj.updateFadeTime()
                     Else
                         ' The fade is kept as a percentage of Duration. For example, Duration 2000
                         ' at 25 gives FadeInTime 500. A stored percentage of 0 leaves the fade as
                         ' it is.
-                        If grabObjectFadePercentageList.Item(i) > 0 AndAlso (getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.FADE_IN_OUT Or getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.FADE_OUT) Then
+                        If grabObjectFadePercentageList.Item(i) > 0 AndAlso (getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.SIMPLE Or getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.USER_SIMPLE) Then
                             'fadeinにアクセスすると自動計算されるので、durationを変更する前にフェード率をかけておく
                             obj.FadeInTime = (obj.Duration / 100) * grabObjectFadePercentageList.Item(i)
                         End If

@@ -5,7 +5,7 @@
 Public Class RandomFlashEffect
     Inherits ColorObjectBase
     Public Sub New()
-        ObjectType = ColorObjectType.RandomFlashEffect
+        ObjectType = EFFECT_TYPE.RANDOM_FLASH
         BaseColor = Color.White
     End Sub
     ''' <summary>
@@ -14,7 +14,7 @@ Public Class RandomFlashEffect
     ''' </summary>
     Public Sub New(ByVal _start As Integer, ByVal _end As Integer)
         Me.New()
-        ObjectType = ColorObjectType.RandomFlashEffect
+        ObjectType = EFFECT_TYPE.RANDOM_FLASH
         Me.StartTime = _start
         Me.EndTime = _end
         Me.Duration = EndTime - StartTime
@@ -31,7 +31,7 @@ Public Class RandomFlashEffect
     End Sub
     Public Sub New(ByVal obj As RandomFlashEffect)
         Me.New()
-        Me.ObjectType = ColorObjectType.RandomFlashEffect
+        Me.ObjectType = EFFECT_TYPE.RANDOM_FLASH
         Me.StartTime = obj.StartTime
         Me.EndTime = obj.EndTime
         Me.Duration = obj.Duration

@@ -171,6 +171,14 @@ Public Class RdmEventTimeLine
         Me.updateAreaRectangle()
     End Sub
 
+    ''' <summary>
+    ''' Keeps the graph's bounds in this row and the previous ones.
+    ''' </summary>
+    Public Sub updateAreaRectangle()
+        Me.beforGraphAreaRect = Me.graphAreaRect
+        Me.graphAreaRect = Me.eventTimeLineGraphObject.Bounds
+    End Sub
+
 
     Public Sub setTitle(ByVal setTitle As String)
         Me.myTitle = setTitle
@@ -970,11 +978,11 @@ Public Class RdmEventTimeLine
         For i As Integer = 0 To Me.eventObjectList.Count - 1
             With Me.eventObjectList(i)
                 Select Case .Type
-                    Case RdmType.SOLID
+                    Case RdmEvent.MESSAGE
                         .FillColor = Color.White
-                    Case RdmType.DYNAMIC
+                    Case RdmEvent.VALUE
                         .FillColor = Color.Black
-                    Case RdmType.RANDOM
+                    Case RdmEvent.BOTH
                         .FillColor = Color.Gray
                 End Select
             End With

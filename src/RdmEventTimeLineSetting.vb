@@ -1093,13 +1093,13 @@ Public Class RdmEventTimeLineSetting
         For lp As Integer = 0 To eventTimeline.eventObjectList.Count - 1
             With eventTimeline.eventObjectList(lp)
                 Select Case .Type
-                    Case DEF_EVENT_TYPE.EVENT_STR_MSG
+                    Case RdmEvent.MESSAGE
                         .Name = "StatusMessage"
 
-                    Case DEF_EVENT_TYPE.EVENT_VAL_INPUT
+                    Case RdmEvent.VALUE
                         .Name = "Value"
 
-                    Case DEF_EVENT_TYPE.EVENT_VAL_STR
+                    Case RdmEvent.BOTH
                         .Name = "Both"
 
                 End Select

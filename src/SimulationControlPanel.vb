@@ -87,12 +87,12 @@ Public Class SimulationControlPanel
 
         If playButtonState = 0 Then
 
-            playButton.Image = Image.FromFile(Common.GetExePath() + "\stop.jpg")
+            playButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "stop.jpg"))
             playButtonState = 1
 
         Else
 
-            playButton.Image = Image.FromFile(Common.GetExePath() + "\play.jpg")
+            playButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "play.jpg"))
             playButtonState = 0
 
         End If
@@ -106,10 +106,10 @@ Public Class SimulationControlPanel
     Public Sub changePlayButtonImage(state As Integer)
 
         If state = 0 Then
-            playButton.Image = Image.FromFile(Common.GetExePath() + "\play.jpg")
+            playButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "play.jpg"))
             playButtonState = 0
         Else
-            playButton.Image = Image.FromFile(Common.GetExePath() + "\stop.jpg")
+            playButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "stop.jpg"))
             playButtonState = 1
         End If
 
@@ -120,12 +120,12 @@ Public Class SimulationControlPanel
 
         If fastPlayButtonState = 0 Then
 
-            fastPlayButton.Image = Image.FromFile(Common.GetExePath() + "\stop.jpg")
+            fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "stop.jpg"))
             fastPlayButtonState = 1
 
         Else
 
-            fastPlayButton.Image = Image.FromFile(Common.GetExePath() + "\fastplay.jpg")
+            fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "fastplay.jpg"))
             fastPlayButtonState = 0
 
         End If
@@ -135,10 +135,10 @@ Public Class SimulationControlPanel
     Public Sub changeFastPlayButtonImage(state As Integer)
 
         If state = 0 Then
-            fastPlayButton.Image = Image.FromFile(Common.GetExePath() + "\fastplay.jpg")
+            fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "fastplay.jpg"))
             fastPlayButtonState = 0
         Else
-            fastPlayButton.Image = Image.FromFile(Common.GetExePath() + "\stop.jpg")
+            fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "stop.jpg"))
             fastPlayButtonState = 1
         End If
 

@@ -1,0 +1,22 @@
+' Issue 2: the names pointed at EFFECT_TYPE pick the constructor that copies the whole effect.
+Public Class Issue2Tests
+
+    <Fact>
+    Public Sub CopyColorObjectListKeepsEachEffectWithItsOwnProperties()
+        Dim program As New ProgramObject()
+        Dim chase As New ChaseEffect(0, 1000)
+        chase.FixtureWidth = 3
+        Dim flash As New RandomFlashEffect(1000, 2000)
+        program.colorObjectList.Add(chase)
+        program.colorObjectList.Add(flash)
+
+        Dim copy = program.copyColorObjectList()
+
+        Assert.IsType(Of ChaseEffect)(copy(0))
+        Assert.NotSame(chase, copy(0))
+        Assert.Equal(3, CType(copy(0), ChaseEffect).FixtureWidth)
+        Assert.IsType(Of RandomFlashEffect)(copy(1))
+        Assert.Equal(2000, CType(copy(1), RandomFlashEffect).EndTime)
+    End Sub
+
+End Class
