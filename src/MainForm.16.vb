@@ -570,11 +570,11 @@ BLOCK_CONTINUE:
 
             ' The pack file is appended to pattern after pattern, in the same order as the
             ' index entries written next.
-            openBinaryFile(projectPath + "\PATTERN\PATTERN_PACK.PAT", FileMode.Append)
+            openBinaryFile(projectPath + "\Pattern\PATTERN_PACK.PAT", FileMode.Append)
             binaryWriter.Write(bytesBigBuffer.ToArray)
             closeBinaryFile()
 
-            openBinaryFile(projectPath + "\PATTERN\PATTERN_PACK_INDEX.PAT", FileMode.Append)
+            openBinaryFile(projectPath + "\Pattern\PATTERN_PACK_INDEX.PAT", FileMode.Append)
             ' Each index entry is the pack offset where this pattern begins, as a big-endian
             ' Int32: patterns of 100 and 60 bytes get offsets 0 and 100.
             byteData = BitConverter.GetBytes(patternAllIndex)
@@ -595,9 +595,9 @@ BLOCK_CONTINUE:
         Next
         closeBinaryFile()
 
-        ptnLength = getBinarySize(projectPath + "\PATTERN\PATTERN_PACK_INDEX.PAT")
+        ptnLength = getBinarySize(projectPath + "\Pattern\PATTERN_PACK_INDEX.PAT")
 
-        openBinaryFile(projectPath + "\PATTERN\PATTERN_PACK_INDEX.PAT", FileMode.Append)
+        openBinaryFile(projectPath + "\Pattern\PATTERN_PACK_INDEX.PAT", FileMode.Append)
 
         ' Pads the index file with zeros up to 3996 bytes, room for 999 four-byte offsets:
         ' with 3 patterns written it holds 12 bytes and gets 3984 zeros. A file already 3996

@@ -2467,7 +2467,7 @@ Partial Public Class MainForm
 
                         'シーンパックデータ
                         'ファイルデータ読み込み
-                        readFile(dataMaxFilePath + "\SCENE\SCENE_PACK.SCE", -1)
+                        readFile(dataMaxFilePath + "\Scene\SCENE_PACK.SCE", -1)
 
                         dataMaxNum = 65
 
@@ -2490,7 +2490,7 @@ Partial Public Class MainForm
 
                         'シーンパックインデックスデータ
                         'ファイルデータ読み込み
-                        readFile(dataMaxFilePath + "\SCENE\SCENE_PACK_INDEX.SCE", -1)
+                        readFile(dataMaxFilePath + "\Scene\SCENE_PACK_INDEX.SCE", -1)
 
                         dataMaxNum = 66
 

@@ -138,9 +138,6 @@ Partial Public Class MainForm
                 msg.Add("[続行不可] グループ[" & grp.name & "]のフィクスチャ数(" & grp.items.Count & ")がターゲットバージョンでの設定可能最大数(" & GroupInFixtureMaxTables(convertTargetLediocVersion) & ")を超えています。")
             End If
         Next
-        If EventControl.eventTimeLineList.Count > SceneMaxTables(convertTargetLediocVersion) Then
-            msg.Add("[続行不可] シーン数(" & EventControl.eventTimeLineList.Count & ")がターゲットバージョンでの設定可能最大数(" & SceneMaxTables(convertTargetLediocVersion) & ")を超えています。")
-        End If
         If targetVer < FARM_VER_DAYACROSS AndAlso EventControl.dayAcrossMode = DayAcrossMode.EIGHT Then
             msg.Add("[続行不可] ターゲットバージョンは基点時間08:00に対応していません。基点時間を00:00に変更してください。")
         End If

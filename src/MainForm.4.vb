@@ -855,7 +855,8 @@ Partial Public Class MainForm
                 ' An empty FileName means the dialog was cancelled.
                 If .FileName = "" Then Exit Sub
 
-                filePath = .FileName
+                ' The project code splits paths at "\"; the dialog gives the system's separator.
+                filePath = .FileName.Replace(Path.DirectorySeparatorChar, "\"c)
                 readFile(filePath, -1)
                 Dim analyzeFlag As Boolean = analyzeProjectData(byteBuffer.toArray)
 

@@ -111,7 +111,8 @@ Partial Public Class MainForm
     Public AnotherTexts() As String
     'Def.ANOTHER_TYPE
     Public setupObjectAnotherType() As Integer = {-1, 0, 0, -1, 0, 0, 0, -1}
-    Public simulateEndData() As Byte
+    'シミュレートデータの終端(グループ番号0、グループは1から)
+    Public simulateEndData() As Byte = {0, 0, 0, 0}
     'SetupScaleTrackBarの位置(0～10、既定5 = 1.0)ごとの倍率
     Dim setupScaleTable() As Double = {0.5, 0.6, 0.7, 0.8, 0.9, 1.0, 1.2, 1.4, 1.6, 1.8, 2.0}
 
@@ -315,7 +316,7 @@ Partial Public Class MainForm
     Public programTimeLineListBase As New Generic.List(Of Generic.List(Of ProgramObject))
     Public smpteProgramTimelineListBase As New Generic.List(Of Generic.List(Of ProgramObject))
     Public smpteViewListBase As Generic.List(Of Generic.List(Of Integer))
-    Public programTimeLineNameList As Generic.List(Of String)
+    Public programTimeLineNameList As New Generic.List(Of String)
     Public smpteProgramTimeLineNameList As Generic.List(Of String)
     Public programTimeLineList As Generic.List(Of ProgramObject)
     Public activeTimeline As Integer
@@ -412,7 +413,7 @@ Partial Public Class MainForm
     Public splitReceiveTimeoutTimer As System.Timers.Timer
 
     '*********　RDM機能関連　********
-    Public RdmDeviceList As Generic.List(Of Generic.List(Of RdmDeviceObject))
+    Public RdmDeviceList As New Generic.List(Of Generic.List(Of RdmDeviceObject))
     Public convertTargetLediocVersion As Integer
     Public connectLediocVersionStr_base As String
     Public connectLediocVersionStr As String
@@ -430,7 +431,7 @@ Partial Public Class MainForm
     Dim patternItemCanvasClickCnt As Integer
     Dim patternItemCanvasClickObjectId As Integer
 
-    Dim projectAnalyzePatternDurationList As Generic.List(Of Integer)
+    Dim projectAnalyzePatternDurationList As New Generic.List(Of Integer)
 #End Region
 
     ''' <summary>

@@ -63,7 +63,11 @@ Public Class ControllerModel
     Public Sub UsbBulkOut(buf As Byte(), len As Integer)
         SyncLock lockObj
             Dim code As String = UsbCode()
-            Dim id As Integer = If(code = "CZS", usbValue * 100 + usbIndex, usbValue)
+            Dim id As Integer = -1
+            Select Case code
+                Case "CPS", "CSS", "CES", "C4S", "CCS" : id = usbValue
+                Case "CZS" : id = usbValue * 100 + usbIndex
+            End Select
             If code.StartsWith("C") AndAlso len >= 6 AndAlso BitConverter.ToInt32(buf, 0) = len Then
                 ' File steps: [Int32 LE frame length][UInt16 LE chunk number] then the data.
                 If code = "CS" Then
