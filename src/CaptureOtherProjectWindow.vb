@@ -69,7 +69,8 @@ Public Class CaptureOtherProjectWindow
                 ' ShowDialog's result is not read. A fresh dialog's FileName stays empty on
                 ' cancel, so this is the cancel test.
                 If .FileName = "" Then Return
-                filePath = .FileName
+                ' The project code splits paths at "\"; the dialog gives the system's separator.
+                filePath = .FileName.Replace(IO.Path.DirectorySeparatorChar, "\"c)
                 'ファイルを全てバッファに読み込む
                 readFile(filePath)
                 '全項目を参照してデータの適用化を図る

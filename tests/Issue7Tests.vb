@@ -13,6 +13,7 @@ Public Class Issue7Tests
         Directory.CreateDirectory(tempDir)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(tempDir, "config"))
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", tempDir)
+        ForgetFileDialogFolder()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

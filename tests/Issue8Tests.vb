@@ -135,6 +135,7 @@ Public Class Issue8Tests
             main.RdmDeviceList(0).Add(New RdmDeviceObject With {.UID = {0, 1, 2, 3, 4, 6}, .DeviceLabel = "Lamp B", .DmxStartAddress = 4, .DmxFootprint = 3})
             DirectCast(Member(main, "RdmControl"), RdmControl).createRdmDataGridView()
             Dim button As Control = Member(main, "RdmSaveCsvButton")
+            ForgetFileDialogFolder()
 
             Answer(Of Form)(
                 Sub() Raise(button, "OnClick", EventArgs.Empty),

@@ -28,6 +28,15 @@ Public Module TestSupport
         Return seen
     End Function
 
+    ''' <summary>
+    ''' Mono's file dialog reopens the folder chosen last and hangs when that folder is gone: a test
+    ''' that opens a file dialog after a chosen folder may have been deleted forgets that folder here.
+    ''' </summary>
+    Public Sub ForgetFileDialogFolder()
+        Dim config As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig")
+        If config IsNot Nothing Then config.GetMethod("RemoveClassValue").Invoke(Nothing, {"FileDialog", "LastFolder"})
+    End Sub
+
     Private Function AllTexts(c As Control) As IEnumerable(Of String)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(AllTexts(x)))
     End Function
