@@ -1,20 +1,6 @@
 ' Issue 3: groupObject, FdsTimer and WaveEffect, through MainForm as the program joins them.
 Public Class Issue3Tests
 
-    Private Shared Function CallPrivate(target As Object, name As String, ParamArray args() As Object) As Object
-        Dim m = target.GetType().GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
-        Return m.Invoke(target, args)
-    End Function
-
-    Private Shared Function LoadedMain() As MainForm
-        Dim main As New MainForm
-        AnswerDialogs(Sub()
-                          main.Show()
-                          Application.DoEvents()
-                      End Sub)
-        Return main
-    End Function
-
     ''' <summary>
     ''' Puts fixtures with these DMX addresses (-1: none) on the canvas and adds a group of them as
     ''' the group tab's Add does. Returns the group's index.

@@ -186,15 +186,6 @@ Public Class Issue4Tests
         End Using
     End Sub
 
-    Private Shared Function LoadedMain() As MainForm
-        Dim main As New MainForm
-        AnswerDialogs(Sub()
-                          main.Show()
-                          Application.DoEvents()
-                      End Sub)
-        Return main
-    End Function
-
     ''' <summary>A designer control or menu item (Friend WithEvents) of a form.</summary>
     Private Shared Function Part(Of P)(target As Object, name As String) As P
         Return CType(target.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(target), P)

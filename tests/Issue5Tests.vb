@@ -2,26 +2,6 @@
 ' file held, through the program's own windows.
 Public Class Issue5Tests
 
-    Private Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-
-    Private Shared Function CallPrivate(target As Object, name As String, ParamArray args() As Object) As Object
-        Return target.GetType().GetMethod(name, Flags).Invoke(target, args)
-    End Function
-
-    ''' <summary>A designer control (Friend WithEvents) of a form.</summary>
-    Private Shared Function Part(target As Object, name As String) As Object
-        Return target.GetType().GetProperty(name, Flags).GetValue(target)
-    End Function
-
-    Private Shared Function LoadedMain() As MainForm
-        Dim main As New MainForm
-        AnswerDialogs(Sub()
-                          main.Show()
-                          Application.DoEvents()
-                      End Sub)
-        Return main
-    End Function
-
     ''' <summary>
     ''' Like AnswerDialogs, but each modal dialog is first handed to handle; when it returns False
     ''' the dialog is answered with OK and its texts are kept. handle is not re-entered while it runs.
@@ -52,10 +32,6 @@ Public Class Issue5Tests
         Return seen
     End Function
 
-    Private Shared Function Texts(c As Control) As IEnumerable(Of String)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(Texts(x)))
-    End Function
-
     Private Shared Function Time(s As String) As Integer
         Return Common.timeCodeStringToInteger(s, 10)
     End Function
@@ -63,7 +39,7 @@ Public Class Issue5Tests
     <Fact>
     Public Sub ConvertForAnOlderControllerIsRefusedWithTheReason()
         Using main = LoadedMain()
-            Dim ec As EventControl = Part(main, "EventControl")
+            Dim ec As EventControl = Member(main, "EventControl")
             ec.dayAcrossMode = Def.DayAcrossMode.EIGHT
             main.filePath = "C:\root\proj\a.prj"
 
@@ -106,7 +82,7 @@ Public Class Issue5Tests
     <Fact>
     Public Sub SceneAcrossTheNewDayEndStopsTheBaseTimeChange()
         Using main = LoadedMain()
-            Dim ec As EventControl = Part(main, "EventControl")
+            Dim ec As EventControl = Member(main, "EventControl")
             ec.dayAcrossMode = Def.DayAcrossMode.EIGHT
             Dim scene = ec.eventTimeLineList(0)
             ' Shown 23:00 to 01:00; with the 00:00 base it would run past 24:00.
@@ -123,7 +99,7 @@ Public Class Issue5Tests
     <Fact>
     Public Sub SceneEndingAtTheNewDayEndLetsTheBaseTimeChange()
         Using main = LoadedMain()
-            Dim ec As EventControl = Part(main, "EventControl")
+            Dim ec As EventControl = Member(main, "EventControl")
             ec.dayAcrossMode = Def.DayAcrossMode.EIGHT
             Dim scene = ec.eventTimeLineList(0)
             Assert.Equal(0, scene.addEventObject(New EventObject(Time("13:00:00.0"), Time("16:00:00.0"), "NEW PATTERN", 0), False))
@@ -176,8 +152,8 @@ Public Class Issue5Tests
     <Fact>
     Public Sub RdmScheduleIsCheckedAgainstTheScenesPlayingOnItsDays()
         Using main = LoadedMain()
-            Dim ec As EventControl = Part(main, "EventControl")
-            Dim rdm As RdmControl = Part(main, "RdmControl")
+            Dim ec As EventControl = Member(main, "EventControl")
+            Dim rdm As RdmControl = Member(main, "RdmControl")
             ec.addNewEventTimeLine()
             ec.addNewEventTimeLine()
             ' Schedule: Mondays. Scene 0: Mondays; scene 1: Tuesdays; scene 2: 20 Dec to 10 Jan, any day.
@@ -196,16 +172,16 @@ Public Class Issue5Tests
     <Fact>
     Public Sub SceneRowsLaidOutToTheCanvasPaintTheirGraph()
         Using main = LoadedMain()
-            Dim ec As EventControl = Part(main, "EventControl")
+            Dim ec As EventControl = Member(main, "EventControl")
             ec.addNewEventTimeLine()
             ec.eventTimeLineList(1).addEventObject(New EventObject(0, Time("00:01:00.0"), "NEW PATTERN", 0), False)
 
             ec.refreshView(True)
 
-            Dim canvas As Control = Part(ec, "eventTimeLineCanvas")
+            Dim canvas As Control = Member(ec, "eventTimeLineCanvas")
             For Each row In ec.eventTimeLineList
                 Assert.Equal(canvas.Width, row.Width)
-                Dim graph As Control = Part(row, "eventTimeLineGraphObject")
+                Dim graph As Control = Member(row, "eventTimeLineGraphObject")
                 Assert.True(row.ClientRectangle.IntersectsWith(graph.Bounds), graph.Bounds.ToString())
                 Using bmp As New Bitmap(row.Width, row.Height)
                     row.DrawToBitmap(bmp, row.ClientRectangle)

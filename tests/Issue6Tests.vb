@@ -21,13 +21,6 @@ Public Class Issue6Tests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Friend WithEvents controls are properties, plain Dim members are fields.
-    Private Shared Function Member(o As Object, name As String) As Object
-        Dim p As Reflection.PropertyInfo = o.GetType().GetProperty(name, FLAGS)
-        If p IsNot Nothing Then Return p.GetValue(o)
-        Return o.GetType().GetField(name, FLAGS).GetValue(o)
-    End Function
-
     Private Shared Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 60)
         Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
         While Not done() AndAlso DateTime.Now < limit
@@ -57,10 +50,6 @@ Public Class Issue6Tests
             timer.Dispose()
         End Try
         Return seen
-    End Function
-
-    Private Shared Function Texts(c As Control) As IEnumerable(Of String)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(Texts(x)))
     End Function
 
     ' Clicks a menu item as the user does, its menu opened first (that sets what is enabled).

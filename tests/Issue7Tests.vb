@@ -64,10 +64,6 @@ Public Class Issue7Tests
         Return seen
     End Function
 
-    Private Shared Function Texts(c As Control) As IEnumerable(Of String)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(Texts(x)))
-    End Function
-
     Private Function Started() As MainForm
         Dim main As New MainForm
         Answer(Sub()

@@ -6,13 +6,6 @@ Public Class Issue8Tests
 
     Private Const FLAGS As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
-    ' Friend WithEvents controls are properties, plain Dim members are fields.
-    Private Shared Function Member(o As Object, name As String) As Object
-        Dim p As PropertyInfo = o.GetType().GetProperty(name, FLAGS)
-        If p IsNot Nothing Then Return p.GetValue(o)
-        Return o.GetType().GetField(name, FLAGS).GetValue(o)
-    End Function
-
     ' Raises a control's event the way Windows Forms does, through its protected On... method.
     Private Shared Sub Raise(c As Control, onName As String, e As EventArgs)
         GetType(Control).GetMethod(onName, FLAGS).Invoke(c, {e})
@@ -42,12 +35,6 @@ Public Class Issue8Tests
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
-    Private Shared Function NewMain() As MainForm
-        Dim main As New MainForm
-        AnswerDialogs(Sub() main.Show())
-        Return main
-    End Function
-
     ' Places a fixture of type 0 at (x, y) in model units.
     Private Shared Function AddFixture(main As MainForm, x As Double, y As Double) As setupObject
         Dim obj As New setupObject With {.itemId = 0, .arrayIndex = main.setupCanvasObjects.Count, .x = x, .y = y, .addrIndex = -1}
@@ -59,7 +46,7 @@ Public Class Issue8Tests
 
     <Fact>
     Public Sub SetupCanvas_DragMovesClickedFixture()
-        Using main = NewMain()
+        Using main = LoadedMain()
             Dim canvas As Control = Member(main, "setupCanvas")
             Dim scale As Double = Member(main, "setupDrawingScale")
             Dim obj = AddFixture(main, 100, 100)
@@ -75,7 +62,7 @@ Public Class Issue8Tests
 
     <Fact>
     Public Sub SetupCanvas_RangeSelectThenDeleteRemovesThem()
-        Using main = NewMain()
+        Using main = LoadedMain()
             Dim canvas As Control = Member(main, "setupCanvas")
             Dim scale As Double = Member(main, "setupDrawingScale")
             Dim a = AddFixture(main, 100, 100)
@@ -93,7 +80,7 @@ Public Class Issue8Tests
 
     <Fact>
     Public Sub SetupCanvas_DragInsideRangeMovesWholeRange()
-        Using main = NewMain()
+        Using main = LoadedMain()
             Dim canvas As Control = Member(main, "setupCanvas")
             Dim scale As Double = Member(main, "setupDrawingScale")
             Dim a = AddFixture(main, 100, 100)
@@ -113,7 +100,7 @@ Public Class Issue8Tests
 
     <Fact>
     Public Sub PatternViewGroupSettingButton_KeepsChosenGroups()
-        Using main = NewMain()
+        Using main = LoadedMain()
             Dim button As Control = Member(main, "PatternViewGroupSettingButton")
 
             Answer(Of PatternViewGroupSettingWindow)(
@@ -130,7 +117,7 @@ Public Class Issue8Tests
     <Fact>
     Public Sub RdmSaveCsvButton_WritesGridColumnsAndRows()
         Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".csv")
-        Using main = NewMain()
+        Using main = LoadedMain()
             main.RdmDeviceList(0).Add(New RdmDeviceObject With {.UID = {0, 1, 2, 3, 4, 5}, .DeviceLabel = "Lamp A", .DmxStartAddress = 1, .DmxFootprint = 3})
             main.RdmDeviceList(0).Add(New RdmDeviceObject With {.UID = {0, 1, 2, 3, 4, 6}, .DeviceLabel = "Lamp B", .DmxStartAddress = 4, .DmxFootprint = 3})
             DirectCast(Member(main, "RdmControl"), RdmControl).createRdmDataGridView()

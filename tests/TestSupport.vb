@@ -13,7 +13,7 @@ Public Module TestSupport
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                        If f.Modal AndAlso f.DialogResult = DialogResult.None Then
-                                           seen.Add(f.Text & " " & String.Join(" ", AllTexts(f)))
+                                           seen.Add(f.Text & " " & String.Join(" ", Texts(f)))
                                            f.DialogResult = result
                                        End If
                                    Next
@@ -37,8 +37,32 @@ Public Module TestSupport
         If config IsNot Nothing Then config.GetMethod("RemoveClassValue").Invoke(Nothing, {"FileDialog", "LastFolder"})
     End Sub
 
-    Private Function AllTexts(c As Control) As IEnumerable(Of String)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(AllTexts(x)))
+    ''' <summary>The main window as the program starts it: shown, so that Load runs.</summary>
+    Public Function LoadedMain() As MainForm
+        Dim main As New MainForm
+        AnswerDialogs(Sub()
+                          main.Show()
+                          Application.DoEvents()
+                      End Sub)
+        Return main
+    End Function
+
+    Private Const MEMBER_FLAGS As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+
+    Public Function CallPrivate(target As Object, name As String, ParamArray args() As Object) As Object
+        Return target.GetType().GetMethod(name, MEMBER_FLAGS).Invoke(target, args)
+    End Function
+
+    ''' <summary>A member of a form: Friend WithEvents controls are properties, plain Dim members fields.</summary>
+    Public Function Member(o As Object, name As String) As Object
+        Dim p As Reflection.PropertyInfo = o.GetType().GetProperty(name, MEMBER_FLAGS)
+        If p IsNot Nothing Then Return p.GetValue(o)
+        Return o.GetType().GetField(name, MEMBER_FLAGS).GetValue(o)
+    End Function
+
+    ''' <summary>The texts of a control's controls, all levels down.</summary>
+    Public Function Texts(c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(Texts(x)))
     End Function
 
 End Module
