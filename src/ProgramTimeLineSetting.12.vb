@@ -428,7 +428,8 @@ Partial Public Class ProgramTimeLineSetting
                         parameterIndex += 4
 
                     Case 8
-                        programTimeLine.colorObjectList(commandIndex).unRemoveUserColor(unredoObj.parameterBuffer)
+                        ' Like the wave's, the record holds no list position, only the two links.
+                        unredoObj.objectBuffer(i).unRemoveUserColor(unredoObj.parameterBuffer.GetRange(parameterIndex, 2))
                         parameterIndex += 2
                 End Select
             Next

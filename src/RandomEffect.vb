@@ -262,8 +262,7 @@ Public Class RandomEffect
         Return ans
     End Function
     Public Sub unRemoveUserColor(ByVal list As List(Of Integer))
-        ' Needs a list of at least two entries, so the empty result of removeUserColor throws
-        ' here.
-        UserColorFlag = list.Item(1)
+        ' list is the record from removeUserColor: the link before the removal, then after it.
+        UserColorFlag = list.Item(0)
     End Sub
 End Class
