@@ -1,24 +1,6 @@
-' Issue 3: groupObject, FdsTimer and WaveEffect, through MainForm as the program joins them.
-Public Class Issue3Tests
-
-    ''' <summary>
-    ''' Puts fixtures with these DMX addresses (-1: none) on the canvas and adds a group of them as
-    ''' the group tab's Add does. Returns the group's index.
-    ''' </summary>
-    Private Shared Function AddGroupOfFixtures(main As MainForm, ParamArray addrs() As Integer) As Integer
-        Dim items As New List(Of setupObject)
-        For Each a In addrs
-            Dim o As New setupObject With {.itemId = 0, .arrayIndex = main.setupCanvasObjects.Count, .addrIndex = a}
-            main.setupCanvasObjects.Add(o)
-            main.fixtureSimulateFillColorList.Add(Color.White)
-            main.fixtureSimulateFillColorAnotherList.Add(0)
-            items.Add(o)
-        Next
-        Assert.True(main.addNewGroupObject(main.groupList.Count + 1, items, "G"))
-        main.addProgramByNewGroup(main.groupList.Count - 1)
-        CallPrivate(main, "changeActiveProgram", main.activeProgramIndex, main.activeProgramIndex)
-        Return main.groupList.Count - 1
-    End Function
+' WaveEffect, through MainForm as the program joins it: saved in the project and opened again,
+' written to WAVE_EFFECT.DAT by the convert, and numbered and played by the FdsTimer in the simulation.
+Public Class WaveEffectTests
 
     Private Shared Function NewWave(startTime As Integer, endTime As Integer) As WaveEffect
         Return New WaveEffect(startTime, endTime) With {
@@ -28,24 +10,8 @@ Public Class Issue3Tests
     End Function
 
     <Fact>
-    Public Sub GroupFixturesGoToTheControllerInAddressOrder()
-        Using main = LoadedMain()
-            Dim g = AddGroupOfFixtures(main, 20, -1, 5)
-            Dim group = main.groupList(g)
-            Assert.Equal({5, 20, -1}, group.items.Select(Function(o) o.addrIndex).ToArray())
-
-            ' Re-patching the fixture on 20 to 1 moves it first when the group is sent.
-            main.setupCanvasObjects(0).addrIndex = 1
-            Dim sent = main.createGroupBinary(g)
-            ' Fixture numbers are canvas positions + 1, big-endian: addr 1 is #1, addr 5 #3, none #2.
-            Assert.Equal(New Byte() {0, 1, 0, 3, 0, 2}, sent)
-            Assert.Equal(3, group.enableFixtureNum)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub WaveEffectSavedInTheProjectOpensTheSame()
-        Dim dir = Path.Combine(Path.GetTempPath(), "issue3_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "wave_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(dir, "p"))
         ' The program splits paths at "\"; the file is found the same way with or without MONO_IOMAP.
         Dim prj = Path.Combine(dir, "p") & "\w.prj"
@@ -76,7 +42,7 @@ Public Class Issue3Tests
 
     <Fact>
     Public Sub ConvertWritesTheWaveToWaveEffectDat()
-        Dim dir = Path.Combine(Path.GetTempPath(), "issue3_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "wave_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(dir, "Effect"))
         Using main = LoadedMain()
             Dim g = AddGroupOfFixtures(main, 0, 3, 6)

@@ -1,5 +1,5 @@
-' Issue 2: the names pointed at EFFECT_TYPE pick the constructor that copies the whole effect.
-Public Class Issue2Tests
+' ProgramObject, a pattern's list of effects: its copy keeps each effect's type and properties.
+Public Class ProgramObjectTests
 
     <Fact>
     Public Sub CopyColorObjectListKeepsEachEffectWithItsOwnProperties()

@@ -1,8 +1,10 @@
 ''' <summary>
-''' Issue 4: the dialogs, the area universe control and the user-effect replacement.
+''' The program's dialogs and small windows (OkDialog, OkCancelDialog, LanSettingWindow, ChangeUidWindow,
+''' ObjectStartTimeSettingWindow, ChangeUserEffectWindow, VersionWindow, EventCalendarWindow,
+''' ReplaceUserEffectWindow, PatternViewGroupSettingWindow) and SetupWindow's area settings.
 ''' Each window is driven through its own controls while it is shown modally.
 ''' </summary>
-Public Class Issue4Tests
+Public Class DialogWindowTests
 
     ''' <summary>
     ''' Runs open; the first modal T it shows is handed to driver (queued on the form's message loop,
@@ -186,15 +188,10 @@ Public Class Issue4Tests
         End Using
     End Sub
 
-    ''' <summary>A designer control or menu item (Friend WithEvents) of a form.</summary>
-    Private Shared Function Part(Of P)(target As Object, name As String) As P
-        Return CType(target.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(target), P)
-    End Function
-
     <Fact>
     Public Sub AreaUniverseSettingControl_AreaSplitSavedInTheProjectReadsBackTheSame()
         Using main = LoadedMain()
-            Dim setup = Part(Of SetupWindow)(main, "SetupWindow")
+            Dim setup As SetupWindow = Member(main, "SetupWindow")
             Find(Of CheckBox)(setup, "UseAreaSettingCheckBox").Checked = True
             Dim univ2 = Find(Of AreaUniverseSettingControl)(Find(Of AreaSettingControl)(setup, "AreaSettingControl_2"), "UnivSettingCtrl_1")
             Find(Of CheckBox)(univ2, "UnivEnableCheckBox").Checked = True
@@ -222,7 +219,7 @@ Public Class Issue4Tests
         Using main = LoadedMain()
             main.connectLediocVersionStr_base = "2.05"
             Dim shown As String = Nothing
-            Drive(Of VersionWindow)(Sub() Part(Of ToolStripMenuItem)(main, "ToolStripMenuItem_Help_VersionInformation").PerformClick(),
+            Drive(Of VersionWindow)(Sub() DirectCast(Member(main, "ToolStripMenuItem_Help_VersionInformation"), ToolStripMenuItem).PerformClick(),
                                     Sub(d)
                                         shown = Find(Of Label)(d, "appVersionLabel").Text & "|" & Find(Of Label)(d, "lediocVersionLabel").Text
                                         Click(d, "okButton")
@@ -235,7 +232,7 @@ Public Class Issue4Tests
     <Fact>
     Public Sub LanSettingWindow_KeepsTheAddressOnlyAfterOk()
         Using main = LoadedMain()
-            Dim menu = Part(Of ToolStripMenuItem)(main, "ToolStripMenuItem_Communication_LanSetting")
+            Dim menu As ToolStripMenuItem = Member(main, "ToolStripMenuItem_Communication_LanSetting")
             Drive(Of LanSettingWindow)(Sub() menu.PerformClick(),
                                        Sub(d)
                                            Find(Of TextBox)(d, "ipAddressTextBox").Text = "10.0.0.5"
@@ -261,9 +258,9 @@ Public Class Issue4Tests
     <Fact>
     Public Sub EventCalendarWindow_ListsTheTimedSceneOnItsDayOnly()
         Using main = LoadedMain()
-            Part(Of TabControl)(main, "MainCtrlTab").SelectedIndex = 4
+            DirectCast(Member(main, "MainCtrlTab"), TabControl).SelectedIndex = 4
             Application.DoEvents()
-            Dim ec = Part(Of EventControl)(main, "EventControl")
+            Dim ec As EventControl = Member(main, "EventControl")
             With ec.eventTimeLineList(0)
                 .myTitle = "朝"
                 .fUseCalender = True
@@ -303,7 +300,7 @@ Public Class Issue4Tests
             main.programTimeLineListBase(0)(0).colorObjectList.Add(effect)
             main.programTimeLineListBase(0)(0).colorObjectList.Add(chase)
 
-            Drive(Of ReplaceUserEffectWindow)(Sub() Part(Of ToolStripMenuItem)(main, "ToolStripMenuItem_Function_ReplaceUserEffect").PerformClick(),
+            Drive(Of ReplaceUserEffectWindow)(Sub() DirectCast(Member(main, "ToolStripMenuItem_Function_ReplaceUserEffect"), ToolStripMenuItem).PerformClick(),
                                               Sub(d)
                                                   Find(Of ComboBox)(d, "replaceBaseUserEffectComboBox").SelectedItem = "赤"
                                                   Find(Of ComboBox)(d, "replaceToUserEffectComboBox").SelectedItem = "青"
@@ -314,6 +311,22 @@ Public Class Issue4Tests
             Assert.Equal(2, effect.Another)
             Assert.Equal(1, chase.UserColorFlags(0))
             Assert.Equal(Color.FromArgb(0, 0, 255).ToArgb(), chase.ColorTable(0).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PatternViewGroupSettingButton_KeepsChosenGroups()
+        Using main = LoadedMain()
+            Dim button As Control = Member(main, "PatternViewGroupSettingButton")
+
+            AnswerWindows(Of PatternViewGroupSettingWindow)(
+                Sub() Raise(button, "OnClick", EventArgs.Empty),
+                Sub(w)
+                    DirectCast(w.Controls.Find("chkBox_0", True)(0), CheckBox).Checked = True
+                    DirectCast(Member(w, "okButton"), Button).PerformClick()
+                End Sub)
+
+            Assert.Equal({0}, main.groupViewList.ToArray())
         End Using
     End Sub
 

@@ -1,11 +1,11 @@
-' Issue 7: the start, the File menu and the closing of the main window, through MainForm as the
-' program starts it (Show runs Load).
-Public Class Issue7Tests
+' The project file and the start: the start-up, the File menu (new, save, open, recent files, exit)
+' and the history files kept across a restart, through MainForm as the program starts it (Show runs Load).
+Public Class ProjectFileTests
     Implements IDisposable
 
     ' Under Mono the application data folder follows XDG_CONFIG_HOME, and the desktop, where the
     ' file dialog starts, XDG_DESKTOP_DIR: each test gets its own, and its projects a folder too.
-    Private ReadOnly tempDir As String = Path.Combine(Path.GetTempPath(), "issue7_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly tempDir As String = Path.Combine(Path.GetTempPath(), "projectfile_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
     Private ReadOnly savedDesktop As String = Environment.GetEnvironmentVariable("XDG_DESKTOP_DIR")
 
@@ -21,10 +21,6 @@ Public Class Issue7Tests
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", savedDesktop)
         Directory.Delete(tempDir, True)
     End Sub
-
-    Private Shared Function Friendly(target As Object, name As String) As Object
-        Return target.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(target)
-    End Function
 
     ''' <summary>
     ''' Runs action and answers each modal dialog with result; the project dialog (CreateProjectWindow)
@@ -74,18 +70,18 @@ Public Class Issue7Tests
     End Function
 
     Private Function Menu(main As MainForm, name As String) As ToolStripMenuItem
-        Return CType(Friendly(main, name), ToolStripMenuItem)
+        Return CType(Member(main, name), ToolStripMenuItem)
     End Function
 
     <Fact>
     Public Sub StartMakesTheHistoryFilesAndShowsEveryTab()
         Using main = Started()
             Assert.True(main.Visible)
-            Assert.Equal(8, CType(Friendly(main, "MainCtrlTab"), TabControl).TabPages.Count)
+            Assert.Equal(8, CType(Member(main, "MainCtrlTab"), TabControl).TabPages.Count)
             ' The history files (colours, recent projects) are made in the application data folder.
             Assert.Equal(2, Directory.GetFiles(Common.GetAppPath()).Length)
             ' Images: from the resources and from the files beside the exe, one per fixture type.
-            Assert.NotNull(CType(Friendly(main, "leftTimeMoveButton"), Button).Image)
+            Assert.NotNull(CType(Member(main, "leftTimeMoveButton"), Button).Image)
             Assert.Equal(8, main.setupObjectImages.Count)
         End Using
     End Sub
@@ -115,7 +111,7 @@ Public Class Issue7Tests
             main.fixtureSimulateFillColorAnotherList.Add(0)
             Assert.True(main.addNewGroupObject(main.groupList.Count + 1, New List(Of setupObject) From {fixture}, "FRONT"))
             main.addProgramByNewGroup(main.groupList.Count - 1)
-            Dim scenes = CType(Friendly(main, "EventControl"), EventControl)
+            Dim scenes = CType(Member(main, "EventControl"), EventControl)
             scenes.addNewEventTimeLine()
             sceneCount = scenes.eventTimeLineList.Count
 
@@ -138,7 +134,7 @@ Public Class Issue7Tests
             Assert.Equal({"NEW GROUP", "FRONT"}, main.groupList.Select(Function(g) g.name.Trim()).ToArray())
             Assert.Same(fixture, Assert.Single(main.groupList(1).items))
             Assert.Equal(2, main.programTimeLineNameList.Count)
-            Assert.Equal(sceneCount, CType(Friendly(main, "EventControl"), EventControl).eventTimeLineList.Count)
+            Assert.Equal(sceneCount, CType(Member(main, "EventControl"), EventControl).eventTimeLineList.Count)
         End Using
     End Sub
 
