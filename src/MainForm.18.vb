@@ -654,12 +654,13 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' The history works most recent first and holds at most 5 entries. A path already in the list
-    ''' moves to the front instead of being added twice.
+    ''' moves to the front instead of being added twice, whichever separator it is written with
+    ''' (Open gives "\" throughout; New and Save as keep the system's in the desktop folder).
     ''' </summary>
     Private Sub addFileHistoryList(ByVal path As String)
         Dim dat As New List(Of Byte)
         Dim index As Integer
-        Dim find As Integer = fileHistory.IndexOf(path)
+        Dim find As Integer = fileHistory.FindIndex(Function(h) h.Replace(IO.Path.DirectorySeparatorChar, "\"c) = path.Replace(IO.Path.DirectorySeparatorChar, "\"c))
         If find >= 0 Then
             fileHistory.RemoveAt(find)
             fileHistory.Insert(0, path)

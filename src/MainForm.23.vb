@@ -499,10 +499,11 @@ Partial Public Class MainForm
                 Exit Sub
             End If
 
-            ' One header line from the grid's column titles, then one line per row as displayed.
+            ' One header line from the grid's column titles, then one line per row as displayed, the
+            ' device label in quotes as the other exports quote their names.
             Dim csvStr As String = String.Join(",", dgv.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText)) & vbCrLf
             For Each row As DataGridViewRow In dgv.Rows
-                csvStr += String.Join(",", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value)) & vbCrLf
+                csvStr += String.Join(",", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) If(c.ColumnIndex = RdmControl.CELLS.NAME, """" & c.Value & """", c.Value))) & vbCrLf
             Next
             writeCsvFile(dialog.FileName, csvStr)
         End Using
