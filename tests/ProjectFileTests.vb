@@ -135,6 +135,8 @@ Public Class ProjectFileTests
             Assert.Same(fixture, Assert.Single(main.groupList(1).items))
             Assert.Equal(2, main.programTimeLineNameList.Count)
             Assert.Equal(sceneCount, CType(Member(main, "EventControl"), EventControl).eventTimeLineList.Count)
+            ' Saved with one separator, opened with the other: the recent files hold it once.
+            Assert.Single(main.fileHistory)
         End Using
     End Sub
 

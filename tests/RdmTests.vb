@@ -60,7 +60,7 @@ Public Class RdmTests
     Public Sub RdmSaveCsvButton_WritesGridColumnsAndRows()
         Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".csv")
         Using main = LoadedMain()
-            main.RdmDeviceList(0).Add(New RdmDeviceObject With {.UID = {0, 1, 2, 3, 4, 5}, .DeviceLabel = "Lamp A", .DmxStartAddress = 1, .DmxFootprint = 3})
+            main.RdmDeviceList(0).Add(New RdmDeviceObject With {.UID = {0, 1, 2, 3, 4, 5}, .DeviceLabel = "Wash,W 2", .DmxStartAddress = 1, .DmxFootprint = 3})
             main.RdmDeviceList(0).Add(New RdmDeviceObject With {.UID = {0, 1, 2, 3, 4, 6}, .DeviceLabel = "Lamp B", .DmxStartAddress = 4, .DmxFootprint = 3})
             DirectCast(Member(main, "RdmControl"), RdmControl).createRdmDataGridView()
             Dim button As Control = Member(main, "RdmSaveCsvButton")
@@ -77,8 +77,8 @@ Public Class RdmTests
         Dim lines = File.ReadAllLines(path, Encoding.GetEncoding("shift_jis"))
         File.Delete(path)
         Assert.Equal({"No.,UID,器具名称,DMXｽﾀｰﾄｱﾄﾞﾚｽ,使用ch数,入力T/Uｱﾄﾞﾚｽ,接続監視,入力T/U監視",
-                      "1,000102030405,Lamp A,1,3,0,接続,OFF",
-                      "2,000102030406,Lamp B,4,3,0,接続,OFF"}, lines)
+                      "1,000102030405,""Wash,W 2"",1,3,0,接続,OFF",
+                      "2,000102030406,""Lamp B"",4,3,0,接続,OFF"}, lines)
     End Sub
 
 End Class
