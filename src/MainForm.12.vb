@@ -717,8 +717,117 @@ Partial Public Class MainForm
         Next
     End Sub
 
+    '--------------------------------------------------
+    'パッチ送信（フィクスチャ選択のシミュレート動作）
+    '--------------------------------------------------
     Public Sub startFixtureSimulate()
+        If connectType = 0 Then
+            If alwaysSimulate = False Or myDeviceDetected = False Then
+                Return
+            End If
 
+            '通信状態チェック
+            readData = New Byte(5) {}
+            myWinUsbDevice.Do_Control_Read_Transfer(readData, 1, 0, 0, readData.Length)
+            If readData(1) = 0 Then 'エラーなし
+                'パッチデータ送信
+                myWinUsbDevice.Do_Control_VendorRequest(&H41, setupCanvasObjects.Count, 0, 0)
+                Dim patchData As Byte() = createPatchBinary()
+                Thread.Sleep(10)
+                myWinUsbDevice.SendViaBulkTransfer(patchData, patchData.Count)
+
+                '通信状態チェック
+                readData = New Byte(5) {}
+                myWinUsbDevice.Do_Control_Read_Transfer(readData, 1, 0, 0, readData.Length)
+                If readData(1) = 0 Then 'エラーなし
+                    '開始コマンド
+                    myWinUsbDevice.Do_Control_VendorRequest(&H31, 0, 0, 0)
+                End If
+            End If
+        ElseIf connectType = 1 Then
+            If alwaysSimulate = False Or fConnectEther = False Then
+                Return
+            End If
+
+            Dim sendBuffer As New List(Of Byte)
+            Dim countFirst As Integer = 0
+            Dim fError As Boolean = False
+            fStepCommunicate = True
+
+            clearEtherReceiveCue()
+
+            ' As startGroupSimulate without its group and calibration steps: patch (0-1), start
+            ' (2-3). The loop ends on the final acknowledgment, a lost connection or fTcpTimeout.
+            While True
+                Select Case countFirst
+                    Case 0
+                        'パッチデータ送信
+                        fEtherReceived = False
+                        sendAddressPatchData(setupCanvasObjects.Count, createPatchBinary())
+                        startTimeoutTimer()
+                        countFirst += 1
+                    Case 1
+                        updateEtherReceiveData()
+                        If fEtherReceived = True Then
+                            Dim fTimeCheck As Boolean = True
+                            If tcpReceiveData.Length >= 4 Then
+                                If Encoding.ASCII.GetString(tcpReceiveData, 0, 4).Equals("*Las") Then
+                                    fTimeCheck = False
+                                    If tcpReceiveData(4) = 1 Then 'OK
+                                        countFirst += 1
+                                    End If
+                                End If
+                            End If
+                            If fTimeCheck = True Then
+                                startTimeoutTimer()
+                            End If
+                            fEtherReceived = False
+                        ElseIf fConnectEther = False Then
+                            fError = True
+                        End If
+                        If fError Or fTcpTimeout Then
+                            Exit While
+                        End If
+                    Case 2
+                        '開始コマンド "*PSA", &H31, 0, 0, 0, CR (endFixtureSimulate sends &H45)
+                        sendBuffer.Add(42)
+                        sendBuffer.Add(80)
+                        sendBuffer.Add(83)
+                        sendBuffer.Add(65)
+                        sendBuffer.Add(&H31)
+                        sendBuffer.Add(0)
+                        sendBuffer.Add(0)
+                        sendBuffer.Add(0)
+                        sendBuffer.Add(13)
+                        fEtherReceived = False
+                        sendEther(sendBuffer.ToArray, False)
+                        countFirst += 1
+                    Case 3
+                        updateEtherReceiveData()
+                        If fEtherReceived = True Then
+                            Dim fTimeCheck As Boolean = True
+                            If tcpReceiveData.Length >= 4 Then
+                                If Encoding.ASCII.GetString(tcpReceiveData, 0, 4).Equals("*Lsa") Then
+                                    fTimeCheck = False
+                                    If tcpReceiveData(4) = 1 Then 'OK
+                                        Exit While
+                                    End If
+                                End If
+                            End If
+                            If fTimeCheck = True Then
+                                startTimeoutTimer()
+                            End If
+                            fEtherReceived = False
+                        ElseIf fConnectEther = False Then
+                            fError = True
+                        End If
+                        If fError Or fTcpTimeout Then
+                            Exit While
+                        End If
+                End Select
+            End While
+            fStepCommunicate = False
+        End If
     End Sub
 
     Public Sub endFixtureSimulate()
@@ -754,12 +863,38 @@ Partial Public Class MainForm
 
     End Sub
 
+    '全フィクスチャ消灯
     Public Sub sendAllFixtureSimulateClear()
-
+        For Each obj As setupObject In setupCanvasObjects
+            sendFixtureSimulate(obj, False)
+        Next
     End Sub
 
+    '選択中フィクスチャの点灯(True)・消灯(False)
     Public Sub sendRangeFixtureSimulate(ByVal flag As Boolean)
+        For Each obj As setupObject In rangeSetupObjects
+            sendFixtureSimulate(obj, flag)
+        Next
+    End Sub
 
+    ''' <summary>
+    ''' sendGroupSimulate's 10-byte frame with 02 in place of 01 and the fixture's 1-based number
+    ''' (its place in the patch) in place of the group: 31, 02, fixture high, low, R, G, B,
+    ''' another, 00, 00. Lit sends 255 on every channel, unlit 0.
+    ''' </summary>
+    Private Sub sendFixtureSimulate(ByVal obj As setupObject, ByVal flag As Boolean)
+        Dim fDeviceOK As Boolean
+        If connectType = 0 Then
+            fDeviceOK = myDeviceDetected
+        ElseIf connectType = 1 Then
+            fDeviceOK = fConnectEther
+        End If
+
+        If alwaysSimulate = False Or fDeviceOK = False Then Return
+
+        Dim num As Integer = setupCanvasObjects.IndexOf(obj) + 1
+        Dim level As Byte = If(flag, 255, 0)
+        sendSimulateData(New Byte() {&H31, &H2, CByte(num >> 8), CByte(num And &HFF), level, level, level, level, 0, 0})
     End Sub
 
     Public Sub sendClearFixtureSimulate()

@@ -182,7 +182,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub setupCanvasContextMenuStrip_SetSelectObjectColorOffset_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub setupCanvasContextMenuStrip_SetSelectObjectColorOffset_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles setupCanvasContextMenuStrip_SetSelectObjectColorOffset.Click
 
         Dim undo As New UnRedoObject
         Dim wd As New SetupObjectOffsetWindow
@@ -209,6 +209,10 @@ Partial Public Class MainForm
                     undo.parameterBuffer.Add(newColor.ToArgb)
                 Next
                 addUndoObject(undo)
+                ' The panel's fields show the new offset, or its next edit would write the old one back.
+                If rangeSetupObjects.Count = 1 Then
+                    setSetupObjectColorOffsetControl(setupObjectAttr(rangeSetupObjects(0).itemId), rangeSetupObjects(0).colorOffset, rangeSetupObjects(0).colorOffsetAnother)
+                End If
             End If
         Finally
             If Not wd Is Nothing Then
@@ -219,7 +223,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub setupCanvasContextMenuStrip_Opened(ByVal sender As Object, ByVal e As System.EventArgs) Handles setupCanvasContextMenuStrip.Opened
-
+        ' The colour offset window starts from the first selected fixture.
+        setupCanvasContextMenuStrip_SetSelectObjectColorOffset.Enabled = rangeSetupObjects.Count > 0
     End Sub
 
     Private Sub fixtureSimulateClearButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)

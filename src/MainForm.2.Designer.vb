@@ -54,5 +54,6 @@ Partial Class MainForm
     Friend WithEvents AddGroupButton As System.Windows.Forms.Button
     Friend WithEvents setupCanvasContextMenuStrip As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents setupCanvasContextMenuStrip_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents setupCanvasContextMenuStrip_SetSelectObjectColorOffset As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AutoScrollLeftTimer As System.Windows.Forms.Timer
 End Class

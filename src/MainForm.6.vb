@@ -21,7 +21,14 @@ Partial Public Class MainForm
             End If
         Next
 
-        If hitObj Is Nothing Then
+        ' 移動 checked: the drag moves the template image (MouseMove, mode 2), not fixtures.
+        setupBgImageGrabMode = If(TemplateMoveCheckBox.Checked, 2, 0)
+        If setupBgImageGrabMode <> 0 Then
+            rangeSetupObjects.Clear()
+            rangeSetupObjectBeforeCoords.Clear()
+            clickPoint = e.Location
+            isGrabSetupObject = True
+        ElseIf hitObj Is Nothing Then
             ' 空き領域クリック: the selection is cleared and a range band starts here.
             rangeSetupObjects.Clear()
             rangeSetupObjectBeforeCoords.Clear()
@@ -253,7 +260,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub setupCanvas_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles setupCanvas.MouseUp
         Dim mvFlg As Boolean = True
-        If isGrabSetupObject Then
+        If isGrabSetupObject And setupBgImageGrabMode = 0 Then
             ' オブジェクトグラビ後
             If CtrlSnapCheckBox.Checked Then
                 ' フィクスチャ重なり
@@ -494,8 +501,8 @@ Partial Public Class MainForm
                     ' The absolute address index is split into a universe and a 1-based address.
                     ' Index 0 shows universe 1 address 1, and index 600 shows universe 2 address
                     ' 89. Unassigned fixtures hold -1.
-                    preItemCanvasToolTipStr = preItemCanvasToolTipStr & "dmx univ:" & If(setupCanvasObjects(i).addrIndex > 512, "2", "1") & vbCrLf
-                    preItemCanvasToolTipStr = preItemCanvasToolTipStr & "dmx addr:" & setupCanvasObjects(i).addrIndex - (If(setupCanvasObjects(i).addrIndex > 512, 512, 0)) + 1 & vbCrLf
+                    preItemCanvasToolTipStr = preItemCanvasToolTipStr & "dmx univ:" & If(setupCanvasObjects(i).addrIndex >= 512, "2", "1") & vbCrLf
+                    preItemCanvasToolTipStr = preItemCanvasToolTipStr & "dmx addr:" & setupCanvasObjects(i).addrIndex - (If(setupCanvasObjects(i).addrIndex >= 512, 512, 0)) + 1 & vbCrLf
                 End If
                 preItemCanvasToolTipStr = preItemCanvasToolTipStr & "dmx size:" & setupObjectChannelNums(setupCanvasObjects(i).itemId) & vbCrLf
             End If

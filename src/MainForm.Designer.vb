@@ -63,6 +63,7 @@ Partial Class MainForm
         Me.StatusStrip = New System.Windows.Forms.StatusStrip()
         Me.setupCanvasContextMenuStrip = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.setupCanvasContextMenuStrip_Delete = New System.Windows.Forms.ToolStripMenuItem()
+        Me.setupCanvasContextMenuStrip_SetSelectObjectColorOffset = New System.Windows.Forms.ToolStripMenuItem()
         Me.AutoScrollLeftTimer = New System.Windows.Forms.Timer(Me.components)
         Me.AutoScrollRightTimer = New System.Windows.Forms.Timer(Me.components)
         Me.AutoScrollUpTimer = New System.Windows.Forms.Timer(Me.components)
@@ -492,15 +493,21 @@ Partial Class MainForm
         '
         'setupCanvasContextMenuStrip
         '
-        Me.setupCanvasContextMenuStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.setupCanvasContextMenuStrip_Delete})
+        Me.setupCanvasContextMenuStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.setupCanvasContextMenuStrip_Delete, Me.setupCanvasContextMenuStrip_SetSelectObjectColorOffset})
         Me.setupCanvasContextMenuStrip.Name = "setupCanvasContextMenuStrip"
-        Me.setupCanvasContextMenuStrip.Size = New System.Drawing.Size(99, 26)
+        Me.setupCanvasContextMenuStrip.Size = New System.Drawing.Size(173, 48)
         '
         'setupCanvasContextMenuStrip_Delete
         '
         Me.setupCanvasContextMenuStrip_Delete.Name = "setupCanvasContextMenuStrip_Delete"
-        Me.setupCanvasContextMenuStrip_Delete.Size = New System.Drawing.Size(98, 22)
+        Me.setupCanvasContextMenuStrip_Delete.Size = New System.Drawing.Size(172, 22)
         Me.setupCanvasContextMenuStrip_Delete.Text = "削除"
+        '
+        'setupCanvasContextMenuStrip_SetSelectObjectColorOffset
+        '
+        Me.setupCanvasContextMenuStrip_SetSelectObjectColorOffset.Name = "setupCanvasContextMenuStrip_SetSelectObjectColorOffset"
+        Me.setupCanvasContextMenuStrip_SetSelectObjectColorOffset.Size = New System.Drawing.Size(172, 22)
+        Me.setupCanvasContextMenuStrip_SetSelectObjectColorOffset.Text = "カラーオフセット設定"
         '
         'AutoScrollLeftTimer
         '

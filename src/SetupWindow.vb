@@ -1243,14 +1243,15 @@ Public Class SetupWindow
     ''' Takes a combined address in the same form as the output DMX switch values: 1..512 for
     ''' universe 1 and 513..1024 for universe 2. Returns the 0-based area whose range holds it, or
     ''' -1. Areas are checked 1 to 4 in order, so the first match wins, and UseAreaSettingCheckBox
-    ''' is not consulted. Example: 600 becomes universe 2, address 88.
+    ''' is not consulted. Example: 600 becomes universe 2, address 88, compared as 87 with the
+    ''' areas' 0-based start and end (the area page shows them 1-based).
     ''' </summary>
     Public Function getAreaFromDmxAddr(ByVal addr As Integer) As Integer
         Dim univSel As Integer
         Dim startAddress, endAddress As Integer
         univSel = If(addr > 512, 1, 0)
 
-        addr -= (512 * univSel)
+        addr -= (512 * univSel) + 1
 
         If AreaSettingControl_1.isEnabled = True Then
             If univSel = 0 Then
