@@ -293,14 +293,15 @@ Public Class ControllerModel
 
     ' A frame "1", 01, group (BE16), R, G, B, another, 00, 00 sets that group's fixtures'
     ' channels from the patch (4 bytes a fixture: start address BE16, channel count, flags) and
-    ' the group (fixture numbers BE16) the simulation start sent.
+    ' the group (fixture numbers BE16) the simulation start sent; "1", 02, fixture (BE16), ... sets
+    ' that one fixture's channels.
     Private Shared Sub SimFrame(data As Byte(), start As Integer, count As Integer)
         Store("sim", "S", -1, True, data, start, count)
         If data(start) <> &H31 OrElse count < 8 Then Return
         Dim levels As Byte() = Load("sim", "LEVELS", -1)
         If levels.Length <> 1024 Then ReDim levels(1023)
         Dim patch As Byte() = Load("sim", "AS", -1)
-        Dim fixtures As Byte() = Load("sim", "GS", data(start + 2) * 256 + data(start + 3))
+        Dim fixtures As Byte() = If(data(start + 1) = 2, New Byte() {data(start + 2), data(start + 3)}, Load("sim", "GS", data(start + 2) * 256 + data(start + 3)))
         For i As Integer = 0 To fixtures.Length - 2 Step 2
             Dim rec As Integer = (fixtures(i) * 256 + fixtures(i + 1) - 1) * 4
             If rec < 0 OrElse rec + 3 >= patch.Length Then Continue For

@@ -79,6 +79,8 @@ Public Class Issue12Tests
             Assert.Equal(main.createPatchBinary(), File.ReadAllBytes(Path.Combine(sim, "AS.bin")))
             ' The last frame: the second fixture, full on.
             Assert.Equal(New Byte() {&H31, 2, 0, 2, 255, 255, 255, 255, 0, 0}, File.ReadAllBytes(Path.Combine(sim, "S.bin")))
+            ' The controller lights that fixture's channels (DMX index 3..5) only.
+            Assert.Equal(New Byte() {0, 0, 0, 255, 255, 255, 0}, File.ReadAllBytes(Path.Combine(sim, "LEVELS.bin")).Take(7).ToArray())
         End Using
     End Sub
 
