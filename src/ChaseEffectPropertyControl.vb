@@ -505,8 +505,7 @@ Public Class ChaseEffectPropertyControl
             unredoObj.parameterBuffer.Add(0)
         ElseIf selectRow = 8 Then
             ' For the colour-count row, the new value is the cell text as typed. The old table
-            ' (count, then each ARGB) is captured before setColorNum changes it, and the resulting
-            ' count is appended after.
+            ' (count, then each ARGB) is captured before setColorNum changes it.
             unredoObj.parameterBuffer.Add(DataGridView.Rows(selectRow).Cells(selectColumn).Value) ' 代入後の値
             unredoObj.parameterBuffer.Add(0)
 
@@ -520,9 +519,6 @@ Public Class ChaseEffectPropertyControl
             ' table's real size so the grid and the object agree.
             viewObject.setColorNum(DataGridView.Rows(selectRow).Cells(selectColumn).Value)
             DataGridView.Rows(8).Cells(selectColumn).Value = viewObject.ColorTable.Count
-
-            'undo append
-            unredoObj.parameterBuffer.Add(viewObject.ColorTable.Count)           '色テーブルのカラー数
 
             viewObject.updateFadeTime()
 

@@ -587,6 +587,7 @@ Public Class ColorFlashEffectPropertyControl
                                     unredoObj.parameterBuffer.Add(viewObject.UserColorFlag)
                                     unredoObj.parameterBuffer.Add(viewObject.BaseColor.ToArgb())
                                     unredoObj.parameterBuffer.Add(viewObject.Another)
+                                    settingView.addUndoObject(unredoObj)
                                     setObjectProperty(viewObject, programList, viewObjectId)
                                 End If
                             End Using

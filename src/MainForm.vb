@@ -110,7 +110,7 @@ Partial Public Class MainForm
     Public setupObjectAttr() As Integer = {0, 1, 2, 3, 2, 2, 4, 5}
     Public AnotherTexts() As String
     'Def.ANOTHER_TYPE
-    Public setupObjectAnotherType() As Integer = {-1, 0, 0, -1, 0, 0, 0, -1}
+    Public setupObjectAnotherType() As Integer = {-1, 0, 0, 0, 0, 0, 0, -1}
     'シミュレートデータの終端(グループ番号0、グループは1から)
     Public simulateEndData() As Byte = {0, 0, 0, 0}
     'SetupScaleTrackBarの位置(0～10、既定5 = 1.0)ごとの倍率

@@ -260,6 +260,87 @@ Partial Public Class ProgramTimeLineSetting
                             colorObj.ColorTable(propertyMax) = Color.FromArgb(iStartTime)
                             colorObj.AnotherTable(propertyMax) = iEndTime
                     End Select
+                Case EFFECT_TYPE.WAVE 'ウェーブ
+                    Select Case headerIndex
+                        Case 1 'スタート
+                            colorObj.StartTime = iStartTime
+                            colorObj.EndTime = colorObj.StartTime + colorObj.Duration
+                        Case 3 'エンド
+                            colorObj.EndTime = iStartTime
+                            colorObj.StartTime = colorObj.EndTime - colorObj.Duration
+                        Case 2 'レンジ
+                            colorObj.Duration = iStartTime
+                            colorObj.EndTime = colorObj.StartTime + colorObj.Duration
+                        Case 4 'フィクスチャワイド
+                            colorObj.MoveFixtureNum = iStartTime
+                        Case 5 '方向
+                            colorObj.DirInfo = iStartTime
+                        Case 6 '移動速度
+                            ' The decimal rows hold the Single's bits, so the value comes back exact.
+                            colorObj.MoveSpeed = BitConverter.ToSingle(BitConverter.GetBytes(iStartTime), 0)
+                        Case 7 'フェードイン
+                            colorObj.FadeIn = BitConverter.ToSingle(BitConverter.GetBytes(iStartTime), 0)
+                        Case 8 'フェードアウト
+                            colorObj.FadeOut = BitConverter.ToSingle(BitConverter.GetBytes(iStartTime), 0)
+                        Case 9 '移動カラー
+                            colorObj.MoveColor = Color.FromArgb(iStartTime)
+                            colorObj.MoveColorAnother = iEndTime
+                        Case 10 '移動カラー R
+                            colorObj.MoveColor = Color.FromArgb(iStartTime, colorObj.MoveColor.G, colorObj.MoveColor.B)
+                        Case 11 '移動カラー G
+                            colorObj.MoveColor = Color.FromArgb(colorObj.MoveColor.R, iStartTime, colorObj.MoveColor.B)
+                        Case 12 '移動カラー B
+                            colorObj.MoveColor = Color.FromArgb(colorObj.MoveColor.R, colorObj.MoveColor.G, iStartTime)
+                        Case 13 '移動カラー another
+                            colorObj.MoveColorAnother = iStartTime
+                        Case 14 '移動後カラー
+                            colorObj.AfterColor = Color.FromArgb(iStartTime)
+                            colorObj.AfterColorAnother = iEndTime
+                        Case 15 '移動後カラー R
+                            colorObj.AfterColor = Color.FromArgb(iStartTime, colorObj.AfterColor.G, colorObj.AfterColor.B)
+                        Case 16 '移動後カラー G
+                            colorObj.AfterColor = Color.FromArgb(colorObj.AfterColor.R, iStartTime, colorObj.AfterColor.B)
+                        Case 17 '移動後カラー B
+                            colorObj.AfterColor = Color.FromArgb(colorObj.AfterColor.R, colorObj.AfterColor.G, iStartTime)
+                        Case 18 '移動後カラー another
+                            colorObj.AfterColorAnother = iStartTime
+                        Case Else
+                    End Select
+                Case EFFECT_TYPE.RANDOM 'ランダム
+                    Select Case headerIndex
+                        Case 1 'スタート
+                            colorObj.StartTime = iStartTime
+                            colorObj.EndTime = colorObj.StartTime + colorObj.Duration
+                        Case 3 'エンド
+                            colorObj.EndTime = iStartTime
+                            colorObj.StartTime = colorObj.EndTime - colorObj.Duration
+                        Case 2 'レンジ
+                            colorObj.Duration = iStartTime
+                            colorObj.EndTime = colorObj.StartTime + colorObj.Duration
+                        Case 4 'モード
+                            colorObj.Mode = iStartTime
+                        Case 5 'フィクスチャ数
+                            colorObj.FixtureNum = iStartTime
+                        Case 6 '移動速度
+                            ' The decimal rows hold the Single's bits, so the value comes back exact.
+                            colorObj.MoveSpeed = BitConverter.ToSingle(BitConverter.GetBytes(iStartTime), 0)
+                        Case 7 'フェードイン
+                            colorObj.FadeIn = BitConverter.ToSingle(BitConverter.GetBytes(iStartTime), 0)
+                        Case 8 'フェードアウト
+                            colorObj.FadeOut = BitConverter.ToSingle(BitConverter.GetBytes(iStartTime), 0)
+                        Case 9 'カラー
+                            colorObj.BaseColor = Color.FromArgb(iStartTime)
+                            colorObj.Another = iEndTime
+                        Case 10 'カラー R
+                            colorObj.BaseColor = Color.FromArgb(iStartTime, colorObj.BaseColor.G, colorObj.BaseColor.B)
+                        Case 11 'カラー G
+                            colorObj.BaseColor = Color.FromArgb(colorObj.BaseColor.R, iStartTime, colorObj.BaseColor.B)
+                        Case 12 'カラー B
+                            colorObj.BaseColor = Color.FromArgb(colorObj.BaseColor.R, colorObj.BaseColor.G, iStartTime)
+                        Case 13 'カラー another
+                            colorObj.Another = iStartTime
+                        Case Else
+                    End Select
                 Case Else
             End Select
         Next

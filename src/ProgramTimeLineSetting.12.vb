@@ -58,10 +58,10 @@ Partial Public Class ProgramTimeLineSetting
             currentLedObj = programTimeLine.colorObjectList(currentColorFlagB)
 
 
-            ' Type 2 holds a single flag and color. Types 5 and 6 hold tables indexed by slot 1.
-            ' Any other type keeps its values but is still refreshed below.
+            ' Types 2 and 8 hold a single flag and color. Types 5 and 6 hold tables indexed by
+            ' slot 1. Any other type keeps its values but is still refreshed below.
             Select Case Common.getEffectType(currentLedObj)
-                Case 2
+                Case 2, 8
                     currentLedObj.UserColorFlag = currentColorFlag
                     currentLedObj.BaseColor = Color.FromArgb(currentBaseColor)
                     currentLedObj.Another = currentAnotherColor
@@ -241,6 +241,7 @@ Partial Public Class ProgramTimeLineSetting
         j = redoObj.parameterBuffer(0)
         '　project 編集情報の更新
         programTimeLine.colorLoopList.RemoveAt(j)
+        updateLoopSettingLabel()
 
         Return redoObj
 
@@ -267,6 +268,7 @@ Partial Public Class ProgramTimeLineSetting
         For i = 0 To k - 1
             programTimeLine.colorLoopList(j).Add(unredoObj.parameterBuffer(2 + i))
         Next
+        updateLoopSettingLabel()
 
         Return redoObj
 

@@ -373,10 +373,9 @@ Public Class RandomEffectPropertyControl
                 Case 1, 3
                     updateBuff.parameterBuffer.Add(Integer.Parse(str_timecode))
                 Case 4
-                    ' Speed and fades go into the undo entry as whole numbers. CInt rounds to
-                    ' nearest, with ties going to even, so "12.7" becomes 13 and "12.5" becomes
-                    ' 12.
-                    updateBuff.parameterBuffer.Add(CInt(Single.Parse(str_timecode)))
+                    ' Speed and fades go into the undo entry as the Single's bits, so undo and
+                    ' redo give the value back exact.
+                    updateBuff.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(Single.Parse(str_timecode)), 0))
                 Case 0
                     updateBuff.parameterBuffer.Add(timeCodeStringToInteger(str_timecode, main.time_punc))
             End Select
@@ -574,17 +573,17 @@ endpoint:
             ElseIf selectRow = 6 Then
                 viewObject.MoveSpeed = CSng(Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value)
                 Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value = viewObject.MoveSpeed.ToString("N1")
-                updateBuff.parameterBuffer.Add(CInt(viewObject.MoveSpeed))
+                updateBuff.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(viewObject.MoveSpeed), 0))
                 updateBuff.parameterBuffer.Add(0)
             ElseIf selectRow = 7 Then
                 viewObject.FadeIn = CSng(Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value)
                 Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value = viewObject.FadeIn.ToString("N1")
-                updateBuff.parameterBuffer.Add(CInt(viewObject.FadeIn))
+                updateBuff.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(viewObject.FadeIn), 0))
                 updateBuff.parameterBuffer.Add(0)
             ElseIf selectRow = 8 Then
                 viewObject.FadeOut = CSng(Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value)
                 Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value = viewObject.FadeOut.ToString("N1")
-                updateBuff.parameterBuffer.Add(CInt(viewObject.FadeOut))
+                updateBuff.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(viewObject.FadeOut), 0))
                 updateBuff.parameterBuffer.Add(0)
             ElseIf selectRow = 10 Then
                 result = CInt(Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value)
@@ -706,6 +705,7 @@ endpoint:
                                         updateObject.parameterBuffer.Add(viewObject.UserColorFlag)
                                         updateObject.parameterBuffer.Add(viewObject.BaseColor.ToArgb)
                                         updateObject.parameterBuffer.Add(viewObject.Another)
+                                        settingView.addUndoObject(updateObject)
                                         setObjectProperty(viewObject, programList, viewObjectId)
                                     End If
                                 End Using

@@ -17,8 +17,6 @@ Public Class TwoChannelColorPalette
         ' 初期化処理を InitializeComponent() 呼び出しの後で追加します。
         Me.StartPosition = FormStartPosition.CenterParent
         main = _main
-        ' Both bitmaps are 162 rows high and the marker searches scan SUBBAR_HEIGHT rows, so the
-        ' bar height must not exceed 162 or GetPixel throws.
         SUBBAR_HEIGHT = SecondColorBar.Height
         SUBBAR_WIDTH = SecondColorBar.Width
     End Sub
@@ -91,7 +89,7 @@ Public Class TwoChannelColorPalette
         Dim targetLevel As Integer = Common.getColorFromLavel(firstColor, level).R
         Dim current() As Color = {firstBmp.GetPixel(0, 0)}
         tempDiff = Math.Abs(CInt(current(0).R) - targetLevel)
-        For index As Integer = 1 To SUBBAR_HEIGHT - 1
+        For index As Integer = 1 To firstBmp.Height - 1
 
             current(0) = firstBmp.GetPixel(0, index)
             If Math.Abs(CInt(current(0).R) - targetLevel) < tempDiff Then
@@ -111,7 +109,7 @@ Public Class TwoChannelColorPalette
         Dim targetLevel As Integer = Common.getColorFromLavel(secondColor, level).R
         Dim current() As Color = {secondBmp.GetPixel(0, 0)}
         tempDiff = Math.Abs(CInt(current(0).R) - targetLevel)
-        For index As Integer = 1 To SUBBAR_HEIGHT - 1
+        For index As Integer = 1 To secondBmp.Height - 1
 
             current(0) = secondBmp.GetPixel(0, index)
             If Math.Abs(CInt(current(0).R) - targetLevel) < tempDiff Then

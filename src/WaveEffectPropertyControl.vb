@@ -586,9 +586,9 @@ Public Class WaveEffectPropertyControl
                 Case 1, 3
                     paramBuf.parameterBuffer.Add(Integer.Parse(beforeStr))
                 Case 4
-                    ' Decimal rows keep only an integer in the undo record. CInt rounds half to
-                    ' even, so "12.5" is stored as 12 and "13.5" as 14.
-                    paramBuf.parameterBuffer.Add(CInt(Single.Parse(beforeStr)))
+                    ' Decimal rows keep the Single's bits in the undo record, so undo and redo
+                    ' give the value back exact.
+                    paramBuf.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(Single.Parse(beforeStr)), 0))
                 Case Else
                     paramBuf.parameterBuffer.Add(timeCodeStringToInteger(beforeStr, main.time_punc))
             End Select
@@ -867,7 +867,7 @@ Public Class WaveEffectPropertyControl
                     viewObject.MoveSpeed = DataGridView.Rows(selectRow).Cells(selectColumn).Value
                     '書式を正規化する
                     DataGridView.Rows(6).Cells(CInt(selectColumn)).Value = viewObject.MoveSpeed.ToString("N1")
-                    paramBuf.parameterBuffer.Add(CInt(viewObject.MoveSpeed))
+                    paramBuf.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(viewObject.MoveSpeed), 0))
                     paramBuf.parameterBuffer.Add(0)
                 ElseIf selectRow = 7 Then
                     'フェードイン
@@ -875,7 +875,7 @@ Public Class WaveEffectPropertyControl
                     '書式を正規化する
                     DataGridView.Rows(7).Cells(CInt(selectColumn)).Value = viewObject.FadeIn.ToString("N1")
 
-                    paramBuf.parameterBuffer.Add(CInt(viewObject.FadeIn))
+                    paramBuf.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(viewObject.FadeIn), 0))
                     paramBuf.parameterBuffer.Add(0)
                 ElseIf selectRow = 8 Then
                     'フェードアウト
@@ -883,7 +883,7 @@ Public Class WaveEffectPropertyControl
                     '書式を正規化する
                     DataGridView.Rows(8).Cells(CInt(selectColumn)).Value = viewObject.FadeOut.ToString("N1")
 
-                    paramBuf.parameterBuffer.Add(CInt(viewObject.FadeOut))
+                    paramBuf.parameterBuffer.Add(BitConverter.ToInt32(BitConverter.GetBytes(viewObject.FadeOut), 0))
                     paramBuf.parameterBuffer.Add(0)
                 ElseIf selectRow = 10 Then
                     '移動色赤
