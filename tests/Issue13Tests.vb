@@ -140,6 +140,12 @@ Public Class Issue13Tests
 
                             Dim placed As SimpleColorEffect = ring.colorObjectList.Single()
                             Assert.Equal({255, Color.White.ToArgb()}, {placed.Another, placed.BaseColor.ToArgb()})
+                            ' Switched OFF in its property grid, then undone.
+                            Pick(ed)
+                            Edit(ed, "SwitchEffectPropertyControl", 4, "OFF")
+                            Assert.Equal(Color.Black.ToArgb(), placed.BaseColor.ToArgb())
+                            Undo(ed)
+                            Assert.Equal(Color.White.ToArgb(), placed.BaseColor.ToArgb())
                         End Sub)
     End Sub
 
