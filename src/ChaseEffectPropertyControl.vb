@@ -138,21 +138,19 @@ Public Class ChaseEffectPropertyControl
     '   DataGridView CellEnter Process
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
 
-        ' MultiSelect is off, so at most one cell is visited. The row and column it leaves are
-        ' used later by end-edit and double-click.
-        For Each selectcell As DataGridViewCell In DataGridView.SelectedCells
-            selectRow = selectcell.RowIndex
-            selectColumn = selectcell.ColumnIndex
-            ' Rows 7 and 8 are plain numbers and rows 5 and 6 are combo boxes. Every other row,
-            ' including the colour rows, is treated as a time code.
-            If selectRow = 8 Or selectRow = 7 Then
-                inputMode = 1
-            ElseIf selectRow = 5 Or selectRow = 6 Then
-                inputMode = 3
-            Else
-                inputMode = 0
-            End If
-        Next
+        ' The entered cell, from the event (the selection may not have moved yet). Its row and
+        ' column are used later by end-edit and double-click.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
+        ' Rows 7 and 8 are plain numbers and rows 5 and 6 are combo boxes. Every other row,
+        ' including the colour rows, is treated as a time code.
+        If selectRow = 8 Or selectRow = 7 Then
+            inputMode = 1
+        ElseIf selectRow = 5 Or selectRow = 6 Then
+            inputMode = 3
+        Else
+            inputMode = 0
+        End If
     End Sub
     
     '   DataGridView CellPaint Process

@@ -138,22 +138,19 @@ Public Class ColorFlashEffectPropertyControl
     End Sub
 
     ''' <summary>
-    ''' MultiSelect is off, so the loop sees at most one cell. Rows 4 and 6 to 9 take plain integers
+    ''' Keeps the entered cell, from the event. Rows 4 and 6 to 9 take plain integers
     ''' (mode 1); the others take timecodes (mode 0). The key filter and the end-edit handler both
     ''' branch on this mode.
     ''' </summary>
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        Dim dgvc As DataGridViewCell
-        For Each dgvc In Me.DataGridView.SelectedCells
-            selectRow = dgvc.RowIndex
-            selectColumn = dgvc.ColumnIndex
-            Select Case selectRow
-                Case 4, 6, 7, 8, 9
-                    inputMode = 1
-                Case Else
-                    inputMode = 0
-            End Select
-        Next
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
+        Select Case selectRow
+            Case 4, 6, 7, 8, 9
+                inputMode = 1
+            Case Else
+                inputMode = 0
+        End Select
     End Sub
 
     Private Sub DataGridView_CellPainting(sender As Object, e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles DataGridView.CellPainting

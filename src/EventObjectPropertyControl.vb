@@ -128,14 +128,10 @@ Partial Class eventObjectPropertyControl
     Private Sub DataGridView_CellEnter(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
         'データグリッドでセル位置を変更した時
         'クリックされたセルの行番号と列番号を取得
-        Dim objCell As DataGridViewCell
-
-        ' MultiSelect is off, so this loop sees at most one cell. The row and column kept here
-        ' tell CellEndEdit which field was edited.
-        For Each objCell In DataGridView.SelectedCells
-            selectRow = objCell.RowIndex
-            selectColumn = objCell.ColumnIndex
-        Next
+        ' The row and column kept here tell CellEndEdit which field was edited. They come from the
+        ' event: the selection may not have moved to the entered cell yet.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
     End Sub
 
     ''' <summary>

@@ -42,7 +42,7 @@ Partial Class MainForm
     Friend WithEvents Item As System.Windows.Forms.TabPage
     Friend WithEvents setupCanvas As LedColorPlayer.customPanel
     Friend WithEvents setupLibraryItemCanvasBasePanel As System.Windows.Forms.Panel
-    Friend WithEvents setupAutoMapButton As System.Windows.Forms.RadioButton
+    Friend WithEvents setupAutoMapButton As System.Windows.Forms.CheckBox
     Friend WithEvents patchUnivTabControl As System.Windows.Forms.TabControl
     Friend WithEvents univ1 As System.Windows.Forms.TabPage
     Friend WithEvents univ2 As System.Windows.Forms.TabPage

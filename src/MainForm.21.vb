@@ -463,8 +463,10 @@ Partial Public Class MainForm
                         Else
                             sendDayNum = 0
                             ' "PATTERN*" also matches the PATTERN_MAX file removed below. Files
-                            ' are numbered in the order GetFiles returns them.
+                            ' are numbered in name order, so PATTERN003 goes as 3 (GetFiles
+                            ' returns the file system's order).
                             dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\Pattern", "PATTERN*")
+                            Array.Sort(dataMaxFiles, StringComparer.Ordinal)
                             filePathList.Clear()
                             filePathList.AddRange(dataMaxFiles)
 
@@ -629,6 +631,7 @@ Partial Public Class MainForm
                         Else
                             sendDayNum = 0
                             dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\Scene", "SCENE*")
+                            Array.Sort(dataMaxFiles, StringComparer.Ordinal)
                             filePathList.Clear()
                             filePathList.AddRange(dataMaxFiles)
 
@@ -1496,6 +1499,7 @@ Partial Public Class MainForm
                             ' Unlike patterns and scenes, no entry is removed from this list. The
                             ' loop reads dataMaxFiles directly.
                             dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\Chase", "CHASE*")
+                            Array.Sort(dataMaxFiles, StringComparer.Ordinal)
 
                             If dataMaxFiles.Length > 0 Then
                                 sendStep += 1
@@ -1630,6 +1634,7 @@ Partial Public Class MainForm
                         sendDayNum = 0
                         ' SMPTE scenes are the .SMP files in the Scene folder.
                         dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\Scene", "*.SMP")
+                        Array.Sort(dataMaxFiles, StringComparer.Ordinal)
 
                         filePathList.Clear()
                         filePathList.AddRange(dataMaxFiles)
@@ -2178,6 +2183,7 @@ Partial Public Class MainForm
                             sendDayNum = 0
                             ' Every .DAT file in the RDM folder is sent, with no entry removed.
                             dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\RDM", "*.DAT")
+                            Array.Sort(dataMaxFiles, StringComparer.Ordinal)
                             filePathList.Clear()
                             filePathList.AddRange(dataMaxFiles)
 

@@ -401,11 +401,6 @@ Partial Public Class MainForm
     End Sub
 
 
-    Private Sub setupAutoMapButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles setupAutoMapButton.Click
-        ' Inverts Checked on every click so the radio button acts as an on/off toggle.
-        Me.setupAutoMapButton.Checked = Not setupAutoMapButton.Checked
-    End Sub
-
     Private Sub SplitContainer1_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles SplitContainer1.DragOver
         ' Redraws during a drag only after loadComp is set.
         If Me.loadComp Then
@@ -415,7 +410,6 @@ Partial Public Class MainForm
 
     Private Sub SetupLibraryItems_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim setupLibraryItem As SetupLibraryItem
-        Dim i As Integer
         ' A click may land on a child control of a library item; its Parent is then used as the
         ' item.
         If TypeOf sender Is SetupLibraryItem Then
@@ -428,16 +422,8 @@ Partial Public Class MainForm
         ' a missing or non-numeric suffix makes the implicit conversion throw.
         setupLibraryItemGrabIndex = setupLibraryItem.Name.Substring(setupLibraryItem.Name.IndexOf("_"c) + 1) - 1
         setGrabItemParam(setupLibraryItemGrabIndex)
-
-        ' Only the grabbed item keeps a border.
-        For i = 0 To setupLibraryItems.Count - 1
-            If i = setupLibraryItemGrabIndex Then
-                setupLibraryItems(i).BorderStyle = BorderStyle.FixedSingle
-            Else
-                setupLibraryItems(i).BorderStyle = BorderStyle.None
-            End If
-        Next
-
+        ' The borders are set at MouseUp: a BorderStyle change while the button is down can
+        ' recreate the item's window and lose the mouse capture, so the drop would never come.
     End Sub
 
     Private Sub SetupLibraryItems_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)

@@ -838,9 +838,9 @@ Partial Public Class MainForm
 
     End Sub
     Private Sub GroupDataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles GroupDataGridView.CellEnter
-        Dim item As DataGridViewRow = GroupDataGridView.CurrentRow
-        ' Column 0 holds a 1-based group number, while activeGroup is zero-based, so 3 becomes 2.
-        activeGroup = item.Cells(0).Value - 1
+        ' Row i shows group i (updateGroupDataGridView numbers column 0 from 1). The row comes from
+        ' the event: CellEnter can come inside Rows.Add, before the row's values are set.
+        activeGroup = e.RowIndex
 
         refreshGroupView()
     End Sub

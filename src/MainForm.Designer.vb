@@ -179,7 +179,7 @@ Partial Class MainForm
         Me.libraryPanel = New LedColorPlayer.customPanel()
         Me.TabControl5 = New System.Windows.Forms.TabControl()
         Me.Library = New System.Windows.Forms.TabPage()
-        Me.setupAutoMapButton = New System.Windows.Forms.RadioButton()
+        Me.setupAutoMapButton = New System.Windows.Forms.CheckBox()
         Me.setupLibraryItemCanvasBasePanel = New System.Windows.Forms.Panel()
         Me.setupLibraryItemCanvas = New LedColorPlayer.customPanel()
         Me.TabPage2 = New System.Windows.Forms.TabPage()
@@ -1737,7 +1737,6 @@ Partial Class MainForm
         '
         Me.setupAutoMapButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.setupAutoMapButton.Appearance = System.Windows.Forms.Appearance.Button
-        Me.setupAutoMapButton.AutoCheck = False
         Me.setupAutoMapButton.AutoSize = True
         Me.setupAutoMapButton.Location = New System.Drawing.Point(6, 457)
         Me.setupAutoMapButton.Name = "setupAutoMapButton"

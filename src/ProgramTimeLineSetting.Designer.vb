@@ -667,6 +667,7 @@ Partial Class ProgramTimeLineSetting
         Me.RandomEffectPropertyControl.Name = "RandomEffectPropertyControl"
         Me.RandomEffectPropertyControl.Size = New System.Drawing.Size(234, 240)
         Me.RandomEffectPropertyControl.TabIndex = 61
+        Me.RandomEffectPropertyControl.Visible = False
         '
         'WaveEffectPropertyControl
         '
@@ -675,6 +676,7 @@ Partial Class ProgramTimeLineSetting
         Me.WaveEffectPropertyControl.Name = "WaveEffectPropertyControl"
         Me.WaveEffectPropertyControl.Size = New System.Drawing.Size(234, 240)
         Me.WaveEffectPropertyControl.TabIndex = 60
+        Me.WaveEffectPropertyControl.Visible = False
         '
         'ChaseEffectPropertyControl
         '
@@ -683,6 +685,7 @@ Partial Class ProgramTimeLineSetting
         Me.ChaseEffectPropertyControl.Name = "ChaseEffectPropertyControl"
         Me.ChaseEffectPropertyControl.Size = New System.Drawing.Size(234, 240)
         Me.ChaseEffectPropertyControl.TabIndex = 58
+        Me.ChaseEffectPropertyControl.Visible = False
         '
         'UserSimpleColorEffectBasePropertyControl
         '
@@ -694,6 +697,7 @@ Partial Class ProgramTimeLineSetting
         Me.UserSimpleColorEffectBasePropertyControl.Name = "UserSimpleColorEffectBasePropertyControl"
         Me.UserSimpleColorEffectBasePropertyControl.Size = New System.Drawing.Size(234, 242)
         Me.UserSimpleColorEffectBasePropertyControl.TabIndex = 0
+        Me.UserSimpleColorEffectBasePropertyControl.Visible = False
         '
         'SimpleColorObjectPropertyControl
         '
@@ -705,6 +709,7 @@ Partial Class ProgramTimeLineSetting
         Me.SimpleColorObjectPropertyControl.Name = "SimpleColorObjectPropertyControl"
         Me.SimpleColorObjectPropertyControl.Size = New System.Drawing.Size(234, 242)
         Me.SimpleColorObjectPropertyControl.TabIndex = 0
+        Me.SimpleColorObjectPropertyControl.Visible = False
         '
         'RandomFlashEffectPropertyControl
         '
@@ -716,6 +721,7 @@ Partial Class ProgramTimeLineSetting
         Me.RandomFlashEffectPropertyControl.Name = "RandomFlashEffectPropertyControl"
         Me.RandomFlashEffectPropertyControl.Size = New System.Drawing.Size(234, 242)
         Me.RandomFlashEffectPropertyControl.TabIndex = 0
+        Me.RandomFlashEffectPropertyControl.Visible = False
         '
         'ColorFlashEffectPropertyControl
         '
@@ -728,6 +734,7 @@ Partial Class ProgramTimeLineSetting
         Me.ColorFlashEffectPropertyControl.Name = "ColorFlashEffectPropertyControl"
         Me.ColorFlashEffectPropertyControl.Size = New System.Drawing.Size(234, 242)
         Me.ColorFlashEffectPropertyControl.TabIndex = 0
+        Me.ColorFlashEffectPropertyControl.Visible = False
         '
         'RainbowEffectPropertyControl
         '
@@ -736,6 +743,7 @@ Partial Class ProgramTimeLineSetting
         Me.RainbowEffectPropertyControl.Name = "RainbowEffectPropertyControl"
         Me.RainbowEffectPropertyControl.Size = New System.Drawing.Size(234, 240)
         Me.RainbowEffectPropertyControl.TabIndex = 58
+        Me.RainbowEffectPropertyControl.Visible = False
         '
         'UserSimpleColorEffectPropertyControl
         '
@@ -747,6 +755,7 @@ Partial Class ProgramTimeLineSetting
         Me.UserSimpleColorEffectPropertyControl.Name = "UserSimpleColorEffectPropertyControl"
         Me.UserSimpleColorEffectPropertyControl.Size = New System.Drawing.Size(234, 242)
         Me.UserSimpleColorEffectPropertyControl.TabIndex = 0
+        Me.UserSimpleColorEffectPropertyControl.Visible = False
         '
         'SwitchEffectPropertyControl
         '
@@ -754,6 +763,7 @@ Partial Class ProgramTimeLineSetting
         Me.SwitchEffectPropertyControl.Name = "SwitchEffectPropertyControl"
         Me.SwitchEffectPropertyControl.Size = New System.Drawing.Size(234, 240)
         Me.SwitchEffectPropertyControl.TabIndex = 58
+        Me.SwitchEffectPropertyControl.Visible = False
         '
         'simulateColorBox
         '

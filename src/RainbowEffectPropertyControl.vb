@@ -121,19 +121,15 @@ Public Class RainbowEffectPropertyControl
     End Sub
 
     Private Sub DataGridView_CellEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        Dim cell As DataGridViewCell
+        ' The entered cell, from the event: the selection may not have moved to it yet.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
 
-        ' MultiSelect is off, so this loop ends on the single selected cell.
-        For Each cell In DataGridView.SelectedCells
-            selectRow = cell.RowIndex
-            selectColumn = cell.ColumnIndex
-
-            If selectRow = 4 Then
-                inputMode = 1
-            Else
-                inputMode = 0
-            End If
-        Next
+        If selectRow = 4 Then
+            inputMode = 1
+        Else
+            inputMode = 0
+        End If
     End Sub
 
     Private Sub DataGridView_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles DataGridView.CellPainting

@@ -170,24 +170,21 @@ Public Class RandomEffectPropertyControl
     End Sub
 
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        Dim select_cell As DataGridViewCell
-        For Each select_cell In Me.DataGridView.SelectedCells
-            selectRow = select_cell.RowIndex
-            selectColumn = select_cell.ColumnIndex
-            ' inputMode picks both the key filter in DataGridViewTextBox_KeyPress and the parsing
-            ' in CellLeave. 1 means whole numbers, 4 decimals, 3 the mode combo, and 0 timecodes.
-            ' Rows 0 and 9 also get 0 but are read-only.
-            Select Case selectRow
-                Case 5, 10, 11, 12, 13
-                    inputMode = 1
-                Case 6, 7, 8
-                    inputMode = 4
-                Case 4
-                    inputMode = 3
-                Case Else
-                    inputMode = 0
-            End Select
-        Next
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
+        ' inputMode picks both the key filter in DataGridViewTextBox_KeyPress and the parsing
+        ' in CellLeave. 1 means whole numbers, 4 decimals, 3 the mode combo, and 0 timecodes.
+        ' Rows 0 and 9 also get 0 but are read-only.
+        Select Case selectRow
+            Case 5, 10, 11, 12, 13
+                inputMode = 1
+            Case 6, 7, 8
+                inputMode = 4
+            Case 4
+                inputMode = 3
+            Case Else
+                inputMode = 0
+        End Select
     End Sub
 
     Private Sub DataGridView_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles DataGridView.CellPainting

@@ -84,21 +84,17 @@ Public Class RandomFlashEffectPropertyControl
     End Sub
 
     ''' <summary>
-    ''' Keeps the last selected cell for the edit handler. Row 4 switches the key filter to digits
+    ''' Keeps the entered cell for the edit handler. Row 4 switches the key filter to digits
     ''' only.
     ''' </summary>
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        Dim cell As DataGridViewCell
-
-        For Each cell In DataGridView.SelectedCells
-            selectRow = cell.RowIndex
-            selectColumn = cell.ColumnIndex
-            If selectRow = 4 Then
-                inputMode = 1
-            Else
-                inputMode = 0
-            End If
-        Next
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
+        If selectRow = 4 Then
+            inputMode = 1
+        Else
+            inputMode = 0
+        End If
     End Sub
 
     ''' <summary>

@@ -131,16 +131,13 @@ Public Class RdmEventObjectPropertyControl
 
 
   ''' <summary>
-  ''' MultiSelect is off, so this stores the single current cell used by the end-edit handler.
+  ''' Stores the entered cell used by the end-edit handler. It comes from the event: the selection
+  ''' may not have moved to the entered cell yet.
   ''' </summary>
   Private Sub DataGridView_CellEnter(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
 
-    For Each c As DataGridViewCell In Me.DataGridView.SelectedCells
-
-      Me.selectRow = c.RowIndex
-      Me.selectColumn = c.ColumnIndex
-
-    Next c
+    Me.selectRow = e.RowIndex
+    Me.selectColumn = e.ColumnIndex
 
   End Sub
 

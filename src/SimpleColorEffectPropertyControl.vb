@@ -118,20 +118,18 @@ Public Class SimpleColorEffectPropertyControl
     End Sub
 
     ''' <summary>
-    ''' MultiSelect is off, so at most one cell is seen. Rows 6 to 9 hold 0-255 numbers (inputMode
+    ''' Keeps the entered cell, from the event. Rows 6 to 9 hold 0-255 numbers (inputMode
     ''' 1); the rest hold time codes (inputMode 0).
     ''' </summary>
     Private Sub DataGridView_CellEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        For Each dc As DataGridViewCell In DataGridView.SelectedCells
-            selectRow = dc.RowIndex
-            selectColumn = dc.ColumnIndex
-            Select Case selectRow
-                Case 6, 7, 8, 9
-                    inputMode = 1
-                Case Else
-                    inputMode = 0
-            End Select
-        Next
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
+        Select Case selectRow
+            Case 6, 7, 8, 9
+                inputMode = 1
+            Case Else
+                inputMode = 0
+        End Select
     End Sub
 
     Private Sub DataGridView_CellPainting(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles DataGridView.CellPainting

@@ -83,20 +83,18 @@ Public Class SwitchEffectPropertyControl
     End Sub
 
     ''' <summary>
-    ''' With MultiSelect off, this loop records the single selected cell. Rows 0 to 3 get timecode
+    ''' Records the entered cell, from the event. Rows 0 to 3 get timecode
     ''' mode 0 and row 4 gets mode 3. Mode 3 skips key filtering and timecode validation.
     ''' </summary>
     Private Sub DataGridView_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView.CellEnter
 
-        For Each cell As DataGridViewCell In DataGridView.SelectedCells
-            selectRow = cell.RowIndex
-            selectColumn = cell.ColumnIndex
-            inputMode = 0
-            If selectRow = 4 Then
-                'BOOL
-                inputMode = 3
-            End If
-        Next cell
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
+        inputMode = 0
+        If selectRow = 4 Then
+            'BOOL
+            inputMode = 3
+        End If
 
     End Sub
 

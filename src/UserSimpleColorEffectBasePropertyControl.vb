@@ -178,21 +178,18 @@ Public Class UserSimpleColorEffectBasePropertyControl
     ' 備考     : なし
     '----------------------------------------------------------------------
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        ' MultiSelect is off, so at most one cell is visited.
-        For Each objCell As DataGridViewCell In DataGridView.SelectedCells
-            selectRow = objCell.RowIndex
-            selectColumn = objCell.ColumnIndex
+        ' The entered cell, from the event: the selection may not have moved to it yet.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
 
-            ' Rows 0 and 2 leave inputMode unchanged, so it keeps the mode of the last editable
-            ' row entered.
-            Select Case selectRow
-                Case 3, 4, 5, 6
-                    inputMode = 1
-                Case 1
-                    inputMode = 2
-            End Select
-
-        Next
+        ' Rows 0 and 2 leave inputMode unchanged, so it keeps the mode of the last editable
+        ' row entered.
+        Select Case selectRow
+            Case 3, 4, 5, 6
+                inputMode = 1
+            Case 1
+                inputMode = 2
+        End Select
     End Sub
 
     '----------------------------------------------------------------------

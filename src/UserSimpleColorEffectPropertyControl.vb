@@ -86,19 +86,16 @@ Public Class UserSimpleColorEffectPropertyControl
     ' 選択行が変更されたとき
     '-----------------------------------------------------------------------------------------------------------------------------
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        ' MultiSelect is off, so this loop sees at most one cell. If nothing is selected, the
-        ' previous row and column remain.
-        For Each c As DataGridViewCell In DataGridView.SelectedCells
-            selectRow = c.RowIndex
-            selectColumn = c.ColumnIndex
+        ' The entered cell, from the event: the selection may not have moved to it yet.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
 
-            ' Only the end row sets inputMode 1, which changes how a rejected value is restored.
-            If selectRow = 4 Then
-                inputMode = 1
-            Else
-                inputMode = 0
-            End If
-        Next
+        ' Only the end row sets inputMode 1, which changes how a rejected value is restored.
+        If selectRow = 4 Then
+            inputMode = 1
+        Else
+            inputMode = 0
+        End If
     End Sub
 
     '-----------------------------------------------------------------------------------------------------------------------------

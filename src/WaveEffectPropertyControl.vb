@@ -264,30 +264,27 @@ Public Class WaveEffectPropertyControl
     ''' セルが選択された時
     ''' </summary>
     Private Sub DataGridView_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        ' MultiSelect is off, so at most one cell is selected and the loop keeps that cell.
-        For Each i As Windows.Forms.DataGridViewCell In DataGridView.SelectedCells
+        ' The entered cell, from the event: the selection may not have moved to it yet.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
 
-            selectRow = i.RowIndex
-            selectColumn = i.ColumnIndex
-
-            '入力モードを確定
-            Select Case selectRow
-                ' These row numbers must match the order built in setObjectProperty. Rows 0–3, 9
-                ' and 14 fall to time mode, and rows 0, 9 and 14 are read-only.
-                Case 4, 10, 11, 12, 13, 15, 16, 17, 18
-                    '文字列
-                    inputMode = 1
-                Case 5
-                    'enumerate
-                    inputMode = 3
-                Case 6, 7, 8
-                    '文字列(小数)
-                    inputMode = 4
-                Case Else
-                    '文字列（時間）
-                    inputMode = 0
-            End Select
-        Next
+        '入力モードを確定
+        Select Case selectRow
+            ' These row numbers must match the order built in setObjectProperty. Rows 0–3, 9
+            ' and 14 fall to time mode, and rows 0, 9 and 14 are read-only.
+            Case 4, 10, 11, 12, 13, 15, 16, 17, 18
+                '文字列
+                inputMode = 1
+            Case 5
+                'enumerate
+                inputMode = 3
+            Case 6, 7, 8
+                '文字列(小数)
+                inputMode = 4
+            Case Else
+                '文字列（時間）
+                inputMode = 0
+        End Select
     End Sub
 
     ''' <summary>
