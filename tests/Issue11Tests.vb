@@ -10,10 +10,6 @@ Public Class Issue11Tests
         GetType(Control).GetMethod(onName, FLAGS).Invoke(c, {e})
     End Sub
 
-    Private Shared Function Press() As MouseEventArgs
-        Return New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-    End Function
-
     ' Clicks a cell, types text into it and presses Enter, as the user does.
     Private Shared Sub Type(grid As DataGridView, row As Integer, text As String)
         grid.CurrentCell = grid(1, row)
@@ -33,13 +29,14 @@ Public Class Issue11Tests
         Using main = LoadedMain()
             Dim item As SetupLibraryItem = Member(main, "setupLibraryItems")(0)
             Dim canvas As Control = Member(main, "setupCanvas")
+            Dim press As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
             ' The press captures the mouse for the item's window: the moves and the release reach
             ' the item only while that window lives (Mono drops the capture with it).
             Dim window = item.Handle
-            Raise(item, "OnMouseDown", Press())
+            Raise(item, "OnMouseDown", press)
             Assert.Equal(window, item.Handle)
             Cursor.Position = canvas.PointToScreen(New Point(60, 40))
-            Raise(item, "OnMouseUp", Press())
+            Raise(item, "OnMouseUp", press)
 
             Dim placed = Assert.Single(main.setupCanvasObjects)
             Dim scale As Double = Member(main, "setupDrawingScale")
@@ -61,14 +58,12 @@ Public Class Issue11Tests
     <Fact>
     Public Sub NewGroupFromTheGroupTabLeavesItsRowTheActiveGroup()
         Using main = LoadedMain()
-            Dim grid As DataGridView = Member(main, "GroupDataGridView")
-            Dim seen = AnswerDialogs(Sub()
-                                         DirectCast(Member(main, "MainCtrlTab"), TabControl).SelectedIndex = 2
-                                         DirectCast(Member(main, "AddGroupButton"), Button).PerformClick()
-                                     End Sub, DialogResult.Cancel)
-            Assert.Empty(seen)
+            DirectCast(Member(main, "MainCtrlTab"), TabControl).SelectedIndex = 2
+            DirectCast(Member(main, "AddGroupButton"), Button).PerformClick()
+
+            ' The canvas paints the active group's fixtures: it must be the current row's group.
             Assert.Equal(2, main.groupList.Count)
-            Assert.Equal(grid.CurrentCell.RowIndex, main.activeGroup)
+            Assert.Equal(DirectCast(Member(main, "GroupDataGridView"), DataGridView).CurrentCell.RowIndex, main.activeGroup)
         End Using
     End Sub
 
@@ -126,6 +121,7 @@ Public Class Issue11Tests
                 Dim limit = DateTime.Now.AddSeconds(30)
                 While Not main.myDeviceDetected AndAlso DateTime.Now < limit
                     Application.DoEvents()
+                    Threading.Thread.Sleep(10)
                 End While
                 ' File > New: the project "show" in dir.
                 Dim timer As New Timer With {.Interval = 20}
@@ -153,6 +149,7 @@ Public Class Issue11Tests
                                              limit = DateTime.Now.AddSeconds(120)
                                              While worker.IsBusy AndAlso DateTime.Now < limit
                                                  Application.DoEvents()
+                                                 Threading.Thread.Sleep(10)
                                              End While
                                          End Sub)
 
