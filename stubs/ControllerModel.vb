@@ -307,7 +307,7 @@ Public Class ControllerModel
             If rec < 0 OrElse rec + 3 >= patch.Length Then Continue For
             Dim address As Integer = patch(rec) * 256 + patch(rec + 1) - 1
             For k As Integer = 0 To Math.Min(CInt(patch(rec + 2)), 4) - 1
-                If address + k >= 0 AndAlso address + k < 1024 Then levels(address + k) = data(start + 4 + k)
+                If address >= 0 AndAlso address + k < 1024 Then levels(address + k) = data(start + 4 + k)
             Next
         Next
         Store("sim", "LEVELS", -1, True, levels, 0, 1024)
