@@ -4,19 +4,6 @@
 Public Class ControllerConnectionTests
     Inherits ControllerTestBase
 
-    ' File > New: the project "show" in dir, made by CreateProjectWindow.
-    Private Sub NewProject(main As MainForm)
-        AnswerDialogs(Sub() Click(main, "ToolStripMenuItem_File", "ToolStripMenuItem_File_New"),
-                      answer:=Function(f)
-                                  If TypeOf f Is CreateProjectWindow Then
-                                      DirectCast(f, CreateProjectWindow).setProjectName("show")
-                                      DirectCast(Member(f, "saveDirectoryPath"), TextBox).Text = Path.Combine(dir, "show")
-                                  End If
-                                  Return True
-                              End Function)
-        Assert.EndsWith("show.prj", main.filePath)
-    End Sub
-
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
@@ -48,6 +35,28 @@ Public Class ControllerConnectionTests
             Assert.Equal(File.ReadAllBytes(root & "\Pattern\PATTERN_PACK.PAT"), Stored("project", "CBS.bin"))
             ' The pattern and scene counts: PATTERN_MAX then SCENE_MAX.
             Assert.Equal(File.ReadAllBytes(root & "\Pattern\PATTERN_MAX").Concat(File.ReadAllBytes(root & "\Scene\SCENE_MAX")), Stored("project", "MS.bin"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SendProjectStoresEachRdmScheduleUnderItsOwnNumber()
+        Using main = Connected(False)
+            NewProject(main)
+            ' Four RDM schedules, told apart by their titles.
+            Dim schedules As RdmControl = Member(main, "RdmControl")
+            For i = 1 To 3
+                Raise(Member(schedules, "AddEventButton"), "OnClick", EventArgs.Empty)
+            Next
+            For i = 0 To 3
+                schedules.eventTimeLineList(i).myTitle = "S" & (i + 1)
+            Next
+
+            Dim seen = Job(main, "SendProjectBackgroundWorker", Sub() Click(main, "ToolStripMenuItem_Function", "ToolStripMenuItem_Function_SendProject"))
+
+            Assert.Contains("送信処理が完了しました。", seen.Last())
+            For i = 1 To 4
+                Assert.Equal(File.ReadAllBytes(Path.Combine(dir, "show", "RDM", "RDM_SCHEDULE00" & i & ".DAT")), Stored("project", "CES_" & i & ".bin"))
+            Next
         End Using
     End Sub
 

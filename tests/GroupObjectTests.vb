@@ -1,4 +1,5 @@
-' groupObject, as the group tab makes it: its fixtures in address order, as sent to the controller.
+' groupObject, as the group tab makes it: a new group made the active one, its fixtures in address
+' order, as sent to the controller.
 Public Class GroupObjectTests
 
     <Fact>
@@ -14,6 +15,18 @@ Public Class GroupObjectTests
             ' Fixture numbers are canvas positions + 1, big-endian: addr 1 is #1, addr 5 #3, none #2.
             Assert.Equal(New Byte() {0, 1, 0, 3, 0, 2}, sent)
             Assert.Equal(3, group.enableFixtureNum)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewGroupFromTheGroupTabLeavesItsRowTheActiveGroup()
+        Using main = LoadedMain()
+            DirectCast(Member(main, "MainCtrlTab"), TabControl).SelectedIndex = 2
+            DirectCast(Member(main, "AddGroupButton"), Button).PerformClick()
+
+            ' The canvas paints the active group's fixtures: it must be the current row's group.
+            Assert.Equal(2, main.groupList.Count)
+            Assert.Equal(DirectCast(Member(main, "GroupDataGridView"), DataGridView).CurrentCell.RowIndex, main.activeGroup)
         End Using
     End Sub
 

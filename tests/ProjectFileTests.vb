@@ -69,10 +69,6 @@ Public Class ProjectFileTests
         Return main
     End Function
 
-    Private Function Menu(main As MainForm, name As String) As ToolStripMenuItem
-        Return CType(Member(main, name), ToolStripMenuItem)
-    End Function
-
     <Fact>
     Public Sub StartMakesTheHistoryFilesAndShowsEveryTab()
         Using main = Started()

@@ -1,7 +1,8 @@
 Imports System.Text
 
 ' RDM, the RDM tab (RdmControl): the devices searched over the controller and their T/U addresses
-' saved, the RDM schedule checked against the scenes playing on its days, the device list as CSV.
+' saved, the RDM schedule checked against the scenes playing on its days, a schedule command's start
+' typed in its window (RdmEventTimeLineSetting), the device list as CSV.
 Public Class RdmTests
     Inherits ControllerTestBase
 
@@ -53,6 +54,23 @@ Public Class RdmTests
             End With
 
             Assert.Equal({0, 2}, CType(CallPrivate(main, "getPlaySceneList", rdm.eventTimeLineList(0)), List(Of Integer)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RdmScheduleStartTimeTypedMovesTheCommand()
+        Using main = LoadedMain()
+            Dim schedules As RdmControl = Member(main, "RdmControl")
+            Dim schedule = schedules.eventTimeLineList(0)
+            Dim command As New RdmEventObject(0, 100, "", 0)
+            schedule.eventObjectList.Add(command)
+            Using window As New RdmEventTimeLineSetting(main, schedules, schedule)
+                window.Show()
+                ' As a click on the command in the window's timeline does.
+                window.setObjectProperty(command, 0)
+                Type(Member(Member(window, "EventObjectPropertyControl"), "DataGridView"), RdmEventObjectPropertyControl.CELLS.START_TIME, "5")
+                Assert.Equal(5 * window.time_punc, command.StartTime)
+            End Using
         End Using
     End Sub
 

@@ -80,7 +80,7 @@ Public Module TestSupport
     ''' that opens a file dialog after a chosen folder may have been deleted forgets that folder here.
     ''' </summary>
     Public Sub ForgetFileDialogFolder()
-        Dim config As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig")
+        Dim config = GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig")
         If config IsNot Nothing Then config.GetMethod("RemoveClassValue").Invoke(Nothing, {"FileDialog", "LastFolder"})
     End Sub
 
@@ -114,7 +114,27 @@ Public Module TestSupport
 
     ''' <summary>Raises a control's event the way Windows Forms does, through its protected On... method.</summary>
     Public Sub Raise(c As Control, onName As String, e As EventArgs)
-        GetType(Control).GetMethod(onName, FLAGS).Invoke(c, {e})
+        Try
+            c.GetType().GetMethod(onName, FLAGS).Invoke(c, {e})
+        Catch ex As Reflection.TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Sub
+
+    Public Sub Mouse(c As Control, onName As String, x As Integer, y As Integer, Optional clicks As Integer = 1)
+        Raise(c, onName, New MouseEventArgs(MouseButtons.Left, clicks, x, y, 0))
+    End Sub
+
+    Public Function Menu(main As MainForm, name As String) As ToolStripMenuItem
+        Return DirectCast(Member(main, name), ToolStripMenuItem)
+    End Function
+
+    ' Clicks a cell, types text into it and presses Enter, as the user does.
+    Public Sub Type(grid As DataGridView, row As Integer, text As String)
+        grid.CurrentCell = grid(1, row)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+        grid.EndEdit()
     End Sub
 
     ''' <summary>Runs the message loop until done, for at most seconds; then asserts done.</summary>
@@ -142,16 +162,21 @@ Public Module TestSupport
     Public Function AddGroupOfFixtures(main As MainForm, ParamArray addrs() As Integer) As Integer
         Dim items As New List(Of setupObject)
         For Each a In addrs
-            Dim o As New setupObject With {.itemId = 0, .arrayIndex = main.setupCanvasObjects.Count, .addrIndex = a}
-            main.setupCanvasObjects.Add(o)
-            main.fixtureSimulateFillColorList.Add(Color.White)
-            main.fixtureSimulateFillColorAnotherList.Add(0)
-            items.Add(o)
+            items.Add(AddFixture(main, 0, 0, a))
         Next
         Assert.True(main.addNewGroupObject(main.groupList.Count + 1, items, "G"))
         main.addProgramByNewGroup(main.groupList.Count - 1)
         CallPrivate(main, "changeActiveProgram", main.activeProgramIndex, main.activeProgramIndex)
         Return main.groupList.Count - 1
+    End Function
+
+    ' Places a fixture of type 0 (3 channels) at (x, y) in model units, on DMX address index addr.
+    Public Function AddFixture(main As MainForm, x As Double, y As Double, Optional addr As Integer = -1) As setupObject
+        Dim obj As New setupObject With {.itemId = 0, .arrayIndex = main.setupCanvasObjects.Count, .x = x, .y = y, .addrIndex = addr}
+        main.setupCanvasObjects.Add(obj)
+        main.fixtureSimulateFillColorList.Add(Color.White)
+        main.fixtureSimulateFillColorAnotherList.Add(0)
+        Return obj
     End Function
 
 End Module
@@ -184,6 +209,19 @@ Public MustInherit Class ControllerTestBase
     Protected Shared Sub Click(main As MainForm, menu As String, item As String)
         GetType(ToolStripDropDownItem).GetMethod("OnDropDownOpened", FLAGS).Invoke(Member(main, menu), {EventArgs.Empty})
         DirectCast(Member(main, item), ToolStripMenuItem).PerformClick()
+    End Sub
+
+    ' File > New: the project "show" in dir, made by CreateProjectWindow.
+    Protected Sub NewProject(main As MainForm)
+        AnswerDialogs(Sub() Click(main, "ToolStripMenuItem_File", "ToolStripMenuItem_File_New"),
+                      answer:=Function(f)
+                                  If TypeOf f Is CreateProjectWindow Then
+                                      DirectCast(f, CreateProjectWindow).setProjectName("show")
+                                      DirectCast(Member(f, "saveDirectoryPath"), TextBox).Text = Path.Combine(dir, "show")
+                                  End If
+                                  Return True
+                              End Function)
+        Assert.EndsWith("show.prj", main.filePath)
     End Sub
 
     ' MainForm loaded as the program does; PortCheckTimer finds the stand-in USB controller. For

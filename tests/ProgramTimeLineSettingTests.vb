@@ -1,23 +1,7 @@
-Imports System.Reflection
-
-' Issue 13: the pattern editor's switch effect, UW palette and undo of property changes, each
-' reached as the user reaches it, in the editor opened by double-clicking the group's ring.
-Public Class Issue13Tests
-
-    Private Const FLAGS As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    ' Raises a control's event the way Windows Forms does, through its protected On... method.
-    Private Shared Sub Raise(c As Control, onName As String, e As EventArgs)
-        Try
-            c.GetType().GetMethod(onName, FLAGS).Invoke(c, {e})
-        Catch ex As TargetInvocationException
-            Throw ex.InnerException
-        End Try
-    End Sub
-
-    Private Shared Sub Mouse(c As Control, onName As String, x As Integer, y As Integer, Optional clicks As Integer = 1)
-        Raise(c, onName, New MouseEventArgs(MouseButtons.Left, clicks, x, y, 0))
-    End Sub
+' The pattern editor (ProgramTimeLineSetting), opened by double-clicking the group's ring as on the
+' Pattern tab: objects dropped from its palettes, the UW palette, the property grids and the undo and
+' redo of property changes, each reached as the user reaches them.
+Public Class ProgramTimeLineSettingTests
 
     ''' <summary>
     ''' Runs action; each modal window it opens other than the editor is handed to answer, if given,
@@ -25,22 +9,12 @@ Public Class Issue13Tests
     ''' </summary>
     Private Shared Function Answering(action As Action, Optional answer As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New List(Of String)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If f.Modal AndAlso f.Visible AndAlso Not TypeOf f Is ProgramTimeLineSetting AndAlso f.DialogResult = DialogResult.None Then
-                                           seen.Add(f.Text)
-                                           If answer IsNot Nothing Then answer(f)
-                                           f.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            action()
-        Finally
-            timer.Dispose()
-        End Try
+        AnswerDialogs(action, answer:=Function(f)
+                                          If Not f.Visible OrElse TypeOf f Is ProgramTimeLineSetting Then Return False
+                                          seen.Add(f.Text)
+                                          If answer IsNot Nothing Then answer(f)
+                                          Return True
+                                      End Function)
         Return seen
     End Function
 
@@ -234,6 +208,33 @@ Public Class Issue13Tests
                                                           Redo(ed)
                                                           Assert.EndsWith("有", label.Text)
                                                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WavePropertyGridPaintsAndTakesAnEditAfterTheEditorOpens()
+        Using main = LoadedMain()
+            ' The starting group has no fixture: it is given the type an RGB fixture gives it.
+            main.groupList(0).groupType = 0
+            Dim timeline = main.groupProgramTimeLineList(0)
+            Dim wave As New WaveEffect(0, 500)
+            timeline.colorObjectList.Add(wave)
+            Using editor As New ProgramTimeLineSetting(main, main.activeProgramIndex, timeline)
+                editor.Show()
+                ' Every property grid that shows paints (Mono paints the covered ones too).
+                Dim grids = DirectCast(Member(editor, "objectProperty"), Control).Controls.Cast(Of Control).Select(Function(c) DirectCast(Member(c, "DataGridView"), DataGridView))
+                Dim paint As Action = Sub()
+                                          For Each grid In grids.Where(Function(g) g.Visible)
+                                              grid.DrawToBitmap(New Bitmap(grid.Width, grid.Height), grid.ClientRectangle)
+                                          Next
+                                      End Sub
+                paint()
+                ' As a click on the wave in the editor's timeline does.
+                editor.setObjectProperty(wave, Member(editor, "programTimeLine"), 0)
+                paint()
+                Type(Member(Member(editor, "WaveEffectPropertyControl"), "DataGridView"), 6, "2.5")
+                Assert.Equal(2.5F, wave.MoveSpeed)
+            End Using
+        End Using
     End Sub
 
 End Class
