@@ -58,13 +58,25 @@ Partial Public Class ProgramTimeLineSetting
             currentLedObj = programTimeLine.colorObjectList(currentColorFlagB)
 
 
-            ' Types 2 and 8 hold a single flag and color. Types 5 and 6 hold tables indexed by
-            ' slot 1. Any other type keeps its values but is still refreshed below.
+            ' Types 2 and 8 hold a single flag and color, type 7 two (slot 1 the row: 9 move, 14
+            ' after). Types 5 and 6 hold tables indexed by slot 1. Any other type keeps its values
+            ' but is still refreshed below.
             Select Case Common.getEffectType(currentLedObj)
                 Case 2, 8
                     currentLedObj.UserColorFlag = currentColorFlag
                     currentLedObj.BaseColor = Color.FromArgb(currentBaseColor)
                     currentLedObj.Another = currentAnotherColor
+
+                Case 7
+                    If currentUserEffectIndexB = 9 Then
+                        currentLedObj.MoveColorUserColor = currentColorFlag
+                        currentLedObj.MoveColor = Color.FromArgb(currentBaseColor)
+                        currentLedObj.MoveColorAnother = currentAnotherColor
+                    Else
+                        currentLedObj.AfterColorUserColor = currentColorFlag
+                        currentLedObj.AfterColor = Color.FromArgb(currentBaseColor)
+                        currentLedObj.AfterColorAnother = currentAnotherColor
+                    End If
 
                 Case 5, 6
 

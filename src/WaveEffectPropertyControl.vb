@@ -1082,6 +1082,7 @@ Public Class WaveEffectPropertyControl
                                         paramBuf.parameterBuffer.Add(viewObject.MoveColorUserColor)
                                         paramBuf.parameterBuffer.Add(viewObject.MoveColor.ToArgb)
                                         paramBuf.parameterBuffer.Add(viewObject.MoveColorAnother)
+                                        settingView.addUndoObject(paramBuf)
                                         ' The grid is rebuilt so the row labels and channel values
                                         ' show the new colour.
                                         setObjectProperty(viewObject, programList, viewObjectId)
@@ -1104,6 +1105,7 @@ Public Class WaveEffectPropertyControl
                                         paramBuf.parameterBuffer.Add(viewObject.AfterColorUserColor)
                                         paramBuf.parameterBuffer.Add(viewObject.AfterColor.ToArgb)
                                         paramBuf.parameterBuffer.Add(viewObject.AfterColorAnother)
+                                        settingView.addUndoObject(paramBuf)
                                         setObjectProperty(viewObject, programList, viewObjectId)
                                     End If
                                 End If

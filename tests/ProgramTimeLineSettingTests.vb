@@ -197,6 +197,25 @@ Public Class ProgramTimeLineSettingTests
     End Sub
 
     <Fact>
+    Public Sub UserColourChosenForAWaveMoveColourIsUndoneAndRedone()
+        Dim wave As New WaveEffect(0, 1000) With {.MoveColor = Color.White, .MoveColorUserColor = -1}
+        Dim red As New UserSimpleColorEffectBase With {.EffectName = "red", .BaseColor = Color.FromArgb(255, 0, 0)}
+        InEditor(0, {wave}, Sub(ed)
+                                Pick(ed)
+                                Dim grid As DataGridView = Member(Member(ed, "WaveEffectPropertyControl"), "DataGridView")
+                                grid.CurrentCell = grid(1, 9)
+                                Answering(Sub() Raise(grid, "OnDoubleClick", EventArgs.Empty),
+                                          Sub(f) If TypeOf f Is ChoiseUserColorOrPalette Then DirectCast(Member(f, "ChoiseRadioButton_2"), RadioButton).Checked = True)
+                                Assert.Equal(0, wave.MoveColorUserColor)
+
+                                Undo(ed)
+                                Assert.Equal({-1, Color.White.ToArgb()}, {wave.MoveColorUserColor, wave.MoveColor.ToArgb()})
+                                Redo(ed)
+                                Assert.Equal({0, red.BaseColor.ToArgb()}, {wave.MoveColorUserColor, wave.MoveColor.ToArgb()})
+                            End Sub, red)
+    End Sub
+
+    <Fact>
     Public Sub LoopLabelFollowsUndoAndRedoOfALoop()
         InEditor(0, {New SimpleColorEffect(0, 1000)}, Sub(ed)
                                                           Pick(ed)
