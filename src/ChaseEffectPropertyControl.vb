@@ -522,7 +522,8 @@ Public Class ChaseEffectPropertyControl
 
             DataGridView.Rows(4).Cells(selectColumn).Value = Common.timeCodeIntegerToString(viewObject.FadeTime, main.time_punc, "H:m:s:x", False)
 
-            updatePropertyColorCell()
+            ' The rows are rebuilt once the grid has finished with the key that ended the edit.
+            Me.BeginInvoke(New MethodInvoker(AddressOf updatePropertyColorCell))
         End If
 
         'undo グループオブジェクトの配列情報を保存

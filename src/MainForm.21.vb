@@ -462,13 +462,14 @@ Partial Public Class MainForm
                             sendStep += 4
                         Else
                             sendDayNum = 0
-                            ' "PATTERN*" also matches the PATTERN_MAX file removed below. Files
-                            ' are numbered in name order, so PATTERN003 goes as 3 (GetFiles
-                            ' returns the file system's order).
+                            ' "PATTERN*" also matches the pack files, left out here, and the
+                            ' PATTERN_MAX file removed below. Files are numbered in name order, so
+                            ' PATTERN003 goes as 3 (GetFiles returns the file system's order).
                             dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\Pattern", "PATTERN*")
                             Array.Sort(dataMaxFiles, StringComparer.Ordinal)
                             filePathList.Clear()
                             filePathList.AddRange(dataMaxFiles)
+                            filePathList.RemoveAll(Function(f) System.IO.Path.GetFileName(f).Contains("_PACK"))
 
 
                             'パターン最大設定ファイル削除
@@ -634,6 +635,7 @@ Partial Public Class MainForm
                             Array.Sort(dataMaxFiles, StringComparer.Ordinal)
                             filePathList.Clear()
                             filePathList.AddRange(dataMaxFiles)
+                            filePathList.RemoveAll(Function(f) System.IO.Path.GetFileName(f).Contains("_PACK"))
 
                             'シーン最大設定ファイル削除
                             For i As Integer = 0 To filePathList.Count - 1 Step 1
@@ -1496,9 +1498,9 @@ Partial Public Class MainForm
                             sendStep += 4
                         Else
                             sendDayNum = 0
-                            ' Unlike patterns and scenes, no entry is removed from this list. The
-                            ' loop reads dataMaxFiles directly.
+                            ' The pack files are left out; the loop reads dataMaxFiles directly.
                             dataMaxFiles = System.IO.Directory.GetFiles(dataMaxFilePath + "\Chase", "CHASE*")
+                            dataMaxFiles = Array.FindAll(dataMaxFiles, Function(f) Not System.IO.Path.GetFileName(f).Contains("_PACK"))
                             Array.Sort(dataMaxFiles, StringComparer.Ordinal)
 
                             If dataMaxFiles.Length > 0 Then

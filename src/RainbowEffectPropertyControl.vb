@@ -423,7 +423,8 @@ Public Class RainbowEffectPropertyControl
                     ' typed text.
                     DataGridView.Rows(4).Cells(selectColumn).Value = viewObject.ColorTable.Count
 
-                    updatePropertyColorCell()
+                    ' The rows are rebuilt once the grid has finished with the key that ended the edit.
+                    Me.BeginInvoke(New MethodInvoker(AddressOf updatePropertyColorCell))
                 End If
 
                 ' 設定終了

@@ -61,6 +61,29 @@ Public Class ControllerConnectionTests
     End Sub
 
     <Fact>
+    Public Sub SendProjectForAV500ControllerStoresOnlyTheNumberedPatternSceneAndChaseFiles()
+        Using main = Connected(True)
+            NewProject(main)
+            ' v5.0.0 (DMX-R), the second entry of the target list.
+            Dim seen = Job(main, "SendProjectBackgroundWorker", Sub() Click(main, "ToolStripMenuItem_Function", "ToolStripMenuItem_Function_SendProject"),
+                           Function(f)
+                               If TypeOf f Is SelectLediocVersionWindow Then CType(Member(f, "LediocVersionComboBox"), ComboBox).SelectedIndex = 1
+                               Return True
+                           End Function)
+
+            Assert.Contains("送信処理が完了しました。", seen.Last())
+            For Each kind In {({"Pattern", "PATTERN", "CPS"}), ({"Scene", "SCENE", "CSS"}), ({"Chase", "CHASE", "CCS"})}
+                ' The convert writes the numbered files (PATTERN001, ...) beside the pack files.
+                Dim numbered = Directory.GetFiles(Path.Combine(dir, "show", kind(0)), kind(1) & "*").Where(Function(f) Not Path.GetFileName(f).Contains("_")).OrderBy(Function(f) f, StringComparer.Ordinal).ToList()
+                Dim expected = Enumerable.Range(1, numbered.Count).Select(Function(i) kind(2) & "_" & i & ".bin").ToList()
+                Assert.Equal(expected, Directory.GetFiles(Path.Combine(controllerDir, "project"), kind(2) & "_*").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+                Assert.Equal(numbered.Select(Function(f) File.ReadAllBytes(f)), expected.Select(Function(f) Stored("project", f)))
+            Next
+            Assert.True(File.Exists(Path.Combine(controllerDir, "project", "CPS_1.bin")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ControllerNotReadyStopsTheSendBeforeAnyFile()
         Using main = Connected(True)
             NewProject(main)

@@ -92,6 +92,18 @@ Public Class ProgramTimeLineSettingTests
         Raise(grid, "OnCellEndEdit", New DataGridViewCellEventArgs(1, row))
     End Sub
 
+    ''' <summary>Types value into row of the named property control's grid and presses Enter, through the grid's own key handling.</summary>
+    Private Shared Function EditWithEnter(ed As ProgramTimeLineSetting, control As String, row As Integer, value As String) As DataGridView
+        Dim grid As DataGridView = Member(Member(ed, control), "DataGridView")
+        grid.CurrentCell = grid(1, row)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = value
+        CallPrivate(grid, "ProcessDialogKey", Keys.Enter)
+        Application.DoEvents()
+        Assert.True(ed.Visible)
+        Return grid
+    End Function
+
     ' Ctrl+Z and Ctrl+Y in the editor.
     Private Shared Sub Undo(ed As ProgramTimeLineSetting)
         Raise(ed, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.Z))
@@ -167,13 +179,25 @@ Public Class ProgramTimeLineSettingTests
         Dim chase As New ChaseEffect(0, 1000)
         InEditor(0, {chase}, Sub(ed)
                                  Pick(ed)
-                                 Edit(ed, "ChaseEffectPropertyControl", 8, "3")
+                                 Dim grid = EditWithEnter(ed, "ChaseEffectPropertyControl", 8, "3")
+                                 Assert.Equal(9 + 3, grid.Rows.Count)
                                  Undo(ed)
                                  Assert.Equal({1, 0, 1}, {chase.ColorTable.Count, ed.undoList.Count, ed.redoList.Count})
                                  Assert.False(ed.fRunUnRedo)
                                  Redo(ed)
                                  Assert.Equal(3, chase.ColorTable.Count)
                              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RainbowColourCountConfirmedWithEnterRebuildsTheColourRows()
+        Dim rainbow As New RainbowEffect(0, 1000)
+        InEditor(0, {rainbow}, Sub(ed)
+                                   Pick(ed)
+                                   Assert.Equal(5 + 3, EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "3").Rows.Count)
+                                   Assert.Equal(5 + 1, EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "1").Rows.Count)
+                                   Assert.Equal(1, rainbow.ColorTable.Count)
+                               End Sub)
     End Sub
 
     <Fact>

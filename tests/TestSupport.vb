@@ -147,12 +147,15 @@ Public Module TestSupport
         Assert.True(done())
     End Sub
 
-    ''' <summary>Runs a job that main's BackgroundWorker worker carries out; returns the dialogs, the last one the result.</summary>
-    Public Function Job(main As MainForm, worker As String, start As Action) As List(Of String)
+    ''' <summary>
+    ''' Runs a job that main's BackgroundWorker worker carries out, its dialogs answered as AnswerDialogs
+    ''' does; returns the dialogs, the last one the result.
+    ''' </summary>
+    Public Function Job(main As MainForm, worker As String, start As Action, Optional answer As Func(Of Form, Boolean) = Nothing) As List(Of String)
         Return AnswerDialogs(Sub()
                                  start()
                                  Pump(Function() Not DirectCast(Member(main, worker), ComponentModel.BackgroundWorker).IsBusy, 120)
-                             End Sub)
+                             End Sub, answer:=answer)
     End Function
 
     ''' <summary>
