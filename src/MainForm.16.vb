@@ -103,9 +103,9 @@ Partial Public Class MainForm
 
                         If j = programTimeLineListBase.Item(i2).Item(i).colorObjectList.Count - 1 Then
                             ' The last chase on a group line has no following object to end
-                            ' it, so it is treated as running to 23:59:59 and overlaps every
-                            ' later chase on other lines.
-                            endTime = Common.timeCodeStringToInteger("23:59:59." + time_punc, time_punc)
+                            ' it, so it is treated as running to the end of the day (23:59:59
+                            ' and time_punc frames) and overlaps every later chase on other lines.
+                            endTime = Common.timeCodeStringToInteger("23:59:59." & time_punc, time_punc)
                         Else
                             Dim nextObject As Object = programTimeLineListBase.Item(i2).Item(i).colorObjectList.Item(j + 1)
                             ' Otherwise a chase ends where the next object on the same line

@@ -61,9 +61,11 @@ Public Class ControllerConnectionTests
     End Sub
 
     <Fact>
-    Public Sub SendProjectForAV500ControllerStoresOnlyTheNumberedPatternSceneAndChaseFiles()
+    Public Sub SendProjectWithAChaseForAV500ControllerStoresOnlyTheNumberedPatternSceneAndChaseFiles()
         Using main = Connected(True)
             NewProject(main)
+            ' A chase, the last object of its group's line.
+            main.programTimeLineListBase(0)(AddGroupOfFixtures(main, 0, 3)).colorObjectList.Add(New ChaseEffect(0, 1000))
             ' v5.0.0 (DMX-R), the second entry of the target list.
             Dim seen = Job(main, "SendProjectBackgroundWorker", Sub() Click(main, "ToolStripMenuItem_Function", "ToolStripMenuItem_Function_SendProject"),
                            Function(f)
@@ -79,7 +81,7 @@ Public Class ControllerConnectionTests
                 Assert.Equal(expected, Directory.GetFiles(Path.Combine(controllerDir, "project"), kind(2) & "_*").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
                 Assert.Equal(numbered.Select(Function(f) File.ReadAllBytes(f)), expected.Select(Function(f) Stored("project", f)))
             Next
-            Assert.True(File.Exists(Path.Combine(controllerDir, "project", "CPS_1.bin")))
+            Assert.True(File.Exists(Path.Combine(controllerDir, "project", "CCS_1.bin")))
         End Using
     End Sub
 
