@@ -28,36 +28,21 @@ Public Class ProjectFileTests
     ''' opens openPath. Returns the texts of the dialogs.
     ''' </summary>
     Private Function Answer(action As Action, Optional projectName As String = "Show", Optional result As DialogResult = DialogResult.OK, Optional openPath As String = Nothing) As List(Of String)
-        Dim seen As New List(Of String)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If f.Modal AndAlso f.DialogResult = DialogResult.None Then
-                                           If f.GetType().Name = "DialogForm" Then
-                                               ' Its buttons click only once it is shown.
-                                               If f.Visible Then
-                                                   f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "" OrElse c.Text = openPath).Text = openPath
-                                                   f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-                                               End If
-                                               Continue For
-                                           End If
-                                           If TypeOf f Is CreateProjectWindow Then
-                                               f.GetType().GetField("path", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(f, Path.Combine(tempDir, "p"))
-                                               f.Controls.Find("projectNameTextBox", True)(0).Text = projectName
-                                           End If
-                                           seen.Add(f.Text & " " & String.Join(" ", Texts(f)))
-                                           f.DialogResult = result
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            action()
-        Finally
-            timer.Stop()
-            timer.Dispose()
-        End Try
-        Return seen
+        Return AnswerDialogs(action, result, Function(f)
+                                                 If f.GetType().Name = "DialogForm" Then
+                                                     ' Its buttons click only once it is shown.
+                                                     If f.Visible Then
+                                                         f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "" OrElse c.Text = openPath).Text = openPath
+                                                         f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                                     End If
+                                                     Return False
+                                                 End If
+                                                 If TypeOf f Is CreateProjectWindow Then
+                                                     f.GetType().GetField("path", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(f, Path.Combine(tempDir, "p"))
+                                                     f.Controls.Find("projectNameTextBox", True)(0).Text = projectName
+                                                 End If
+                                                 Return True
+                                             End Function)
     End Function
 
     Private Function Started() As MainForm
