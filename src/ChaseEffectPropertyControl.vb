@@ -318,6 +318,8 @@ Public Class ChaseEffectPropertyControl
 
         Try
             inputText = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
+            ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+            If inputText = "" Then inputText = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
             ' An empty cell counts as a rejected edit, and the previous value is put back.
             If inputText Is Nothing Then
                 focusOutFlag = True
@@ -710,6 +712,13 @@ Public Class ChaseEffectPropertyControl
 
             End If
         End Using
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     '   DataGridView EditingControlShowing Process

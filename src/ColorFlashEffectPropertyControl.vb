@@ -316,6 +316,8 @@ Public Class ColorFlashEffectPropertyControl
             DataGridView.UpdateCellValue(selectColumn, selectRow)
             Try
                 tempData = DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If tempData = "" Then tempData = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 If tempData Is Nothing Then
                     errorFlag = True
                     Exit Try
@@ -671,6 +673,13 @@ Public Class ColorFlashEffectPropertyControl
                 End If
             End If
         End Using
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     Private Sub DataGridView_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles DataGridView.EditingControlShowing

@@ -202,6 +202,8 @@ Partial Class eventObjectPropertyControl
             '入力冒頭nullチェック
             Try
                 beforeTimeCodeStr = DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If beforeTimeCodeStr = "" Then beforeTimeCodeStr = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' A cell that was emptied reads back as Nothing and counts as bad input.
                 If beforeTimeCodeStr Is Nothing Then
                     badInputFlag = True

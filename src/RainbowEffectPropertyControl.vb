@@ -266,6 +266,8 @@ Public Class RainbowEffectPropertyControl
             DataGridView.UpdateCellValue(selectColumn, selectRow)
             Try
                 inputNum = CStr(DataGridView.Rows(selectRow).Cells(selectColumn).Value)
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If inputNum = "" Then inputNum = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
 
                 ' A cell left empty reads as Nothing and is rejected, which puts the old value
                 ' back.
@@ -636,6 +638,13 @@ Public Class RainbowEffectPropertyControl
             End If
         End Using
 
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     Private Sub DataGridView_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles DataGridView.EditingControlShowing

@@ -381,6 +381,8 @@ Public Class RandomEffectPropertyControl
             DataGridView.UpdateCellValue(selectColumn, selectRow)
             Try
                 str = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If str = "" Then str = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' A cell left with no value reads as Nothing, and the old value is put back.
                 If str Is Nothing Then
                     error_flag = True
@@ -790,6 +792,13 @@ endpoint:
                 End If
             End If
         End Using
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     Private Sub DataGridView_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles DataGridView.EditingControlShowing

@@ -214,6 +214,8 @@ Public Class RandomFlashEffectPropertyControl
                 Dim newVal As String
 
                 newVal = Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If newVal = "" Then newVal = Nothing : Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' An emptied cell counts as an error and the old value is put back.
                 If newVal Is Nothing Then
                     isError = True
@@ -396,6 +398,13 @@ Public Class RandomFlashEffectPropertyControl
             b = cell.RowIndex
             a = cell.ColumnIndex
         Next
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     ''' <summary>

@@ -201,10 +201,13 @@ Public Class RdmEventObjectPropertyControl
       Try
 
         textBoxStr = CType(Me.DataGridView.Rows(Me.selectRow).Cells(Me.selectColumn).Value, String)
+        ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+        If textBoxStr = "" Then textBoxStr = Nothing : Me.DataGridView.Rows(Me.selectRow).Cells(Me.selectColumn).Value = Nothing
 
-        ' A cleared cell yields Nothing and is treated as an input error.
+        ' A cleared cell yields Nothing and is treated as an input error; the old time goes back.
         If textBoxStr Is Nothing Then
           fInputError = True
+          Exit Try
         Else
           timeStr = Common.analyzeStringToTimeCode(textBoxStr, settingView.time_punc)
 

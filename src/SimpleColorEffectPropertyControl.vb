@@ -300,6 +300,8 @@ Public Class SimpleColorEffectPropertyControl
                 .UpdateCellValue(selectColumn, selectRow)
                 Try
                     currentValue = DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                    ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                    If currentValue = "" Then currentValue = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                     If currentValue Is Nothing Then
                         errorflag = True
                         Exit Try
@@ -615,6 +617,13 @@ Public Class SimpleColorEffectPropertyControl
                 End If
             End If
         End If
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     Private Sub DataGridView_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles DataGridView.EditingControlShowing

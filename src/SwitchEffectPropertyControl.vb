@@ -232,6 +232,8 @@ Public Class SwitchEffectPropertyControl
             Try
 
                 strHoldValue = DataGridView.Rows.Item(selectRow).Cells(selectColumn).Value
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If strHoldValue = "" Then strHoldValue = Nothing : DataGridView.Rows.Item(selectRow).Cells(selectColumn).Value = Nothing
                 If strHoldValue Is Nothing Then
                     bRollbackFlag = True
                 Else

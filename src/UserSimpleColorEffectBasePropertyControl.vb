@@ -259,6 +259,8 @@ Public Class UserSimpleColorEffectBasePropertyControl
             Try
                 With DataGridView
                     input_str = .Rows(selectRow).Cells(selectColumn).Value
+                    ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                    If input_str = "" Then input_str = Nothing : .Rows(selectRow).Cells(selectColumn).Value = Nothing
 
                     ' Empty input reverts to the old value, so the name cannot be cleared and a
                     ' colour cannot be blanked.
@@ -509,6 +511,13 @@ Public Class UserSimpleColorEffectBasePropertyControl
             End If
         End If
 
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     ''' <summary>

@@ -233,6 +233,8 @@ Public Class UserSimpleColorEffectPropertyControl
             Try
                 ' An empty cell gives Nothing and goes straight to the restore path.
                 Dim strValue As String = DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If strValue = "" Then strValue = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
 
                 If strValue Is Nothing Then
                     answerError = True

@@ -595,6 +595,8 @@ Public Class WaveEffectPropertyControl
 
             Try
                 str = DataGridView.Rows(CInt(selectRow)).Cells(CInt(selectColumn)).Value
+                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                If str = "" Then str = Nothing : DataGridView.Rows(CInt(selectRow)).Cells(CInt(selectColumn)).Value = Nothing
                 ' A committed cell with no value counts as an error and reverts.
                 If str Is Nothing Then
                     fError = True
@@ -1281,6 +1283,13 @@ Public Class WaveEffectPropertyControl
                 End If
             End If
         End Using
+    End Sub
+
+    Private Sub DataGridView_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles DataGridView.CellBeginEdit
+        ' A number is edited as text, as .NET parses these cells, so the end-edit checks see the input.
+        With DataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            .Value = CStr(.Value)
+        End With
     End Sub
 
     ''' <summary>

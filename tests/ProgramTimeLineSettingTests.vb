@@ -95,10 +95,7 @@ Public Class ProgramTimeLineSettingTests
     ''' <summary>Types value into row of the named property control's grid and presses Enter, through the grid's own key handling.</summary>
     Private Shared Function EditWithEnter(ed As ProgramTimeLineSetting, control As String, row As Integer, value As String) As DataGridView
         Dim grid As DataGridView = Member(Member(ed, control), "DataGridView")
-        grid.CurrentCell = grid(1, row)
-        grid.BeginEdit(True)
-        grid.EditingControl.Text = value
-        CallPrivate(grid, "ProcessDialogKey", Keys.Enter)
+        Type(grid, row, value)
         Application.DoEvents()
         Assert.True(ed.Visible)
         Return grid
@@ -190,14 +187,35 @@ Public Class ProgramTimeLineSettingTests
     End Sub
 
     <Fact>
-    Public Sub RainbowColourCountConfirmedWithEnterRebuildsTheColourRows()
+    Public Sub RainbowColourCountConfirmedWithEnterRebuildsTheColourRowsAndAZeroOrEmptiedCountIsRefused()
         Dim rainbow As New RainbowEffect(0, 1000)
         InEditor(0, {rainbow}, Sub(ed)
                                    Pick(ed)
                                    Assert.Equal(5 + 3, EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "3").Rows.Count)
-                                   Assert.Equal(5 + 1, EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "1").Rows.Count)
-                                   Assert.Equal(1, rainbow.ColorTable.Count)
+                                   Dim grid = EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "1")
+                                   Assert.Equal({1, 5 + 1}, {rainbow.ColorTable.Count, grid.Rows.Count})
+                                   ' 0 is refused with the program's message, and so is the emptied cell after it.
+                                   Dim said As New List(Of String)
+                                   Answering(Sub()
+                                                 EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "0")
+                                                 EditWithEnter(ed, "RainbowEffectPropertyControl", 4, "")
+                                             End Sub, Sub(f) said.AddRange(Texts(f)))
+                                   Assert.Contains("0以下の数値は入力できません。", String.Join(" ", said))
+                                   Assert.Equal({"1", "1"}, {CStr(rainbow.ColorTable.Count), CStr(grid(1, 4).Value)})
                                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ColourValueOutOfRangeIsRefusedWithTheProgramsMessage()
+        Dim colour As New SimpleColorEffect(0, 1000) With {.BaseColor = Color.FromArgb(100, 50, 0)}
+        InEditor(0, {colour}, Sub(ed)
+                                  Pick(ed)
+                                  Dim said As New List(Of String)
+                                  Dim grid As DataGridView = Nothing
+                                  Answering(Sub() grid = EditWithEnter(ed, "SimpleColorObjectPropertyControl", 6, "300"), Sub(f) said.AddRange(Texts(f)))
+                                  Assert.Contains("入力された値が規定値外です。", String.Join(" ", said))
+                                  Assert.Equal({"100", "100"}, {CStr(colour.BaseColor.R), CStr(grid(1, 6).Value)})
+                              End Sub)
     End Sub
 
     <Fact>

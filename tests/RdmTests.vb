@@ -58,7 +58,7 @@ Public Class RdmTests
     End Sub
 
     <Fact>
-    Public Sub RdmScheduleStartTimeTypedMovesTheCommand()
+    Public Sub RdmScheduleStartTimeTypedMovesTheCommandAndAnEmptiedStartIsRefused()
         Using main = LoadedMain()
             Dim schedules As RdmControl = Member(main, "RdmControl")
             Dim schedule = schedules.eventTimeLineList(0)
@@ -68,8 +68,12 @@ Public Class RdmTests
                 window.Show()
                 ' As a click on the command in the window's timeline does.
                 window.setObjectProperty(command, 0)
-                Type(Member(Member(window, "EventObjectPropertyControl"), "DataGridView"), RdmEventObjectPropertyControl.CELLS.START_TIME, "5")
+                Dim grid As DataGridView = Member(Member(window, "EventObjectPropertyControl"), "DataGridView")
+                Type(grid, RdmEventObjectPropertyControl.CELLS.START_TIME, "5")
                 Assert.Equal(5 * window.time_punc, command.StartTime)
+                Dim shown = grid(1, RdmEventObjectPropertyControl.CELLS.START_TIME).Value
+                Assert.Empty(AnswerDialogs(Sub() Type(grid, RdmEventObjectPropertyControl.CELLS.START_TIME, "")))
+                Assert.Equal({CStr(5 * window.time_punc), shown}, {CStr(command.StartTime), grid(1, RdmEventObjectPropertyControl.CELLS.START_TIME).Value})
             End Using
         End Using
     End Sub

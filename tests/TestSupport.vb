@@ -129,12 +129,12 @@ Public Module TestSupport
         Return DirectCast(Member(main, name), ToolStripMenuItem)
     End Function
 
-    ' Clicks a cell, types text into it and presses Enter, as the user does.
+    ' Clicks a cell, types text into it and presses Enter, through the grid's own key handling.
     Public Sub Type(grid As DataGridView, row As Integer, text As String)
         grid.CurrentCell = grid(1, row)
         grid.BeginEdit(True)
         grid.EditingControl.Text = text
-        grid.EndEdit()
+        CallPrivate(grid, "ProcessDialogKey", Keys.Enter)
     End Sub
 
     ''' <summary>Runs the message loop until done, for at most seconds; then asserts done.</summary>
