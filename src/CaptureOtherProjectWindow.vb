@@ -198,7 +198,7 @@ Public Class CaptureOtherProjectWindow
         ' gives projectVersion 17. Every version branch below compares against this number.
         tmp_int_project_version = Integer.Parse(strList2(0) & strList2(1))
         projectVersion = tmp_int_project_version
-        If tmp_project_version > myLimitFileVersion Then
+        If tmp_int_project_version > myLimitFileVersion Then
             Common.showOkDialog("", "バージョンが新しいプロジェクトデータであるため開くことが出来ません。")
             Return False
         End If
@@ -968,6 +968,10 @@ Public Class CaptureOtherProjectWindow
         Dim destuserColorObject As UserSimpleColorEffectBase
         Dim uObj As UserSimpleColorEffectBase
         Dim i, j As Integer
+        Dim firstNewColor(addUserColorList.Count - 1) As Integer
+        For i = 0 To addUserColorList.Count - 1
+            firstNewColor(i) = addUserColorList(i).Count
+        Next
         For i = 0 To programTimeLineListBase(index).Count - 1
             With programTimeLineListBase(index)(i)
                 If .colorObjectList.Count > 0 Then
@@ -1057,7 +1061,7 @@ Public Class CaptureOtherProjectWindow
         ' Only colors with no isEquals match in the destination list of the same group type
         ' produce a warning. The names table is read at i + 1 for group type i.
         For i = 0 To addUserColorList.Count - 1
-            For j = 0 To addUserColorList(i).Count - 1
+            For j = firstNewColor(i) To addUserColorList(i).Count - 1
                 If searchDestUserColor(i, addUserColorList(i)(j)) = -1 Then
                     errorText += "取り込み予定のパターンで使用されているグループタイプ[" & main.GroupTypeNameTables(i + 1) & "]のユーザーカラー[" & addUserColorList(i)(j).EffectName & "]は取り込み先に存在しない為、取り込み処理時に追加されます。" & vbCrLf
                 End If
