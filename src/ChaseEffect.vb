@@ -537,7 +537,7 @@ Public Class ChaseEffect
                     beforeAnotherData = beforeAnother(g)
                 Else
                     beforeColor = simulateColorList(chaseStep - 1)
-                    beforeAnotherData = beforeAnother(g)
+                    beforeAnotherData = simulateAnotherList(chaseStep - 1)
                 End If
                 '開始点からフェードがある場合
                 If currentFade > 0 Then
@@ -748,7 +748,7 @@ Public Class ChaseEffect
         ' Fixtures map to segments by integer division. With width 3, fixtures 0-2 read segment 0.
         k = fixtureIndex \ FixtureWidth
         ' Returns black until createChaseSimulateFixtureColorData has filled the lists.
-        If (chaseFirstSimulateFixtureColorData.Count = 0) Or (chaseFirstSimulateFixtureColorData(k).Count = 0) Or (chaseSimulateFixtureColorData.Count = 0) Then
+        If (chaseFirstSimulateFixtureColorData.Count = 0) OrElse (chaseFirstSimulateFixtureColorData(k).Count = 0) OrElse (chaseSimulateFixtureColorData.Count = 0) Then
             Return Color.Black
         End If
 
@@ -773,7 +773,7 @@ Public Class ChaseEffect
         Dim k, l As Integer
         Dim returnAnother As Integer = 0
         k = fixtureIndex \ FixtureWidth
-        If (chaseFirstSimulateFixtureColorData.Count = 0) Or (chaseFirstSimulateFixtureColorAnotherData(k).Count = 0) Or (chaseSimulateFixtureColorAnotherData.Count = 0) Then
+        If (chaseFirstSimulateFixtureColorData.Count = 0) OrElse (chaseFirstSimulateFixtureColorAnotherData(k).Count = 0) OrElse (chaseSimulateFixtureColorAnotherData.Count = 0) Then
             Return 0
         End If
 
