@@ -191,19 +191,25 @@ Public Class ChaseEffectPropertyControl
                 '背景を塗る
                 If bColor Then
                     ' Width and height minus 2 keep the grid line between cells visible.
-                    g.FillRectangle(New SolidBrush(cellColor), _
-                        e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using fillBrush As New SolidBrush(cellColor)
+                        g.FillRectangle(fillBrush, _
+                            e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
                     If paletteType = 4 Then
                         cellColor = Common.getColorFromLavel(Color.White, viewObject.ColorTable(index).G)
 
                         ' A 10x10 square centred in the cell: X + Width/2 - 5.
-                        g.FillRectangle(New SolidBrush(cellColor), _
-                            e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using centerBrush As New SolidBrush(cellColor)
+                            g.FillRectangle(centerBrush, _
+                                e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(Pens.Black, _
                             e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     ElseIf paletteType = 1 And Not (programList.anotherType = -1) Or paletteType = 2 Then
-                        g.FillRectangle(New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.AnotherTable(index))), _
-                            e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using anotherBrush As New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.AnotherTable(index)))
+                            g.FillRectangle(anotherBrush, _
+                                e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(Pens.Black, _
                             e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     End If
@@ -220,6 +226,7 @@ Public Class ChaseEffectPropertyControl
                         Dim colorUserStr As String = settingView.userEffectList(viewObject.UserColorFlags(index)).EffectName
                         Dim centerColor As New SolidBrush(Common.ToBackColor(cellColor))
                         Common.drawStringTopCenter(g, newFont, centerColor, colorUserStr, e.CellBounds.X + e.CellBounds.Width / 2, e.CellBounds.Y + 5)
+                        centerColor.Dispose()
                     End If
 
                     e.Paint(e.ClipBounds, _PaintParts)
@@ -233,9 +240,13 @@ Public Class ChaseEffectPropertyControl
             ' Column 0 never shows the selection highlight. Its background is repainted with the
             ' normal style for the row's parity, and the label is redrawn by hand.
             If e.RowIndex Mod 2 = 0 Then
-                g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                Using backBrush As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                    g.FillRectangle(backBrush, e.CellBounds)
+                End Using
             Else
-                g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                Using altBrush As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    g.FillRectangle(altBrush, e.CellBounds)
+                End Using
             End If
             If e.RowIndex <= CELL_STR_TABLE.Length - 1 Then
                 g.DrawString(CELL_STR_TABLE(e.RowIndex), DataGridView.DefaultCellStyle.Font, _
@@ -256,6 +267,7 @@ Public Class ChaseEffectPropertyControl
             e.Handled = True
         End If
 
+        newFont.Dispose()
     End Sub
 
     '   DataGridView CellLeave Process
@@ -317,7 +329,9 @@ Public Class ChaseEffectPropertyControl
         Dim inputText As String
 
         Try
-            inputText = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
+            If Not IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value) Then
+                inputText = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
+            End If
             ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
             If inputText = "" Then inputText = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
             ' An empty cell counts as a rejected edit, and the previous value is put back.
@@ -393,16 +407,19 @@ Public Class ChaseEffectPropertyControl
                     Common.showOkDialog("エラー", "0以下の数値は入力できません。")
                     DataGridView.Rows(selectRow).Cells(selectColumn).Value = preString
                     DataGridView.UpdateCellValue(selectColumn, selectRow)
+                    focusOutFlag = True
                 ElseIf CType(inputText, Double) > 20 Then
                     Common.showOkDialog("", "設定可能な最大数[" & 20 & "]を超えています。")
                     DataGridView.Rows(selectRow).Cells(selectColumn).Value = preString
                     DataGridView.UpdateCellValue(selectColumn, selectRow)
+                    focusOutFlag = True
                 End If
             ElseIf selectRow = 7 Then 'フィクスチャワイド
                 If CType(inputText, Double) <= 0 Or CType(inputText, Double) > 50 Then
                     Common.showOkDialog("エラー", "1から" & CStr(50) & "の数値で入力して下さい。")
                     DataGridView.Rows(selectRow).Cells(selectColumn).Value = preString
                     DataGridView.UpdateCellValue(selectColumn, selectRow)
+                    focusOutFlag = True
                 End If
             End If
         Catch ex As OverflowException
@@ -477,7 +494,7 @@ Public Class ChaseEffectPropertyControl
             ' Only the fade time changed, so the chase fade ratio is recalculated rather than the
             ' fade time.
             viewObject.updateChaseFadePer()
-            DataGridView.Rows(4).Cells(selectColumn).Value = Common.timeCodeIntegerToString(viewObject.FadeTime, main.time_punc, "H:m:s:f", False)
+            DataGridView.Rows(4).Cells(selectColumn).Value = Common.timeCodeIntegerToString(viewObject.FadeTime, main.time_punc, "H:m:s:x", False)
 
             'undo group
             unredoObj.parameterBuffer.Add(viewObject.FadeTime)   ' 代入後の値
