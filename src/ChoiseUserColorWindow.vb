@@ -60,17 +60,25 @@ Public Class ChoiseUserColorWindow
         ' background, G for the white centre square.
         If paletteType = 4 Then
             brushColor = Common.getColorFromLavel(Common.getUmberColor(), Me.colorTable.Item(index).R)
-            gr.FillRectangle(New SolidBrush(brushColor), 0, 0, Me.UserEffectColorView.Width, Me.UserEffectColorView.Height)
+            Using br As New SolidBrush(brushColor)
+                gr.FillRectangle(br, 0, 0, Me.UserEffectColorView.Width, Me.UserEffectColorView.Height)
+            End Using
 
             ' The square is 10x10 and centred: a 60x60 panel puts its corner at 25,25.
             Dim rect As New Rectangle((Me.UserEffectColorView.Width \ 2) - 5, (Me.UserEffectColorView.Height \ 2) - 5, 10, 10)
-            gr.FillRectangle(New SolidBrush(Common.getColorFromLavel(Color.White, Me.colorTable.Item(index).G)), rect)
+            Using br As New SolidBrush(Common.getColorFromLavel(Color.White, Me.colorTable.Item(index).G))
+                gr.FillRectangle(br, rect)
+            End Using
         Else
-            gr.FillRectangle(New SolidBrush(Me.colorTable.Item(index)), 0, 0, Me.UserEffectColorView.Width, Me.UserEffectColorView.Height)
+            Using br As New SolidBrush(Me.colorTable.Item(index))
+                gr.FillRectangle(br, 0, 0, Me.UserEffectColorView.Width, Me.UserEffectColorView.Height)
+            End Using
 
             If Me.fUseAnother = True Then
                 Dim rect As New Rectangle((Me.UserEffectColorView.Width \ 2) - 5, (Me.UserEffectColorView.Height \ 2) - 5, 10, 10)
-                gr.FillRectangle(New SolidBrush(Common.getAnotherColor(Me.anotherType, Me.anotherTable.Item(index))), rect)
+                Using br As New SolidBrush(Common.getAnotherColor(Me.anotherType, Me.anotherTable.Item(index)))
+                    gr.FillRectangle(br, rect)
+                End Using
             End If
         End If
     End Sub
