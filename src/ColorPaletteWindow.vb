@@ -8,7 +8,7 @@ Imports System.Drawing.Text
 Public Class ColorPaletteWindow
 	Inherits System.Windows.Forms.Form
     ''' <summary>
-    ''' Bit flags for keys currently held. KeyDown sets a bit and KeyUp clears it with Xor, so the
+    ''' Bit flags for keys currently held. KeyDown sets a bit and KeyUp clears it, so the
     ''' two handlers must stay paired key for key.
     ''' </summary>
     Private Const K_SHIFT As Integer = &H1
@@ -231,11 +231,11 @@ Public Class ColorPaletteWindow
         End If
         ' The R/G/B checks are an ElseIf chain, so each press adds at most one of them. Holding
         ' two of them across presses steps both channels.
-        If (e.KeyData And Keys.R) = Keys.R Then
+        If e.KeyCode = Keys.R Then
             keycodes = keycodes Or K_R
-        ElseIf (e.KeyData And Keys.G) = Keys.G Then
+        ElseIf e.KeyCode = Keys.G Then
             keycodes = keycodes Or K_G
-        ElseIf (e.KeyData And Keys.B) = Keys.B Then
+        ElseIf e.KeyCode = Keys.B Then
             keycodes = keycodes Or K_B
         End If
 
@@ -356,11 +356,11 @@ Public Class ColorPaletteWindow
         End If
 
         If e.KeyCode = Keys.R Then
-            keycodes = keycodes Xor K_R
+            keycodes = keycodes And Not K_R
         ElseIf e.KeyCode = Keys.G Then
-            keycodes = keycodes Xor K_G
+            keycodes = keycodes And Not K_G
         ElseIf e.KeyCode = Keys.B Then
-            keycodes = keycodes Xor K_B
+            keycodes = keycodes And Not K_B
         End If
 
         If e.KeyCode = Keys.PageUp Then
@@ -383,9 +383,9 @@ Public Class ColorPaletteWindow
     End Sub
 
     Private Sub palette_MouseDown(sender As Object, e As MouseEventArgs) Handles pallette.MouseDown
-        updatePalleteCursor(e.X, e.Y)
         ' A press on the wheel resets brightness to the top of the bar.
         subBarPoint = 0
+        updatePalleteCursor(e.X, e.Y)
         updateSubUpDown()
         beforNumericColor = Color.FromArgb(CInt(redUpDown.Value), CInt(greenUpDown.Value), CInt(blueUpDown.Value))
         Dim dtAn As Integer = 0
@@ -1091,6 +1091,8 @@ Public Class ColorPaletteWindow
         brush2.Color = Color.White
         g.FillPolygon(brush2, cursor)
 
+        brush.Dispose()
+        brush2.Dispose()
     End Sub
 #End Region
 
@@ -1129,6 +1131,7 @@ Public Class ColorPaletteWindow
         Dim pp As Double = SUBBAR_HEIGHT / 255.0
         ' Keeps the last accepted value for the restore in RGB_keyDown and RGB_Leave.
         numericTextBoxBuffer = redUpDown.Value.ToString()
+        Me.createRGBtable2(Color.FromArgb(rr, gg, bb))
 
         ' Black and white are pinned to the bottom and top of the bar. Otherwise the bar moves
         ' only when the edited channel is strictly the largest.
@@ -1143,7 +1146,6 @@ Public Class ColorPaletteWindow
         End If
         Me.updateSubUpDown()
 
-        Me.createRGBtable2(Color.FromArgb(rr, gg, bb))
         ' The palette cursor is placed from the full-brightness (top) table entry, not from the
         ' typed colour.
         Me.updatePaletteCursorFromColor(Color.FromArgb(tableRed(SUBBAR_HEIGHT - 1), tableGreen(SUBBAR_HEIGHT - 1), tableBlue(SUBBAR_HEIGHT - 1)))
@@ -1164,6 +1166,7 @@ Public Class ColorPaletteWindow
         Dim bb As Integer = Convert.ToInt32(blueUpDown.Value)
         Dim pp As Double = SUBBAR_HEIGHT / 255.0
         numericTextBoxBuffer = greenUpDown.Value.ToString()
+        Me.createRGBtable2(Color.FromArgb(rr, gg, bb))
 
         If rr = 0 And gg = 0 And bb = 0 Then
             subBarPoint = SUBBAR_HEIGHT - 1
@@ -1176,7 +1179,6 @@ Public Class ColorPaletteWindow
         End If
         Me.updateSubUpDown()
 
-        Me.createRGBtable2(Color.FromArgb(rr, gg, bb))
         Me.updatePaletteCursorFromColor(Color.FromArgb(tableRed(SUBBAR_HEIGHT - 1), tableGreen(SUBBAR_HEIGHT - 1), tableBlue(SUBBAR_HEIGHT - 1)))
 
         beforNumericColor = Color.FromArgb(rr, gg, bb)
@@ -1195,6 +1197,7 @@ Public Class ColorPaletteWindow
         Dim bb As Integer = Convert.ToInt32(blueUpDown.Value)
         Dim pp As Double = SUBBAR_HEIGHT / 255.0
         numericTextBoxBuffer = blueUpDown.Value.ToString()
+        Me.createRGBtable2(Color.FromArgb(rr, gg, bb))
 
         If rr = 0 And gg = 0 And bb = 0 Then
             subBarPoint = SUBBAR_HEIGHT - 1
@@ -1207,7 +1210,6 @@ Public Class ColorPaletteWindow
         End If
         Me.updateSubUpDown()
 
-        Me.createRGBtable2(Color.FromArgb(rr, gg, bb))
         Me.updatePaletteCursorFromColor(Color.FromArgb(tableRed(SUBBAR_HEIGHT - 1), tableGreen(SUBBAR_HEIGHT - 1), tableBlue(SUBBAR_HEIGHT - 1)))
 
         beforNumericColor = Color.FromArgb(rr, gg, bb)
@@ -1315,7 +1317,9 @@ Public Class ColorPaletteWindow
         Dim g As Graphics = e.Graphics
         If history.Count > 0 Then
             For i As Integer = 0 To history.Count - 1
-                g.FillRectangle(New SolidBrush(Me.getHistoryColor(i)), 2 + i * 15, 2, 10, 10)
+                Using swatch As New SolidBrush(Me.getHistoryColor(i))
+                    g.FillRectangle(swatch, 2 + i * 15, 2, 10, 10)
+                End Using
                 If paletteType = 1 Then
                     Dim another As Integer = history(i)(3)
                     ' The inner mark shows the stored extra value in each channel where the
@@ -1323,7 +1327,9 @@ Public Class ColorPaletteWindow
                     Dim r As Integer = If(Common.PrimaryColorTable(anotherType).R = 0, 0, another)
                     Dim g2 As Integer = If(Common.PrimaryColorTable(anotherType).G = 0, 0, another)
                     Dim b As Integer = If(Common.PrimaryColorTable(anotherType).B = 0, 0, another)
-                    g.FillRectangle(New SolidBrush(Color.FromArgb(r, g2, b)), 2 + i * 15 + 3, 5, 5, 5)
+                    Using mark As New SolidBrush(Color.FromArgb(r, g2, b))
+                        g.FillRectangle(mark, 2 + i * 15 + 3, 5, 5, 5)
+                    End Using
                 End If
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
 
@@ -1378,11 +1384,15 @@ Public Class ColorPaletteWindow
         Dim g As Graphics = e.Graphics
         If userColorList.Count > 0 Then
             For i As Integer = 0 To userColorList.Count - 1
-                g.FillRectangle(New SolidBrush(Me.getUserColor(i)), 2 + i * 15, 2, 10, 10)
+                Using swatch As New SolidBrush(Me.getUserColor(i))
+                    g.FillRectangle(swatch, 2 + i * 15, 2, 10, 10)
+                End Using
                 If paletteType = 1 Then
                     Dim another As Integer = userColorList(i)(3)
                     ' The inner mark shows the stored extra value as grey.
-                    g.FillRectangle(New SolidBrush(Color.FromArgb(another, another, another)), 2 + i * 15 + 3, 5, 5, 5)
+                    Using mark As New SolidBrush(Color.FromArgb(another, another, another))
+                        g.FillRectangle(mark, 2 + i * 15 + 3, 5, 5, 5)
+                    End Using
                 End If
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next i
@@ -1450,13 +1460,13 @@ Public Class ColorPaletteWindow
         For i As Integer = 0 To iro.Length - 1
 
             If iro(i) = id Then
-                ' Ramp index i maps to subBarPoint = SUBBAR_HEIGHT - i. Example: with 162 rows,
-                ' index 100 gives 62.
-                subBarPoint = SUBBAR_HEIGHT - 1 * (i - 0)
+                ' Ramp index i maps to subBarPoint = SUBBAR_HEIGHT - 1 - i. Example: with 162 rows,
+                ' index 100 gives 61.
+                subBarPoint = SUBBAR_HEIGHT - 1 - (i - 0)
                 updateSubUpDown()
                 Return
             ElseIf iro(i) > id Then
-                subBarPoint = SUBBAR_HEIGHT - 1 * (i - 1)
+                subBarPoint = SUBBAR_HEIGHT - 1 - (i - 0)
                 If subBarPoint < 0 Then subBarPoint = 0
                 updateSubUpDown()
                 Return
@@ -1468,8 +1478,8 @@ Public Class ColorPaletteWindow
         Next
 
         For i As Integer = 0 To iro.Length - 1
-            If iro(i) = mini Then
-                subBarPoint = SUBBAR_HEIGHT - 1 * (i - 0)
+            If Math.Abs(iro(i) - id) = mini Then
+                subBarPoint = SUBBAR_HEIGHT - 1 - (i - 0)
                 updateSubUpDown()
                 Return
             End If
