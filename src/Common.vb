@@ -270,6 +270,10 @@ Public Class Common
         rect = rtArr(0).GetBounds(g)
         ' y is the top edge; only the horizontal position is centred on x.
         g.DrawString(str, ft, brush, x - rect.Width / 2, y, sf)
+        For Each rg As Region In rtArr
+            rg.Dispose()
+        Next
+        sf.Dispose()
     End Sub
 
     Public Shared Sub drawStringMiddleCenter(ByVal g As Graphics, ByVal ft As Font, ByVal brush As SolidBrush, ByVal str As String, ByVal x As Single, ByVal y As Single)
@@ -321,11 +325,11 @@ Public Class Common
         ' "1:2:3" with ":" gives 2.
         startPos = str.IndexOf(word)
         While 0 <= startPos
+            i += 1
             Dim temp As Integer = startPos + word.Length
             If temp >= str.Length Then Exit While
 
             startPos = str.IndexOf(word, temp)
-            i += 1
         End While
 
         Return i
@@ -421,7 +425,8 @@ Public Class Common
         p_counter.CounterName = "Available KBytes"
 
         ' JE^̏
-        p_counter.NextValue()
+        System.Diagnostics.Debug.WriteLine("Available KBytes: " & p_counter.NextValue().ToString())
+        p_counter.Dispose()
     End Sub
 
     ''' <summary>
@@ -433,7 +438,7 @@ Public Class Common
         ret(0) = If(fBig, dat(cnt), dat(cnt + 1))
         ret(1) = If(fBig, dat(cnt + 1), dat(cnt))
         cnt += 2
-        Return CShort(((ret(0) And 255) << 8) Or (ret(1) And 255))
+        Return CShort((((ret(0) And 255) << 8) Or (ret(1) And 255)) - If(ret(0) >= 128, 65536, 0))
     End Function
     Public Shared Function byteToUInt16(ByVal dat() As Byte, ByRef cnt As Integer, Optional ByVal fBig As Boolean = False) As UInt16
         Dim ret(1) As Byte
@@ -600,7 +605,7 @@ Public Class Common
 
         Dim div As Double = baseCol.R / 255
         Dim cand As Double = col.R
-        minBox = System.Math.Abs(div - cand)
+        minBox = System.Math.Abs(div * level - cand)
 
         For i As Integer = Byte.MinValue + 1 To Byte.MaxValue
             dif = System.Math.Abs(div * i - cand)
