@@ -73,7 +73,7 @@ Public Class DayAcrossSettingWindow
                     okDialog.setParameter("注意", result_message)
                     okDialog.ShowDialog()
                 End Using
-                ok_cancel = True
+                Me.DialogResult = System.Windows.Forms.DialogResult.None
             End If
         End If
 
