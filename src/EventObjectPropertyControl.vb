@@ -326,7 +326,7 @@ Partial Class eventObjectPropertyControl
                 'Undoはシーク時に
                 If programList.isOverPatternNum(0, Nothing) = False Then
                     Common.showOkDialog("", "ループサイズが変更したことにより設定可能な最大数[" & 512 & "]を超えています。")
-                    viewObject.StartTime = settingView.getConsideringDayAcrossTimeNum(Common.timeCodeStringToInteger(beforeInputStr, settingView.time_punc))
+                    viewObject.StartTime = Common.timeCodeStringToInteger(beforeInputStr, settingView.time_punc)
                     viewObject.EndTime = viewObject.StartTime + viewObject.Duration
 
                     '他のデータの再フォーマットと再表示
