@@ -324,7 +324,7 @@ Partial Public Class EventTimeLine
             Dim diffNum As Integer = 0
             Dim nearIndex As Integer = 0
             'ループ情報内で欠損しているオブジェクトを補充
-            For i As Integer = 0 To eventLoopList(e).Count - 1
+            For i As Integer = eventLoopList(e).Count - 2 To 0 Step -1
                 If i + 1 < eventLoopList(e).Count AndAlso eventLoopList(e)(i) + 1 <> eventLoopList(e)(i + 1) Then
                     nearIndex = eventLoopList(e)(i + 1)
                     diffNum = 0
@@ -1309,7 +1309,7 @@ Partial Public Class EventTimeLine
             thisLoopCycleNum = thisLoopTime \ thisLoopObjectsTime
             thisLoopCycleRem = thisLoopTime Mod thisLoopObjectsTime
             If thisLoopCycleNum > 1 Then
-                num += ((thisLoopCycleNum - If(thisLoopCycleRem > 0, 1, 0)) * eventLoopList(j).Count)
+                num += ((thisLoopCycleNum - 1) * eventLoopList(j).Count)
             End If
             If thisLoopCycleRem > 0 Then
                 updateNum = 0
