@@ -331,7 +331,7 @@ Public Class EventTimeLineGraphObject
                             eventCtrlObj.simulateTotalCounter = eventCtrlObj.simulate_A_point
                         End If
                     ElseIf e.Button = Windows.Forms.MouseButtons.Right AndAlso eventCtrlObj.SimulationControlPanel.getBbuttonStatus() Then
-                        graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
+                        If graphAreaPanel.ContextMenuStrip Is graphAreaPanelContextMenuStrip Then graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
                         eventCtrlObj.simulate_B_point = getCircleStartTime() + indexOfTimeLine
                     End If
 
@@ -693,7 +693,9 @@ Public Class EventTimeLineGraphObject
             ' Loop copies are drawn inside a smaller rectangle, inset by pieMargin (20 in mode 2,
             ' 10 otherwise), so they stay visibly apart from real objects.
             If viewObjectTypeList(i) = 1 Then
-                g.FillPie(New SolidBrush(currentObject.FillColor), New Rectangle(graphRect.X + pieMargin, graphRect.Y + pieMargin, graphRect.Width - (pieMargin << 1), graphRect.Height - (pieMargin << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                Using pieBrush As New SolidBrush(currentObject.FillColor)
+                    g.FillPie(pieBrush, New Rectangle(graphRect.X + pieMargin, graphRect.Y + pieMargin, graphRect.Width - (pieMargin << 1), graphRect.Height - (pieMargin << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                End Using
 
                 If ctrlMode = 2 Then
                     ' The outline uses the inverse of the fill colour so it remains visible on any
@@ -701,14 +703,18 @@ Public Class EventTimeLineGraphObject
                     edgePen = New Pen(Color.FromArgb(255 - currentObject.FillColor.R, 255 - currentObject.FillColor.G, 255 - currentObject.FillColor.B), 3.0F)
                     g.DrawPie(edgePen, New Rectangle(graphRect.X + 5, graphRect.Y + 5, graphRect.Width - 10, graphRect.Height - 10), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     g.DrawPie(edgePen, New Rectangle(CInt((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 6), CInt((graphAreaPanel.Height >> 1) - graphAreaPanel.Height / 4 - 6), (graphAreaPanel.Width >> 1) + 12, (graphAreaPanel.Height >> 1) + 12), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                    edgePen.Dispose()
                 End If
             Else
-                g.FillPie(New SolidBrush(currentObject.FillColor), graphRect, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                Using pieBrush As New SolidBrush(currentObject.FillColor)
+                    g.FillPie(pieBrush, graphRect, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                End Using
 
                 If ctrlMode = 2 Then
                     edgePen = New Pen(Color.FromArgb(255 - currentObject.FillColor.R, 255 - currentObject.FillColor.G, 255 - currentObject.FillColor.B), 3.0F)
                     g.DrawPie(edgePen, New Rectangle(graphRect.X + 5, graphRect.Y + 5, graphRect.Width - 10, graphRect.Height - 10), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     g.DrawPie(edgePen, New Rectangle(CInt((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 6), CInt((graphAreaPanel.Height >> 1) - graphAreaPanel.Height / 4 - 6), (graphAreaPanel.Width >> 1) + 12, (graphAreaPanel.Height >> 1) + 12), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                    edgePen.Dispose()
                 End If
             End If
 
@@ -836,7 +842,7 @@ Public Class EventTimeLineGraphObject
                 With eventSetting
                     If .simulateTotalCounter >= graphStartTime And .simulateTotalCounter < graphEndTime Then
                         markBrush = Brushes.Red
-                        Dim settingSimObject As EventObject = getContaintsViewObject(.simulateTotalCounter)
+                        Dim settingSimObject As EventObject = getContaintsViewObject(.simulateTotalCounter - graphStartTime)
                         If settingSimObject IsNot Nothing Then
                             markBrush = New SolidBrush(Color.FromArgb(255 - settingSimObject.FillColor.R, 255 - settingSimObject.FillColor.G, 255 - settingSimObject.FillColor.B))
                         End If
@@ -849,7 +855,7 @@ Public Class EventTimeLineGraphObject
             With eventCtrl
                 If .simulateTotalCounter >= graphStartTime And .simulateTotalCounter < graphEndTime Then
                     markBrush = Brushes.Red
-                    Dim ctrlSimObject As EventObject = getContaintsViewObject(.simulateTotalCounter)
+                    Dim ctrlSimObject As EventObject = getContaintsViewObject(.simulateTotalCounter - graphStartTime)
                     If ctrlSimObject IsNot Nothing Then
                         markBrush = New SolidBrush(Color.FromArgb(255 - ctrlSimObject.FillColor.R, 255 - ctrlSimObject.FillColor.G, 255 - ctrlSimObject.FillColor.B))
                     End If
@@ -881,7 +887,7 @@ Public Class EventTimeLineGraphObject
 
                 If .simulateTotalCounter >= graphStartTime And .simulateTotalCounter < graphEndTime Then
                     markBrush = Brushes.Red
-                    Dim viewSimObject As EventObject = getContaintsViewObject(.simulateTotalCounter)
+                    Dim viewSimObject As EventObject = getContaintsViewObject(.simulateTotalCounter - graphStartTime)
                     If viewSimObject IsNot Nothing Then
                         markBrush = New SolidBrush(Color.FromArgb(255 - viewSimObject.FillColor.R, 255 - viewSimObject.FillColor.G, 255 - viewSimObject.FillColor.B))
                     End If
@@ -942,7 +948,7 @@ Public Class EventTimeLineGraphObject
         ElseIf ctrlMode = 2 Then
 
             Dim linePen As Pen = New Pen(Color.Black, 5.0F)
-            g.DrawLine(linePen, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Width / 2), New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)))
+            g.DrawLine(linePen, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2), New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)))
             g.DrawLine(linePen, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)), New Point(graphAreaBasePanel.Width / 2 - 40 * main.windowWidthMag, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 60 * main.windowHeightMag)))
 
             Dim pnts(2) As PointF
@@ -1029,6 +1035,9 @@ Public Class EventTimeLineGraphObject
                 g.DrawString(timeUnits(i), fntLarge, Brushes.Black, (graphAreaBasePanel.Width >> 1) - (graphAreaPanel.Width >> 1) - 15 - textWidth, (graphAreaBasePanel.Height >> 1) - (timeUnitsHeight >> 1) + ((fntLarge.Height + 3) * i))
             Next
         End If
+
+        fnt.Dispose()
+        fntLarge.Dispose()
 
     End Sub
 
@@ -1604,9 +1613,9 @@ Public Class EventTimeLineGraphObject
 
                 If My.Computer.Keyboard.CtrlKeyDown And eventTimeLine.eventObjectList.Count > 0 Then
                     ' With Ctrl held, the dialog opens at the page holding the first object,
-                    ' measured in quarter-circle steps. Assigning the Double quotient to the
-                    ' Integer Value rounds to the nearest step.
-                    tmpForm.graphScrollBar.Value = eventTimeLine.eventObjectList(0).StartTime / (circleTime / 4)
+                    ' measured in quarter-circle steps. The quotient is rounded down to a whole
+                    ' step.
+                    tmpForm.graphScrollBar.Value = CInt(Math.Floor(eventTimeLine.eventObjectList(0).StartTime / (circleTime / 4)))
                     tmpForm.EventTimeLineGraphObject.setGraphScrollBarValue(tmpForm.graphScrollBar.Value, main.graphHScrollBar.Maximum)
                 Else
                     tmpForm.graphScrollBar.Value = eventCtrl.graphScrollBar.Value
@@ -1996,7 +2005,7 @@ Public Class EventTimeLineGraphObject
             End If
         Next
 
-        eventCtrl.copyDuration = Math.Max(rangeStart, rangeEnd) - Math.Min(rangeStart, rangeEnd)
+        eventCtrl.copyDuration = eventTimeLine.eventObjectList(rangeObjectList(rangeObjectList.Count - 1)).EndTime - eventTimeLine.eventObjectList(rangeObjectList(0)).StartTime
 
     End Sub
 
@@ -2597,6 +2606,11 @@ Public Class EventTimeLineGraphObject
                     Return
                 End If
 
+                If eventTimeLine.checkEventObjectTimeIntersects(tmpWindow.getTimeCode(), tmpWindow.getTimeCode() + eventTimeLine.eventObjectList(selectObjectId).Duration, selectObjectId) Then
+                    Common.showOkDialog("", "指定した時間は他のオブジェクトと重なります。")
+                    Return
+                End If
+
                 ' A loop holding only this object is taken out before the move and re-added after
                 ' the sort under the new index.
                 For i = 0 To eventTimeLine.eventLoopList.Count - 1
@@ -2608,11 +2622,6 @@ Public Class EventTimeLineGraphObject
                         End If
                     End If
                 Next
-
-                If eventTimeLine.checkEventObjectTimeIntersects(tmpWindow.getTimeCode(), tmpWindow.getTimeCode() + eventTimeLine.eventObjectList(selectObjectId).Duration, selectObjectId) Then
-                    Common.showOkDialog("", "指定した時間は他のオブジェクトと重なります。")
-                    Return
-                End If
 
                 eventTimeLine.eventObjectList(selectObjectId).StartTime = tmpWindow.getTimeCode()
                 eventTimeLine.eventObjectList(selectObjectId).EndTime = tmpWindow.getTimeCode() + eventTimeLine.eventObjectList(selectObjectId).Duration
