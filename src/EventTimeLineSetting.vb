@@ -525,7 +525,9 @@ Public Class EventTimeLineSetting
 
         g.FillRectangle(Brushes.LightGray, 0, 0, g.ClipBounds.Width, g.ClipBounds.Height)
         If programListSelectedIndex <> -1 Then
-            g.FillRectangle(New SolidBrush(Color.FromArgb(51, 153, 255)), 0, programListSelectedIndex * LIST_HEIGHT, g.ClipBounds.Width, LIST_HEIGHT)
+            Using selBrush As New SolidBrush(Color.FromArgb(51, 153, 255))
+                g.FillRectangle(selBrush, 0, programListSelectedIndex * LIST_HEIGHT, g.ClipBounds.Width, LIST_HEIGHT)
+            End Using
         End If
 
 
@@ -537,6 +539,7 @@ Public Class EventTimeLineSetting
             End If
 
         Next i
+        f.Dispose()
 
 
     End Sub
@@ -628,8 +631,8 @@ Public Class EventTimeLineSetting
         Dim tmpEvtObj As Object
         Dim rtn As Integer
 
-        Dim mp As Point = EventTimeLineGraphObject.PointToClient(Cursor.Position)
-        Dim rec As Rectangle = New Rectangle(0, 0, EventTimeLineGraphObject.Width, EventTimeLineGraphObject.Height)
+        Dim mp As Point = EventTimeLineGraphObject.graphAreaPanel.PointToClient(Cursor.Position)
+        Dim rec As Rectangle = New Rectangle(0, 0, EventTimeLineGraphObject.graphAreaPanel.Width, EventTimeLineGraphObject.graphAreaPanel.Height)
 
         ' The drop time is the window start plus the offset last set by MouseMove.
         Dim startTime As Integer = EventTimeLineGraphObject.getCircleStartTime() + EventTimeLineGraphObject.indexOfTimeLine
