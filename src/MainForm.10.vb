@@ -370,7 +370,7 @@ Partial Public Class MainForm
                         sendChaseEffectData(loopCnt, patchBinary, dataIndex, dataSendSize, groupIndex, groupNum)
 
                         dataIndex += dataSendSize
-                        loopCnt += 1
+                        If groupIndex >= groupNum Then loopCnt += 1
 
                         startTimeoutTimer()
                         status += 1
@@ -849,6 +849,11 @@ Partial Public Class MainForm
                 Exit Do
             End Try
         Loop
+
+        If isError And fSimulateStartNoError Then
+            ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+            fSimulateStartNoError = False
+        End If
 
         If Not fSimulateStartNoError Then
 
