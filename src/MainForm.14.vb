@@ -119,8 +119,8 @@ Partial Public Class MainForm
         ' from that program.
         programObjA = programTimeLineListBase.Item(activeProgramIndex).Item(numA)
         programObjB = programTimeLineListBase.Item(activeProgramIndex).Item(numB)
-        groupProgramTimeLineList.Item(numA).setProgramObject(programObjB, -1)
-        groupProgramTimeLineList.Item(numB).setProgramObject(programObjA, -1)
+        groupProgramTimeLineList.Item(numA).setProgramObject(programObjA, -1)
+        groupProgramTimeLineList.Item(numB).setProgramObject(programObjB, -1)
         ' Ids and names are renumbered from the new order so that each timeline matches its row in
         ' groupList.
         For i As Integer = 0 To groupProgramTimeLineList.Count - 1
