@@ -312,7 +312,7 @@ SMALL_CONTINUE:
                                 If startTime >= endFrame Then
                                     'データエフェクトは半開区間なので終わりフレームを１減らす
                                     tmpSimpleColorEffect = CType(chaseColorList.Item(chaseColorIndex - 1), SimpleColorEffect)
-                                    tmpSimpleColorEffect.Duration = tmpSimpleColorEffect.EndTime - endFrame
+                                    tmpSimpleColorEffect.Duration = endFrame - tmpSimpleColorEffect.StartTime
                                     tmpSimpleColorEffect.EndTime = endFrame - 1
 
                                     If dataEffectEnd = True Then
