@@ -366,7 +366,7 @@ Partial Public Class MainForm
                                     Else
                                         'i2がLoop中発見されたのでLoopの終わりをentに入れる
                                         'st以降一番最初に見つかったi3の開始時間に置き換える
-                                        et = st + evtL.primaryObjectList(i13 + 1).StartTime + programStart
+                                        et = scenarioStart + evtL.primaryObjectList(i3).StartTime + programStart
                                     End If
                                 End If
                             End If
