@@ -83,6 +83,7 @@ Partial Public Class MainForm
                 colorOffsetGLabel.Text = "W"
             Case Else
                 disableColorOffsetControl()
+                Return
         End Select
 
         colorOffsetPanel.Enabled = True
@@ -155,14 +156,20 @@ Partial Public Class MainForm
                 Dim r As Integer = 0.6666666666666666 * w
                 Dim g As Integer = 0.47843137254901963 * w
                 Dim b As Integer = 0.25098039215686274 * w
-                gr.FillRectangle(New SolidBrush(Color.FromArgb(r, g, b)), gr.VisibleClipBounds)
+                Using br As New SolidBrush(Color.FromArgb(r, g, b))
+                    gr.FillRectangle(br, gr.VisibleClipBounds)
+                End Using
                 ' The centre square shows the W level, stored in colorOffset.G, as a grey of equal
                 ' R, G and B.
                 rect = New Rectangle((colorOffsetPanel.Width >> 1) - 5, (colorOffsetPanel.Height >> 1) - 5, 10, 10)
-                gr.FillRectangle(New SolidBrush(Color.FromArgb(CType(rangeSetupObjects(0).colorOffset.G, Integer), CType(rangeSetupObjects(0).colorOffset.G, Integer), CType(rangeSetupObjects(0).colorOffset.G, Integer))), rect)
+                Using br As New SolidBrush(Color.FromArgb(CType(rangeSetupObjects(0).colorOffset.G, Integer), CType(rangeSetupObjects(0).colorOffset.G, Integer), CType(rangeSetupObjects(0).colorOffset.G, Integer)))
+                    gr.FillRectangle(br, rect)
+                End Using
                 gr.DrawRectangle(Pens.Black, CType(rect.X, Integer), CType(rect.Y, Integer), CType(rect.Width - 1, Integer), CType(rect.Height - 1, Integer))
             Else
-                gr.FillRectangle(New SolidBrush(rangeSetupObjects(0).colorOffset), gr.VisibleClipBounds)
+                Using br As New SolidBrush(rangeSetupObjects(0).colorOffset)
+                    gr.FillRectangle(br, gr.VisibleClipBounds)
+                End Using
             End If
 
             gr.DrawRectangle(Pens.Black, 0, 0, CType(colorOffsetPanel.Width - 1, Integer), CType(colorOffsetPanel.Height - 1, Integer))
@@ -170,7 +177,9 @@ Partial Public Class MainForm
             ' field, so only the G square above appears for it.
             If ColorOffsetWhiteNumericUpDown.Enabled Then
                 rect = New Rectangle((colorOffsetPanel.Width >> 1) - 5, (colorOffsetPanel.Height >> 1) - 5, 10, 10)
-                gr.FillRectangle(New SolidBrush(Color.FromArgb(CType(rangeSetupObjects(0).colorOffsetAnother, Integer), CType(rangeSetupObjects(0).colorOffsetAnother, Integer), CType(rangeSetupObjects(0).colorOffsetAnother, Integer))), rect)
+                Using br As New SolidBrush(Color.FromArgb(CType(rangeSetupObjects(0).colorOffsetAnother, Integer), CType(rangeSetupObjects(0).colorOffsetAnother, Integer), CType(rangeSetupObjects(0).colorOffsetAnother, Integer)))
+                    gr.FillRectangle(br, rect)
+                End Using
                 gr.DrawRectangle(Pens.Black, CType(rect.X, Integer), CType(rect.Y, Integer), CType(rect.Width - 1, Integer), CType(rect.Height - 1, Integer))
             End If
             selectFlag = True
@@ -512,11 +521,15 @@ Partial Public Class MainForm
                 End If
 
                 Try
+                    If Not setupBgImage Is Nothing Then
+                        setupBgImage.Dispose()
+                    End If
                     setupBgImage = Nothing
                     setupBgImage = Bitmap.FromFile(.FileName)
                     ' The limit matches the unscaled 3000x2000 canvas size.
                     If setupBgImage.Width > 3000 Or setupBgImage.Height > 2000 Then
                         Common.showOkDialog("", "選択された画像は設定可能サイズを超えています。")
+                        setupBgImage.Dispose()
                         setupBgImage = Nothing
                         Return
                     End If
