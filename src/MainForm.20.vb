@@ -751,7 +751,7 @@ Partial Public Class MainForm
     Public Sub sendData(dat As Byte(), index As Integer, len As Integer)
 
         ' Copies len bytes starting at index; index + len must lie within dat.
-        Dim datTmp = New Byte(len) {}
+        Dim datTmp = New Byte(len - 1) {}
 
         Array.Copy(dat, index, datTmp, 0, len)
 
@@ -776,14 +776,16 @@ Partial Public Class MainForm
             Try
                 datlen = sock.Send(sendBuff.ToArray)
                 ' A send count of zero or less is treated as a dropped LAN link: the user is told
-                ' and the connection is closed. Any exception from Send is caught and ignored, so
-                ' no dialog appears in that case.
+                ' and the connection is closed. Any exception from Send is caught and handled the
+                ' same way.
                 If datlen <= 0 Then
                     showOkDialog("", "LAN通信が切断されました。")
                     closeConnection(False)
                 End If
             Catch ex As Exception
-
+                ' Closed first, so that sends during the dialog find the link already closed.
+                closeConnection(False)
+                showOkDialog("", "LAN通信が切断されました。")
             End Try
         End If
     End Sub
