@@ -1542,7 +1542,7 @@ Partial Public Class MainForm
 
                         readOnlyIndex += sendSize
 
-                        sendDayNum += 1
+                        If sendDataCount >= sendBlockSize Then sendDayNum += 1
 
                         fAckComplete = False
                         startTimeoutTimer()
