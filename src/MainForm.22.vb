@@ -527,7 +527,9 @@ Partial Public Class MainForm
     End Sub
 
     Public Sub clearEtherReceiveCue()
-        etherReceiveCueList.Clear()
+        SyncLock syncObj
+            etherReceiveCueList.Clear()
+        End SyncLock
     End Sub
 
     ''' <summary>
