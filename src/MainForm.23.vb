@@ -29,6 +29,7 @@ Partial Public Class MainForm
 
         Dim dialog As New CsvDefaultSettingWindow
         If dialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
+            dialog.Dispose()
             Exit Sub
         End If
 
@@ -38,6 +39,7 @@ Partial Public Class MainForm
         Dim errorDeviceCode As String = dialog.getErrorBmpText
         Dim DmxDeviceCode As String = dialog.getDmxBmpText
         Dim TableText As String = dialog.getTableText()
+        dialog.Dispose()
 
         ' The CSV goes in the project file's folder, so filePath must contain a backslash.
         Dim exportFilePath As String = Me.filePath.Substring(0, Me.filePath.LastIndexOf("\"c)) + "\ColorController_fixture.csv"
@@ -125,7 +127,12 @@ Partial Public Class MainForm
             End If
 
         Next i
-        writeCsvFile(exportFilePath, csvStr)
+        Try
+            writeCsvFile(exportFilePath, csvStr)
+        Catch ex As Exception
+            Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
+            Exit Sub
+        End Try
 
         exportFilePath = Me.filePath.Substring(0, Me.filePath.LastIndexOf("\"c)) + "\ColorController_pattern_scene.csv"
         csvStr = "DMX制御種別,系統番号,DMX回路番号,DMX回路名称,ON時BMP,OFF時BMP,エラー時BMP,途中再生指定,エリアD属性" + vbCrLf
@@ -157,7 +164,12 @@ Partial Public Class MainForm
             csvStr += ("143,1," & e0 + 1 & ",""" & programTimeLineNameList(e0) & """,""" & onDeviceCode & """,""" & offDeviceCode & """,""" & errorDeviceCode & """,1," & If(targetArea = 0, 1, targetArea) & vbCrLf)
         Next
 
-        writeCsvFile(exportFilePath, csvStr)
+        Try
+            writeCsvFile(exportFilePath, csvStr)
+        Catch ex As Exception
+            Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
+            Exit Sub
+        End Try
 
         Common.showOkDialog("", "CSV出力が完了しました。")
     End Sub
@@ -186,8 +198,8 @@ Partial Public Class MainForm
             End If
 
         Catch ex As Exception
-            ' Write errors end the method without notice, and the caller still goes on.
-            Exit Sub
+            ' Write errors are passed on to the caller.
+            Throw
         Finally
             If Not stream Is Nothing Then stream.Close()
             If Not sw Is Nothing Then sw.Close()
@@ -505,7 +517,11 @@ Partial Public Class MainForm
             For Each row As DataGridViewRow In dgv.Rows
                 csvStr += String.Join(",", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) If(c.ColumnIndex = RdmControl.CELLS.NAME, """" & c.Value & """", c.Value))) & vbCrLf
             Next
-            writeCsvFile(dialog.FileName, csvStr)
+            Try
+                writeCsvFile(dialog.FileName, csvStr)
+            Catch ex As Exception
+                Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
+            End Try
         End Using
     End Sub
 
