@@ -64,6 +64,7 @@ Partial Public Class MainForm
                             Else
                                 ConnectErrorMessage = "エラーが発生しました。コントローラ、SDカードの確認を行って下さい。"
                                 fErr = True
+                                Exit While
                             End If
                         ElseIf connectType = 1 Then
                             ' This only sends the status request. Its reply is read in step 2,
@@ -253,6 +254,8 @@ Partial Public Class MainForm
                         ' requested.
                         System.Threading.Thread.Sleep(5000)
                         sendGetRdmDeviceInfo(rdmGetDeviceStep(0))
+                        fGetAck = False
+                        startTimeoutTimer()
                         connectStep += 1
                     Case 8 'RDM_GET_DEVICE_INFO受信
                         Dim sendCommand As String
@@ -415,6 +418,7 @@ Partial Public Class MainForm
                             Else
                                 ConnectErrorMessage = "エラーが発生しました。コントローラ、SDカードの確認を行って下さい。"
                                 fErr = True
+                                Exit While
                             End If
                         ElseIf connectType = 1 Then
                             sendEtherGetControllerStatus()
@@ -492,13 +496,13 @@ Partial Public Class MainForm
                                             fErr = True
                                         End If
                                     End If
-                                    If fReceiveGetAck Then
-                                        startTimeoutTimer()
-                                    End If
-                                    fEtherReceived = False
-                                ElseIf fConnectEther = False Then
-                                    fErr = True
                                 End If
+                                If fReceiveGetAck Then
+                                    startTimeoutTimer()
+                                End If
+                                fEtherReceived = False
+                            ElseIf fConnectEther = False Then
+                                fErr = True
                             End If
                             If fTcpTimeout And fGetAck = False Then
                                 fErr = True
@@ -675,6 +679,7 @@ Partial Public Class MainForm
                         ' steps back here for index 1.
                         sendGetRdmDeviceInfo(rdmGetDeviceStep(0))
                         'このタイミングで状態を保持しているデバイスが変わるので一旦待つ
+                        fGetAck = False
                         startTimeoutTimer()
                         connectStep += 1
                     Case 11 'RDM_GET_DEVICE_INFO受信
@@ -732,6 +737,7 @@ Partial Public Class MainForm
                                         End If
                                     End If
                                 End If
+                                fEtherReceived = False
                             ElseIf fConnectEther = False Then
                                 fErr = True
                             End If
@@ -826,6 +832,7 @@ Partial Public Class MainForm
                             Else
                                 ConnectErrorMessage = "エラーが発生しました。コントローラ、SDカードの確認を行って下さい。"
                                 fErr = True
+                                Exit While
                             End If
                         ElseIf connectType = 1 Then
                             sendEtherGetControllerStatus()
@@ -882,6 +889,7 @@ Partial Public Class MainForm
                         ' Sends the request for the current index. Step 4 waits for the reply and
                         ' steps back here for index 1.
                         sendGetRdmDeviceInfo(rdmGetDeviceStep(0))
+                        fGetAck = False
                         startTimeoutTimer()
                         connectStep += 1
                     Case 4 'RDM_GET_DEVICE_INFO受信
@@ -937,6 +945,7 @@ Partial Public Class MainForm
                                         End If
                                     End If
                                 End If
+                                fEtherReceived = False
                             ElseIf fConnectEther = False Then
                                 fErr = True
                             End If
