@@ -67,13 +67,14 @@ Partial Public Class MainForm
                             readData = New Byte(5) {}
                             myWinUsbDevice.Do_Control_Read_Transfer(readData, &H1, 0, 0, CUShort(readData.Length))
                             ' The step advances only when bytes 1, 2 and 4 of the status reply are
-                            ' all zero. Otherwise the error flag is set and step stays at 0.
+                            ' all zero. Otherwise the error flag is set and the run ends.
                             If (readData(1) = 0 And readData(2) = 0 And readData(4) = 0) Then
                                 [step] += 1
                                 retryCount = 0
                             Else
                                 ConnectErrorMessage = "エラーが発生しました。コントローラ、SDカードの確認を行って下さい。"
                                 error_flag = True
+                                GoTo Cmp
                             End If
                         ElseIf connectType = 1 Then
                             sendEtherGetControllerStatus()
@@ -241,6 +242,7 @@ Partial Public Class MainForm
                         ' returns here once more for universe 1.
                         Thread.Sleep(500)
                         sendGetRdmDeviceInfo(rdmUniverse)
+                        connectFinished = False
                         startTimeoutTimer()
                         [step] += 1
 
@@ -564,6 +566,7 @@ Cmp:
                     Case 6
                         Thread.Sleep(500)
                         sendGetRdmDeviceInfo(rdmUniverse)
+                        connectFinished = False
                         startTimeoutTimer()
                         [step] += 1
 
@@ -711,6 +714,7 @@ Cmp:
                             Else
                                 ConnectErrorMessage = "エラーが発生しました。コントローラ、SDカードの確認を行って下さい。"
                                 error_flag = True
+                                GoTo Cmp
                             End If
                         ElseIf connectType = 1 Then
                             sendEtherGetControllerStatus()
