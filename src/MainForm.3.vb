@@ -18,7 +18,8 @@ Partial Public Class MainForm
         AddHandler System.Threading.Thread.GetDomain().UnhandledException, AddressOf Application_UnhandledException
 
         '中央起動
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
+        Me.CenterToScreen()
 
         '表示倍率取得
         windowWidthMag = Me.Size.Width / 960
@@ -500,18 +501,27 @@ Partial Public Class MainForm
         Dim rg_lgb As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rg_rect, Color.FromArgb(255, 0, 0), Color.FromArgb(255, 255, 0), Drawing2D.LinearGradientMode.Vertical)
         rg_lgb.GammaCorrection = True
         rg_g.FillRectangle(rg_lgb, rg_rect)
+        rg_lgb.Dispose()
+        rg_g.Dispose()
         rg_g = Graphics.FromImage(gw_bmp)
         rg_rect = New RectangleF(0, 0, gw_bmp.Width, gw_bmp.Height)
         rg_lgb = New Drawing2D.LinearGradientBrush(rg_rect, Color.FromArgb(0, 255, 0), Color.FromArgb(255, 255, 0), Drawing2D.LinearGradientMode.Vertical)
         rg_lgb.GammaCorrection = True
         rg_g.FillRectangle(rg_lgb, rg_rect)
+        rg_lgb.Dispose()
+        rg_g.Dispose()
         ' Rotate180FlipX flips the bitmap vertically, so yellow ends up at the top and joins the
         ' middle row.
         gw_bmp.RotateFlip(RotateFlipType.Rotate180FlipX)
         rg_g = Graphics.FromImage(rg_bmp)
         rg_g.DrawImage(rgt_bmp, 0, 0)
-        rg_g.FillRectangle(New SolidBrush(Color.FromArgb(255, 255, 0)), 0, rg_bmp.Height \ 2, rg_bmp.Width, 1)
+        Using yellowBrush As New SolidBrush(Color.FromArgb(255, 255, 0))
+            rg_g.FillRectangle(yellowBrush, 0, rg_bmp.Height \ 2, rg_bmp.Width, 1)
+        End Using
         rg_g.DrawImage(gw_bmp, 0, rg_bmp.Height \ 2 + 1)
+        rg_g.Dispose()
+        rgt_bmp.Dispose()
+        gw_bmp.Dispose()
 
         'UWw
         uwPalette = New TwoChannelColorPalette(Me)
@@ -522,6 +532,8 @@ Partial Public Class MainForm
         rg_lgb = New Drawing2D.LinearGradientBrush(rg_rect, Color.FromArgb(194, 137, 75), Color.Black, Drawing2D.LinearGradientMode.Vertical)
         rg_lgb.GammaCorrection = True
         rg_g.FillRectangle(rg_lgb, rg_rect)
+        rg_lgb.Dispose()
+        rg_g.Dispose()
         uwPalette.setTitle("UWカラーパレット")
         uwPalette.setColorNames("Umber", "White")
         uwPalette.setColors(Color.FromArgb(194, 137, 75), Color.White)
@@ -835,9 +847,9 @@ Partial Public Class MainForm
             e.NewValue -= e.NewValue Mod num_punc
         End If
 
-        viewMainProgramTimeLine.setGraphScrollBarValue(graphHScrollBar.Value, graphHScrollBar.Maximum)
+        viewMainProgramTimeLine.setGraphScrollBarValue(e.NewValue, graphHScrollBar.Maximum)
         For groupIdx = 0 To groupProgramTimeLineList.Count - 1
-            groupProgramTimeLineList(groupIdx).setGraphScrollBarValue(graphHScrollBar.Value, graphHScrollBar.Maximum)
+            groupProgramTimeLineList(groupIdx).setGraphScrollBarValue(e.NewValue, graphHScrollBar.Maximum)
         Next
 
         refreshView()
