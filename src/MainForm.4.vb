@@ -256,19 +256,20 @@ Partial Public Class MainForm
                     '判定部分に問題あり connectLediocVersion 2.42 から
                     writeSize = bytesRead
                     While writeSize > 0
+                        Dim readOffset As Integer = bytesRead - writeSize
 
                         ' etherReceiveCueBufferWriteSize is 0 only between frames, so the header
                         ' check runs only for the first chunk of a frame.
                         If etherReceiveCueBufferWriteSize = 0 Then
-                            ' A frame may start only when no frame is in progress and the chunk
-                            ' opens with '*' at byte 0 and 'L' at byte 3. Bytes 1-2 hold a signed
+                            ' A frame may start only when no frame is in progress and the unread
+                            ' bytes open with '*' at their byte 0 and 'L' at their byte 3. Bytes 1-2 hold a signed
                             ' Int16 in the machine's byte order (little-endian on Windows
                             ' x86/x64), and the frame length is that value plus 4. For example,
-                            ' bytes 0x0A 0x00 mean 14 bytes are expected. A negative length, or a
-                            ' chunk without this header, stops the loop and the chunk is not
+                            ' bytes 0x0A 0x00 mean 14 bytes are expected. A negative length, or
+                            ' unread bytes without this header, stop the loop and are not
                             ' queued.
-                            If bytRead_Buff.Length >= 4 AndAlso Chr(bytRead_Buff(0)) = "*"c AndAlso Chr(bytRead_Buff(3)) = "L"c AndAlso BitConverter.ToInt16(bytRead_Buff, 1) >= 0 Then
-                                etherReceiveCueReservWriteSize = CShort(BitConverter.ToInt16(bytRead_Buff, 1)) + 4
+                            If writeSize >= 4 AndAlso Chr(bytRead_Buff(readOffset)) = "*"c AndAlso Chr(bytRead_Buff(readOffset + 3)) = "L"c AndAlso BitConverter.ToInt16(bytRead_Buff, readOffset + 1) >= 0 Then
+                                etherReceiveCueReservWriteSize = CShort(BitConverter.ToInt16(bytRead_Buff, readOffset + 1)) + 4
                             Else
                                 Exit While
                             End If
@@ -279,7 +280,9 @@ Partial Public Class MainForm
                             cutEndIndex = writeSize
                         End If
 
-                        etherReceiveCueBuffer.AddRange(bytRead_Buff)
+                        Dim frameChunk(cutEndIndex - 1) As Byte
+                        Array.Copy(bytRead_Buff, readOffset, frameChunk, 0, cutEndIndex)
+                        etherReceiveCueBuffer.AddRange(frameChunk)
                         writeSize -= cutEndIndex
                         etherReceiveCueBufferWriteSize += cutEndIndex
                         etherReceiveCueReservWriteSize -= cutEndIndex
@@ -385,10 +388,12 @@ Partial Public Class MainForm
     Private Sub splitReceiveTimeoutCallback()
         ' Clearing both counters returns reassembly to "between frames", so the next chunk must
         ' begin with a header.
-        etherReceiveCueBuffer.Clear()
-        etherReceiveCueBufferWriteSize = 0
-        etherReceiveCueReservWriteSize = 0
-        splitReceiveTimeoutTimer.Stop()
+        SyncLock syncObj
+            etherReceiveCueBuffer.Clear()
+            etherReceiveCueBufferWriteSize = 0
+            etherReceiveCueReservWriteSize = 0
+            splitReceiveTimeoutTimer.Stop()
+        End SyncLock
     End Sub
 
 
@@ -412,7 +417,11 @@ Partial Public Class MainForm
         'lanでの終了処理
         If sock IsNot Nothing Then
             ' Shutdown comes before Close so both directions are ended.
-            sock.Shutdown(SocketShutdown.Both)
+            Try
+                sock.Shutdown(SocketShutdown.Both)
+            Catch ex As SocketException
+            Catch ex As ObjectDisposedException
+            End Try
             sock.Close()
 
             sock = Nothing
@@ -861,6 +870,8 @@ Partial Public Class MainForm
                 Dim analyzeFlag As Boolean = analyzeProjectData(byteBuffer.toArray)
 
                 If analyzeFlag = False Then
+                    filePath = "無題"
+                    updateFormTitle()
                     showOkDialog("エラー", "ファイルの読み込みに失敗しました。")
                     Exit Sub
                 End If
