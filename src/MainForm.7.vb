@@ -95,6 +95,7 @@ Partial Public Class MainForm
                 ' The whole source is drawn scaled by setupBgImageSize, so an 800 by 600 image at
                 ' 0.5 becomes 400 by 300 before the drawing scale applies.
                 graphic.DrawImage(setupBgImage, New Rectangle(0, 0, setupBgImage.Width * setupBgImageSize, setupBgImage.Height * setupBgImageSize), 0, 0, setupBgImage.Width, setupBgImage.Height, GraphicsUnit.Pixel, watermarkAttributes)
+                watermarkAttributes.Dispose()
 
                 graphic.ResetTransform()
             End If
@@ -222,7 +223,9 @@ Partial Public Class MainForm
                     '해당 오브젝트가 드로우 영역 안에 있다면
                     If Not rangeSetupObjects.IndexOf(setupCanvasObjects(i)) < 0 Then
                         simulateFillColor = Color.FromArgb(47, Color.Blue)
-                        graphic.FillRectangle(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 그리기
+                        Using fillBrush As New SolidBrush(simulateFillColor)
+                            graphic.FillRectangle(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 그리기
+                        End Using
                     End If
                 ElseIf mainMode = 2 Then
                     ' activeGroup must be a valid groupList index in this mode. The blue range
