@@ -96,7 +96,7 @@ Partial Public Class MainForm
 
                 If CtrlSnapCheckBox.Checked = True Then
                     'スナップがオンの時
-                    Dim newRect As Rectangle = New Rectangle(item.x, item.y, setupObjectImages(itemID).Height, setupObjectImages(itemID).Width)
+                    Dim newRect As Rectangle = New Rectangle(item.x, item.y, setupObjectImages(itemID).Width, setupObjectImages(itemID).Height)
                     For i As Integer = 0 To setupCanvasObjects.Count - 1
                         Dim drawItem As setupObject = setupCanvasObjects(i)
                         Dim chkRect As Rectangle = New Rectangle(drawItem.x, drawItem.y, setupObjectImages(drawItem.itemId).Width, setupObjectImages(drawItem.itemId).Height)
@@ -191,7 +191,7 @@ Partial Public Class MainForm
 
                     If CtrlSnapCheckBox.Checked = True Then
                         'スナップがオンの時
-                        Dim newRect As Rectangle = New Rectangle(item.x, item.y, setupObjectImages(itemID).Height, setupObjectImages(itemID).Width)
+                        Dim newRect As Rectangle = New Rectangle(item.x, item.y, setupObjectImages(itemID).Width, setupObjectImages(itemID).Height)
                         For i As Integer = 0 To setupCanvasObjects.Count - 1
                             Dim drawItem As setupObject = setupCanvasObjects(i)
                             Dim chkRect As Rectangle = New Rectangle(drawItem.x, drawItem.y, setupObjectImages(drawItem.itemId).Width, setupObjectImages(drawItem.itemId).Height)
@@ -476,11 +476,13 @@ Partial Public Class MainForm
                         setupCanvasObjects(patchGrabObject.arrayIndex).addrIndex = 0
                     End If
                 Else
+                    tempUnRedoObject.controlType = 4
                     For grabGroupingItemCount As Integer = 0 To setupCanvasGroupingObjects(grabGroupingFixtureIndex).Count - 1
                         setupCanvasObjects(setupCanvasGroupingObjects(grabGroupingFixtureIndex)(grabGroupingItemCount)).addrIndex = patchGrabObject.addrIndex + grabGroupingItemCount
                         ' Undo gets one triplet per member: array index, old address, new address.
                         ' arrayIndex + k names the right member because a group's four fixtures
                         ' were given consecutive array indices when placed.
+                        tempUnRedoObject.objectBuffer.Add(setupCanvasObjects(patchGrabObject.arrayIndex + grabGroupingItemCount))
                         tempUnRedoObject.parameterBuffer.Add(patchGrabObject.arrayIndex + grabGroupingItemCount)
                         tempUnRedoObject.parameterBuffer.Add(patchGrabObjectBufferIndex + grabGroupingItemCount)
                         tempUnRedoObject.parameterBuffer.Add(patchGrabObject.addrIndex + grabGroupingItemCount)
@@ -612,8 +614,8 @@ Partial Public Class MainForm
                     drawDoneXNum.Add(itemSubTake - sepXNum)
                     If sepXNum \ patchXdrawNum > 0 Then
                         'Y方向描画が複数発生する場合
-                        drawSubYNum += sepXNum \ patchXdrawNum
-                        For createListCount As Integer = 0 To sepXNum \ patchXdrawNum
+                        drawSubYNum += sepXNum \ patchXdrawNum - 1
+                        For createListCount As Integer = 0 To sepXNum \ patchXdrawNum - 1
                             drawDoneXNum.Add(patchXdrawNum)
                         Next
                         sepXNum = sepXNum - sepXNum \ patchXdrawNum * patchXdrawNum
@@ -656,6 +658,8 @@ Partial Public Class MainForm
                     drawDoneYPos += 1
                     drawedX += drawDoneXNum(sepCount)
                 Next
+                g_branchedItemImageGraphics.Dispose()
+                branchedItemImage.Dispose()
 
             End If
         Next
@@ -780,6 +784,7 @@ Partial Public Class MainForm
 
         If TypeOf e.Control Is TextBox AndAlso currentTextBox IsNot Nothing Then
 
+            RemoveHandler currentTextBox.TextChanged, AddressOf groupDataGridView_TextBox_TextChanged
             AddHandler currentTextBox.TextChanged, AddressOf groupDataGridView_TextBox_TextChanged
 
         End If
