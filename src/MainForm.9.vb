@@ -554,6 +554,7 @@ Partial Public Class MainForm
             Else
                 g.FillRectangle(br, CInt((obj.StartTime - ts) * ms_width), 0, CInt(obj.Duration * ms_width), height)
             End If
+            br.Dispose()
         Next
 
     End Sub
