@@ -420,11 +420,21 @@ Partial Public Class MainForm
 
         unRedoObj.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
 
-        unRedoObj.objectBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex))
+        If grabGroupingFixtureIndex <> -1 Then
+            For i As Integer = 0 To setupCanvasGroupingObjects(grabGroupingFixtureIndex).Count - 1
+                Dim memberIndex As Integer = setupCanvasGroupingObjects(grabGroupingFixtureIndex)(i)
+                unRedoObj.objectBuffer.Add(setupCanvasObjects(memberIndex))
+                unRedoObj.parameterBuffer.Add(setupCanvasObjects(memberIndex).arrayIndex)
+                unRedoObj.parameterBuffer.Add(setupCanvasObjects(memberIndex).addrIndex)
+                unRedoObj.parameterBuffer.Add(-1)
+            Next
+        Else
+            unRedoObj.objectBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex))
 
-        unRedoObj.parameterBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex).arrayIndex)
-        unRedoObj.parameterBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex).addrIndex)
-        unRedoObj.parameterBuffer.Add(-1)
+            unRedoObj.parameterBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex).arrayIndex)
+            unRedoObj.parameterBuffer.Add(setupCanvasObjects(canvasClickObjectArrayIndex).addrIndex)
+            unRedoObj.parameterBuffer.Add(-1)
+        End If
 
         ' addUndoObject also clears the redo history.
         addUndoObject(unRedoObj)
