@@ -89,6 +89,7 @@ Public Class OneChannelColorPalette
         Next
 
         AnotherBar.Refresh()
+        colorBox.Refresh()
     End Sub
     Private Sub updateAnotherText(ByVal anotherValue As Integer)
         AnotherUpDown.Value = anotherValue
@@ -118,6 +119,8 @@ Public Class OneChannelColorPalette
         g.FillPolygon(sb, {New Point(6, AnotherBarPoint), New Point(0, AnotherBarPoint - 6), New Point(0, AnotherBarPoint + 6)})
         sb.Color = Color.White
         g.FillPolygon(sb, {New Point(SUBBAR_WIDTH - 6, AnotherBarPoint), New Point(SUBBAR_WIDTH, AnotherBarPoint - 6), New Point(SUBBAR_WIDTH, AnotherBarPoint + 6)})
+        sb.Dispose()
+        myBrush.Dispose()
     End Sub
 
     Private Sub colorBox_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles colorBox.Paint
@@ -264,7 +267,9 @@ Public Class OneChannelColorPalette
             Dim p As Integer
             For i As Integer = 0 To history.Count - 1
                 p = history(i)(3)
-                g.FillRectangle(New SolidBrush(Color.FromArgb(p, p, p)), 2 + i * 15, 2, 10, 10)
+                Using sb As New SolidBrush(Color.FromArgb(p, p, p))
+                    g.FillRectangle(sb, 2 + i * 15, 2, 10, 10)
+                End Using
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next
         End If
@@ -322,7 +327,9 @@ Public Class OneChannelColorPalette
             Dim p As Integer
             For i As Integer = 0 To userColorList.Count - 1
                 p = userColorList(i)(3)
-                g.FillRectangle(New SolidBrush(Color.FromArgb(p, p, p)), 2 + i * 15, 2, 10, 10)
+                Using sb As New SolidBrush(Color.FromArgb(p, p, p))
+                    g.FillRectangle(sb, 2 + i * 15, 2, 10, 10)
+                End Using
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next
         End If
