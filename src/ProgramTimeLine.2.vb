@@ -374,6 +374,7 @@ Partial Public Class ProgramTimeLine
                                 percent = timeobjects.Duration / 100
                                 grabObjectFadePercentageList.Add(timeobjects.FadeInTime / percent)
                             Case 6
+                                percent = timeobjects.Duration / 100
                                 grabObjectFadePercentageList.Add(timeobjects.FadeTime / percent)
                             Case Else
                                 grabObjectFadePercentageList.Add(0)
