@@ -242,7 +242,7 @@ Partial Public Class ProgramTimeLine
                                 .groupId = myId
                                 .setColorParam(editColorObject.Another, main.paletteHistory(groupType), main.paletteUserColor(groupType), anotherType)
                                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
-                                    undoObj.controlType = 4
+                                    undoObj.controlType = 3
                                     editColorObject.Another = main.onePaletteWindow.getAnother
                                     editColorObject.BaseColor = Common.getAnotherColor(anotherType, editColorObject.Another)
                                     editColorObject.UserColorFlag = -1
