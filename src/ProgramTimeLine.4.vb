@@ -402,7 +402,7 @@ Partial Public Class ProgramTimeLine
                                 flgShortObjectExist = True
                                 For j = grabObjectIdList.Count - 1 To 0 Step -1
                                     With colorObjectList(grabObjectIdList(j))
-                                        If j > 0 Then
+                                        If j < grabObjectIdList.Count - 1 Then
                                             k -= 1
                                         End If
 
