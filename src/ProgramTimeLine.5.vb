@@ -83,9 +83,9 @@ Partial Public Class ProgramTimeLine
             Select Case (Common.getPaletteType(groupType))
                 Case 1
                     If viewObjectTypeList(i) = 1 Then
-                        g.FillPie(New SolidBrush(refObject.BaseColor), New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, refObject.BaseColor, New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     Else
-                        g.FillPie(New SolidBrush(refObject.BaseColor), camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, refObject.BaseColor, camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     End If
                     ' Effect types other than 0, 2, 3 and 8 get only the base segment.
                     Select Case (Common.getEffectType(colorObjectList(viewObjectIndexList(i))))
@@ -97,24 +97,24 @@ Partial Public Class ProgramTimeLine
                             If groupType = 0 Then
                                 If refObject.FadeInTime > 0 Then
                                     If ctrlMode = 2 Then
-                                        g.FillPie(New SolidBrush(currentLineColor), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, currentLineColor, subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     Else
-                                        g.FillPie(New SolidBrush(currentLineColor), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, currentLineColor, handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     End If
                                 End If
                             Else
                                 If refObject.FadeInTime > 0 Then
                                     If ctrlMode = 2 Then
-                                        g.FillPie(New SolidBrush(currentLineColor), mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, currentLineColor, mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     Else
-                                        g.FillPie(New SolidBrush(currentLineColor), uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, currentLineColor, uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     End If
                                 End If
                                 If anotherType <> -1 Then
                                     If ctrlMode = 2 Then
-                                        g.FillPie(New SolidBrush(Common.getAnotherColor(anotherType, refObject.Another)), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, Common.getAnotherColor(anotherType, refObject.Another), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     Else
-                                        g.FillPie(New SolidBrush(Common.getAnotherColor(anotherType, refObject.Another)), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, Common.getAnotherColor(anotherType, refObject.Another), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     End If
                                 End If
                             End If
@@ -125,9 +125,9 @@ Partial Public Class ProgramTimeLine
                     tmpColor = Color.FromArgb(refObject.BaseColor.R, refObject.BaseColor.G, 0)
                     nextLineColor = Color.FromArgb(currentLineColor.R, currentLineColor.G, 0)
                     If viewObjectTypeList(i) = 1 Then
-                        g.FillPie(New SolidBrush(tmpColor), New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, tmpColor, New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     Else
-                        g.FillPie(New SolidBrush(tmpColor), camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, tmpColor, camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     End If
 
                     Select Case (Common.getEffectType(colorObjectList(viewObjectIndexList(i))))
@@ -135,24 +135,24 @@ Partial Public Class ProgramTimeLine
                             If groupType = 0 Then
                                 If refObject.FadeInTime > 0 Then
                                     If ctrlMode = 2 Then
-                                        g.FillPie(New SolidBrush(nextLineColor), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, nextLineColor, subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     Else
-                                        g.FillPie(New SolidBrush(nextLineColor), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, nextLineColor, handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     End If
                                 End If
                             Else
                                 If refObject.FadeInTime > 0 Then
                                     If ctrlMode = 2 Then
-                                        g.FillPie(New SolidBrush(nextLineColor), mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, nextLineColor, mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     Else
-                                        g.FillPie(New SolidBrush(nextLineColor), uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, nextLineColor, uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     End If
                                 End If
                                 If anotherType <> -1 Then
                                     If ctrlMode = 2 Then
-                                        g.FillPie(New SolidBrush(Common.getAnotherColor(anotherType, refObject.Another)), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, Common.getAnotherColor(anotherType, refObject.Another), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     Else
-                                        g.FillPie(New SolidBrush(Common.getAnotherColor(anotherType, refObject.Another)), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                        fillPieWithColor(g, Common.getAnotherColor(anotherType, refObject.Another), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                     End If
                                 End If
                             End If
@@ -162,9 +162,9 @@ Partial Public Class ProgramTimeLine
                     ' anotherType.
                     tmpColor = Common.getColorFromLavel(Common.getUmberColor(), refObject.BaseColor.R)
                     If viewObjectTypeList(i) = 1 Then
-                        g.FillPie(New SolidBrush(tmpColor), New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, tmpColor, New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     Else
-                        g.FillPie(New SolidBrush(tmpColor), camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, tmpColor, camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     End If
 
                     Select Case (Common.getEffectType(colorObjectList(viewObjectIndexList(i))))
@@ -172,25 +172,25 @@ Partial Public Class ProgramTimeLine
                             If refObject.FadeInTime > 0 Then
                                 tmpColor = Common.getColorFromLavel(Common.getUmberColor(), currentLineColor.R)
                                 If ctrlMode = 2 Then
-                                    g.FillPie(New SolidBrush(tmpColor), mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                    fillPieWithColor(g, tmpColor, mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                 Else
-                                    g.FillPie(New SolidBrush(tmpColor), uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                    fillPieWithColor(g, tmpColor, uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                 End If
                             End If
                             ' Green drives a white level band, drawn for these effect types
                             ' whether or not there is a fade-in.
                             nextLineColor = Common.getColorFromLavel(Color.White, refObject.BaseColor.G)
                             If ctrlMode = 2 Then
-                                g.FillPie(New SolidBrush(nextLineColor), subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                fillPieWithColor(g, nextLineColor, subCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                             Else
-                                g.FillPie(New SolidBrush(nextLineColor), handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                fillPieWithColor(g, nextLineColor, handrChr, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                             End If
                     End Select
                 Case 0, 3
                     If viewObjectTypeList(i) = 1 Then
-                        g.FillPie(New SolidBrush(refObject.BaseColor), New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, refObject.BaseColor, New Rectangle(camera_input.X + inList, camera_input.Y + inList, camera_input.Width - (inList << 1), camera_input.Height - (inList << 1)), Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     Else
-                        g.FillPie(New SolidBrush(refObject.BaseColor), camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                        fillPieWithColor(g, refObject.BaseColor, camera_input, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                     End If
 
                     ' Here only effect types 0 and 3 get a fade band.
@@ -198,9 +198,9 @@ Partial Public Class ProgramTimeLine
                         Case 0, 3
                             If refObject.FadeInTime > 0 Then
                                 If ctrlMode = 2 Then
-                                    g.FillPie(New SolidBrush(currentLineColor), mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                    fillPieWithColor(g, currentLineColor, mainCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                 Else
-                                    g.FillPie(New SolidBrush(currentLineColor), uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
+                                    fillPieWithColor(g, currentLineColor, uzuCircle, Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), viewObjectPieParamList(i).AngleSize)
                                 End If
                             End If
                     End Select
@@ -224,6 +224,7 @@ Partial Public Class ProgramTimeLine
                     viejo_pen = New Pen(Brushes.Red, 3)
                     g.DrawPie(viejo_pen, New Rectangle(camera_input.X + 5, camera_input.Y + 5, camera_input.Width - 10, camera_input.Height - 10), Common.getAngleOfDrawing(viewObjectPieParamList(eachObject).StartAngle), viewObjectPieParamList(eachObject).AngleSize)
                     g.DrawPie(viejo_pen, New Rectangle((graphAreaPanel.Width >> 1) - ((graphAreaPanel.Width / 4)) - 6, (graphAreaPanel.Height >> 1) - ((graphAreaPanel.Height / 4)) - 6, ((graphAreaPanel.Width >> 1) + 12), ((graphAreaPanel.Height >> 1) + 12)), Common.getAngleOfDrawing(viewObjectPieParamList(eachObject).StartAngle), viewObjectPieParamList(eachObject).AngleSize)
+                    viejo_pen.Dispose()
                 End If
             End If
         End If
@@ -237,6 +238,7 @@ Partial Public Class ProgramTimeLine
                     preSelectPen = New Pen(Color.FromArgb(255 - refObject.BaseColor.R, 255 - refObject.BaseColor.G, 255 - refObject.BaseColor.B), 3)
                     g.DrawPie(preSelectPen, New Rectangle(camera_input.X + 5, camera_input.Y + 5, camera_input.Width - 10, camera_input.Height - 10), Common.getAngleOfDrawing(viewObjectPieParamList(eachObject).StartAngle), viewObjectPieParamList(eachObject).AngleSize)
                     g.DrawPie(preSelectPen, New Rectangle((graphAreaPanel.Width >> 1) - ((graphAreaPanel.Width / 4)) - 6, (graphAreaPanel.Height >> 1) - ((graphAreaPanel.Height / 4)) - 6, ((graphAreaPanel.Width >> 1) + 12), ((graphAreaPanel.Height >> 1) + 12)), Common.getAngleOfDrawing(viewObjectPieParamList(eachObject).StartAngle), viewObjectPieParamList(eachObject).AngleSize)
+                    preSelectPen.Dispose()
                     refObject = Nothing
                 End If
             End If
@@ -285,6 +287,7 @@ Partial Public Class ProgramTimeLine
                 viejo_pen = New Pen(Brushes.Blue, 3)
                 g.DrawPie(viejo_pen, New Rectangle(camera_input.X + 5, camera_input.Y + 5, camera_input.Width - 10, camera_input.Height - 10), Common.getAngleOfDrawing(startAngleSize), tmpAngleSize)
                 g.DrawPie(viejo_pen, New Rectangle((graphAreaPanel.Width >> 1) - ((graphAreaPanel.Width / 4)) - 6, (graphAreaPanel.Height >> 1) - ((graphAreaPanel.Height / 4)) - 6, ((graphAreaPanel.Width >> 1) + 12), ((graphAreaPanel.Height >> 1) + 12)), Common.getAngleOfDrawing(startAngleSize), tmpAngleSize)
+                viejo_pen.Dispose()
 
             End If
         End If
@@ -315,7 +318,11 @@ Partial Public Class ProgramTimeLine
                     ' counter-clockwise.
                     tmpAngleSize = ((rangeEnd - getCircleStartTime()) / ms_width) - startAngleSize
                 Else
-                    tmpAngleSize = 360 - startAngleSize
+                    If rangeStart > rangeEnd Then
+                        tmpAngleSize = -startAngleSize
+                    Else
+                        tmpAngleSize = 360 - startAngleSize
+                    End If
                 End If
                 ' Alpha 48 of 255 leaves the segments visible under the range.
                 g.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), camera_input, Common.getAngleOfDrawing(startAngleSize), tmpAngleSize)
@@ -325,6 +332,7 @@ Partial Public Class ProgramTimeLine
         '終端を描画
         viejo_pen = New Pen(Color.LightGray, If(ctrlMode = 2, 8, 8))
         g.DrawEllipse(viejo_pen, camera_input)
+        viejo_pen.Dispose()
         ' Covers the inner ends of segments and outlines out to a quarter of the size plus 5 px,
         ' before the quadrant lines are drawn.
         g.FillEllipse(Brushes.LightGray, New Rectangle((graphAreaPanel.Width >> 1) - ((graphAreaPanel.Width / 4)) - 5, (graphAreaPanel.Height >> 1) - ((graphAreaPanel.Height / 4)) - 5 _
@@ -351,6 +359,7 @@ Partial Public Class ProgramTimeLine
         g.DrawLine(viejo_pen, New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2), New Point(graphAreaPanel.Width, graphAreaPanel.Height / 2))
         g.DrawLine(viejo_pen, New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2), New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height))
         g.DrawLine(viejo_pen, New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2), New Point(0, graphAreaPanel.Height / 2))
+        viejo_pen.Dispose()
 
 
         ' 1-degree wedges every 30 degrees, at raw GDI+ angles. With the four lines they make
@@ -455,6 +464,12 @@ Partial Public Class ProgramTimeLine
         g.FillEllipse(Brushes.LightGray, New Rectangle((graphAreaPanel.Width >> 1) - ((graphAreaPanel.Width / 4)), (graphAreaPanel.Height >> 1) - ((graphAreaPanel.Height / 4)), (graphAreaPanel.Width >> 1), (graphAreaPanel.Height >> 1)))
         g.DrawEllipse(Pens.Black, New Rectangle((graphAreaPanel.Width >> 1) - ((graphAreaPanel.Width / 4)), (graphAreaPanel.Height >> 1) - ((graphAreaPanel.Height / 4)), (graphAreaPanel.Width >> 1), (graphAreaPanel.Height >> 1)))
 
+    End Sub
+
+    Private Shared Sub fillPieWithColor(ByVal g As Graphics, ByVal c As Color, ByVal rect As Rectangle, ByVal startAngle As Single, ByVal sweepAngle As Single)
+        Using brush As New SolidBrush(c)
+            g.FillPie(brush, rect, startAngle, sweepAngle)
+        End Using
     End Sub
 
 End Class
