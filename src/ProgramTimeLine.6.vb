@@ -130,6 +130,10 @@ Partial Public Class ProgramTimeLine
             ' sorting.
             If colorObjectList(x).StartTime < 0 Or colorObjectList(x).EndTime < 0 Or colorObjectList(x).Duration <= 0 Then
                 colorObjectList.RemoveAt(x)
+                rangeObjectList.Remove(x)
+                For i As Integer = 0 To rangeObjectList.Count - 1
+                    If rangeObjectList(i) > x Then rangeObjectList(i) -= 1
+                Next
             End If
         Next
         Call quickSort(0, colorObjectList.Count - 1)
@@ -151,7 +155,7 @@ Partial Public Class ProgramTimeLine
             Dim tempxProduct As Integer
             xProduct = 0
             tempxProduct = 0
-            For x As Integer = 0 To colorLoopList(y).Count - 1
+            For x As Integer = colorLoopList(y).Count - 2 To 0 Step -1
                 If x + 1 < colorLoopList(y).Count AndAlso colorLoopList(y)(x) + 1 <> colorLoopList(y)(x + 1) Then
                     tempxProduct = colorLoopList(y)(x + 1)
                     xProduct = 0
@@ -167,6 +171,10 @@ Partial Public Class ProgramTimeLine
         ' refreshed.
         For y As Integer = colorLoopList.Count - 1 To 0 Step -1
             Dim findFuckingShit As Integer
+            If colorLoopList(y).Count = 0 Then
+                colorLoopList.RemoveAt(y)
+                Continue For
+            End If
             For x As Integer = 0 To colorLoopList(y).Count - 1
                 If x = 0 Then
                     findFuckingShit = colorLoopList(y)(x)
