@@ -26,6 +26,7 @@ Partial Public Class ProgramTimeLineSetting
         Dim iEndTime As Integer
         Dim propertyMax As Integer
         Dim dataOrg As Integer = 0
+        Dim recordStarts As New List(Of Integer)
 
         ' j only counts records; i is the real read position, because KeyEffect and GroupEffect
         ' colour-count changes read extra entries after their six.
@@ -39,6 +40,7 @@ Partial Public Class ProgramTimeLineSetting
             i += 6
 
             ' The reverse record keeps six fixed entries per object, written in this order.
+            recordStarts.Add(newCmd.parameterBuffer.Count)
             newCmd.parameterBuffer.Add(controlIndex)
             newCmd.parameterBuffer.Add(headerIndex)
             newCmd.parameterBuffer.Add(keyIndex)
@@ -387,9 +389,9 @@ Partial Public Class ProgramTimeLineSetting
 
             '更新色系的Key值編號
             For n As Integer = 0 To unredoObj.objectBuffer.Count - 1
-                ' Writes each object's position after the sort into its reverse record; offset 6*n
-                ' relies on each record being six entries long.
-                newCmd.parameterBuffer(6 * n + 0) = programTimeLine.colorObjectList.IndexOf(unredoObj.objectBuffer(n))
+                ' Writes each object's position after the sort into its reverse record, using the
+                ' start position noted when that record was written.
+                newCmd.parameterBuffer(recordStarts(n) + 0) = programTimeLine.colorObjectList.IndexOf(unredoObj.objectBuffer(n))
             Next
 
             '增加指定顯色編號有誤的問題,必須先刪除掉原色系群組在重新加入
