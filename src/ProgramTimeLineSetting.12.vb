@@ -448,7 +448,6 @@ Partial Public Class ProgramTimeLineSetting
                 End Select
             Next
         ElseIf objAddMode = 1 Then
-            parameterIndex = 4
 
             ' In this mode each object takes one int, the position it overwrites in place.
             For i = 1 To unredoObj.objectBuffer.Count - 1
