@@ -89,7 +89,7 @@ Partial Public Class ProgramTimeLineSetting
 
         ' Centres the simulation panel over the timeline's graph area, measured from the
         ' timeline's form location plus the graph area's offset inside it.
-        simulationControlPanel.Location = New Point((tmp.X + programTimeLine.graphAreaPanel.Location.X + programTimeLine.graphAreaPanel.Width / 2 - simulationControlPanel.Width / 2) * main.windowWidthMag, (tmp.Y + programTimeLine.graphAreaPanel.Location.Y + programTimeLine.graphAreaPanel.Height / 2 - simulationControlPanel.Height / 2) * main.windowHeightMag)
+        simulationControlPanel.Location = New Point(tmp.X + programTimeLine.graphAreaPanel.Location.X + programTimeLine.graphAreaPanel.Width / 2 - simulationControlPanel.Width / 2, tmp.Y + programTimeLine.graphAreaPanel.Location.Y + programTimeLine.graphAreaPanel.Height / 2 - simulationControlPanel.Height / 2)
         simulationControlPanel.updateTimeCode(0, main.time_punc)
 
 
