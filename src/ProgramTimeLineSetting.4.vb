@@ -349,7 +349,9 @@ Partial Public Class ProgramTimeLineSetting
     Private Sub grabColorPanel_paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim g As Graphics = e.Graphics
         ' Fills the whole clip area with the grabbed color, so the floating panel previews it.
-        g.FillRectangle(New SolidBrush(grabColor), 0.0F, 0.0F, g.ClipBounds.Width, g.ClipBounds.Height)
+        Using grabBrush As New SolidBrush(grabColor)
+            g.FillRectangle(grabBrush, 0.0F, 0.0F, g.ClipBounds.Width, g.ClipBounds.Height)
+        End Using
     End Sub
 
     Private Sub simpleEffectSelectPanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles simpleColorEffectSelectPanel.Paint
@@ -407,6 +409,8 @@ Partial Public Class ProgramTimeLineSetting
                     End If
                 Next
         End Select
+        drawFont.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub RandomFlashSelectPanel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RandomFlashSelectPanel.MouseDown
