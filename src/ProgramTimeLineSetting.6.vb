@@ -350,6 +350,7 @@ Partial Public Class ProgramTimeLineSetting
                 programTimeLine.simulateLoopIndex = -1
                 programTimeLine.clearSimulateParameter()
                 programTimeLine.updateRainbowEffect(simulateMagnification)
+                programTimeLine.updateSimulateLoopList(main.connectLediocVersion)
                 chaseEffectNum = programTimeLine.createChaseEffectData(0, simulateMagnification)
                 waveEffectNum = programTimeLine.createWaveEffectData(0, simulateMagnification)
                 randomEffectNum = programTimeLine.createRandomEffectData(0, simulateMagnification)
@@ -386,7 +387,7 @@ Partial Public Class ProgramTimeLineSetting
         End If
         ' Scrolls so the counter lies within the four visible steps.
         If simulateTotalCounter < getCircleStartTime() Or simulateTotalCounter > (graphScrollBar.Value + 4) * (programTimeLine.getCircleTime / 4) Then
-            graphScrollBar.Value = simulateTotalCounter \ (programTimeLine.getCircleTime / 4)
+            graphScrollBar.Value = Math.Min(graphScrollBar.Maximum, CInt(simulateTotalCounter \ (programTimeLine.getCircleTime / 4)))
         End If
         simulateDrawAdjust = 0
         programTimeLine.simulateCurrentColorIndex = -1
@@ -455,7 +456,7 @@ Partial Public Class ProgramTimeLineSetting
             chaseEffectNum = programTimeLine.createChaseEffectData(0, simulateMagnification)
             programTimeLine.updateSimulateLoopList(main.connectLediocVersion)
         End If
-        simulateTotalCounter = simulate_A_point
+        simulateTotalCounter = If(simulationControlPanel.getAbuttonStatus, simulate_A_point, 0)
         setSimulateStartStatus(isSimulate)
         simulationControlPanel.updateTimeCode(simulateTotalCounter, main.time_punc)
         refreshView()
@@ -621,19 +622,24 @@ Partial Public Class ProgramTimeLineSetting
         ' groupType 5 fills with umber at level R and draws a centre square of white at level G.
         ' groupType 1 draws a centre grey square at the Another level.
         If programTimeLine.groupType = 5 Then
+            b.Dispose()
             b = New SolidBrush(Common.getColorFromLavel(Common.getUmberColor, simulateCurrentColor.R))
             g.FillRectangle(b, 0, 0, simulateColorBox.Width, simulateColorBox.Height)
+            b.Dispose()
             b = New SolidBrush(Common.getColorFromLavel(Color.White, simulateCurrentColor.G))
             g.FillRectangle(b, (simulateColorBox.Width >> 1) - 10, (simulateColorBox.Height >> 1) - 10, 20, 20)
             g.DrawRectangle(Pens.Black, (simulateColorBox.Width >> 1) - 10, (simulateColorBox.Height >> 1) - 10, 20, 20)
         Else
             g.FillRectangle(b, 0, 0, simulateColorBox.Width, simulateColorBox.Height)
             If programTimeLine.groupType = 1 Then
-                g.FillRectangle(New SolidBrush(Color.FromArgb(simulateCurrentAnother, simulateCurrentAnother, simulateCurrentAnother)), _
+                Using gb As New SolidBrush(Color.FromArgb(simulateCurrentAnother, simulateCurrentAnother, simulateCurrentAnother))
+                    g.FillRectangle(gb, _
                             (simulateColorBox.Width >> 1) - 10, (simulateColorBox.Height >> 1) - 10, 20, 20)
+                End Using
                 g.DrawRectangle(Pens.Black, (simulateColorBox.Width >> 1) - 10, (simulateColorBox.Height >> 1) - 10, 20, 20)
             End If
         End If
+        b.Dispose()
 
     End Sub
 
