@@ -310,35 +310,36 @@ Partial Public Class ProgramTimeLineSetting
                 Case 0
                     ' For this palette type only the secondary value is drawn, mapped through
                     ' anotherType.
-                    g.FillRectangle(New SolidBrush(getAnotherColor(programTimeLine.anotherType, userEffectList(k).Another)), r)
+                    br = New SolidBrush(getAnotherColor(programTimeLine.anotherType, userEffectList(k).Another)) : g.FillRectangle(br, r) : br.Dispose()
                 Case 1
-                    g.FillRectangle(New SolidBrush(userEffectList(k).BaseColor), r)
+                    br = New SolidBrush(userEffectList(k).BaseColor) : g.FillRectangle(br, r) : br.Dispose()
                     '副色
                     If programTimeLine.anotherType <> -1 Then
                         Dim sub_r = New Rectangle(r.X + 20, r.Y + 20, 10, 10)
-                        g.FillRectangle(New SolidBrush(getAnotherColor(programTimeLine.anotherType, userEffectList(k).Another)), sub_r)
+                        br = New SolidBrush(getAnotherColor(programTimeLine.anotherType, userEffectList(k).Another)) : g.FillRectangle(br, sub_r) : br.Dispose()
                     End If
                 Case 2
-                    g.FillRectangle(New SolidBrush(userEffectList(k).BaseColor), r)
+                    br = New SolidBrush(userEffectList(k).BaseColor) : g.FillRectangle(br, r) : br.Dispose()
                     '副色
                     If programTimeLine.anotherType <> -1 Then
                         Dim sub_r = New Rectangle(r.X + 20, r.Y + 20, 10, 10)
                         ' Another is used as a gray level on all three channels, so it must be 0
                         ' to 255 or Color.FromArgb throws.
-                        g.FillRectangle(New SolidBrush(Color.FromArgb(userEffectList(k).Another, userEffectList(k).Another, userEffectList(k).Another)), sub_r)
+                        br = New SolidBrush(Color.FromArgb(userEffectList(k).Another, userEffectList(k).Another, userEffectList(k).Another)) : g.FillRectangle(br, sub_r) : br.Dispose()
                     End If
                 Case 4
                     ' For this palette type R carries the level and G the secondary gray.
-                    g.FillRectangle(New SolidBrush(getColorFromLavel(Common.getUmberColor(), userEffectList(k).BaseColor.R)), r)
+                    br = New SolidBrush(getColorFromLavel(Common.getUmberColor(), userEffectList(k).BaseColor.R)) : g.FillRectangle(br, r) : br.Dispose()
                     '副色
                     If programTimeLine.anotherType <> -1 Then
                         Dim sub_r = New Rectangle(r.X + 20, r.Y + 20, 10, 10)
-                        g.FillRectangle(New SolidBrush(Color.FromArgb(userEffectList(k).BaseColor.G, userEffectList(k).BaseColor.G, userEffectList(k).BaseColor.G)), sub_r)
+                        br = New SolidBrush(Color.FromArgb(userEffectList(k).BaseColor.G, userEffectList(k).BaseColor.G, userEffectList(k).BaseColor.G)) : g.FillRectangle(br, sub_r) : br.Dispose()
                     End If
             End Select
             ' The selected cell is outlined in red and the others in black.
             p = New Pen(If(k = userEffectSelectIndex, Color.Red, Color.Black), 2)
             g.DrawRectangle(p, r)
+            p.Dispose()
 
             i += 1
             If i Mod 3 = 0 Then
