@@ -381,6 +381,8 @@ Partial Public Class ProgramTimeLineSetting
                                 ' gives up.
                                 If (sleepCount > 200) Then
                                     errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
                                     Exit Do
                                 End If
                             End If
@@ -494,7 +496,7 @@ Partial Public Class ProgramTimeLineSetting
                         main.sendChaseEffectData(chaseEffectCount, binaryData, sendingBinarySize, currentDataNum, loopStartCount, loopEndCount)
 
                         sendingBinarySize = sendingBinarySize + currentDataNum
-                        chaseEffectCount = chaseEffectCount + 1
+                        If loopStartCount >= loopEndCount Then chaseEffectCount = chaseEffectCount + 1
 
                         '返りを待つ
                         main.startTimeoutTimer()
@@ -530,6 +532,8 @@ Partial Public Class ProgramTimeLineSetting
                                 sleepCount = sleepCount + 1
                                 If (sleepCount > 200) Then
                                     errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
                                     Exit Do
                                 End If
                             End If
@@ -620,6 +624,8 @@ Partial Public Class ProgramTimeLineSetting
                                 sleepCount = sleepCount + 1
                                 If (sleepCount > 200) Then
                                     errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
                                     Exit Do
                                 End If
                             End If
@@ -728,6 +734,8 @@ Partial Public Class ProgramTimeLineSetting
                                 sleepCount = sleepCount + 1
                                 If (sleepCount > 200) Then
                                     errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
                                     Exit Do
                                 End If
                             End If
@@ -805,6 +813,8 @@ Partial Public Class ProgramTimeLineSetting
                                 sleepCount = sleepCount + 1
                                 If (sleepCount > 200) Then
                                     errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
                                     Exit Do
                                 End If
                             End If
@@ -912,6 +922,8 @@ Partial Public Class ProgramTimeLineSetting
                                 sleepCount = sleepCount + 1
                                 If (sleepCount > 200) Then
                                     errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
                                     Exit Do
                                 End If
                             End If
