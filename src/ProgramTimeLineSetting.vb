@@ -176,8 +176,9 @@ Partial Public Class ProgramTimeLine
 
         ElseIf ctrlMode = 2 Then
             Dim p As New Pen(Color.Black, 5)
-            g.DrawLine(p, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Width / 2), New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)))
+            g.DrawLine(p, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2), New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)))
             g.DrawLine(p, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)), New Point(graphAreaBasePanel.Width / 2 - 40 * main.windowWidthMag, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 60 * main.windowHeightMag)))
+            p.Dispose()
 
             '矢印
             boxRegion(0).X = (graphAreaBasePanel.Width >> 1) - 7
@@ -247,6 +248,8 @@ Partial Public Class ProgramTimeLine
                 g.DrawString(circleTimeString(i), normalFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - (graphAreaPanel.Width >> 1) - 15 - 25, (graphAreaBasePanel.Height >> 1) - (boxHeight >> 1) + (normalFont.Height + 3) * i))
             Next
         End If
+        measureFont.Dispose()
+        normalFont.Dispose()
     End Sub
 
 End Class
