@@ -127,6 +127,7 @@ Public Class RainbowEffect
     Public Sub changeColorTable(ByVal index As Integer, ByVal col As Color, ByVal another As Integer)
         If index >= 0 AndAlso index < Me.ColorTable.Count Then
             Me.ColorTable(index) = col
+            Me.AnotherTable(index) = another
         End If
     End Sub
 
@@ -173,8 +174,10 @@ Public Class RainbowEffect
         'determine each effect times
         totallen = Me.Duration
         ' CInt rounds, so the last step takes the remainder. For a duration of 10 and 3 colours,
-        ' the steps are 3, 3 and 4. For 11 and 3, they are 4, 4 and 3.
+        ' the steps are 3, 3 and 4. For 11 and 3, they are 4, 4 and 3. Where rounding up would leave
+        ' the last step below zero (11 and 7), the steps are cut down instead.
         frame = CInt(totallen / Me.ColorTable.Count)
+        If frame * (Me.ColorTable.Count - 1) > totallen Then frame = totallen \ Me.ColorTable.Count
         modFrame = totallen Mod Me.ColorTable.Count
         addtime = 0
 
