@@ -166,15 +166,21 @@ Public Class RainbowEffectPropertyControl
                 If fDraw Then
                     ' Width and height are reduced by 2 so neighbouring swatches keep a visible
                     ' gap.
-                    graph.FillRectangle(New SolidBrush(fontcolor), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using swatchBrush As New SolidBrush(fontcolor)
+                        graph.FillRectangle(swatchBrush, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
                     graph.DrawRectangle(Pens.White, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
                     If paletteType = 4 Then
                         fontcolor = Common.getColorFromLavel(Color.White, viewObject.ColorTable(colorIndex).G)
                         ' Centred 10x10 square. For a cell 100 wide it spans X+45 to X+55.
-                        graph.FillRectangle(New SolidBrush(fontcolor), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using innerBrush As New SolidBrush(fontcolor)
+                            graph.FillRectangle(innerBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         graph.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     ElseIf (paletteType = 1 And programList.anotherType <> -1) Or paletteType = 2 Then
-                        graph.FillRectangle(New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.AnotherTable(colorIndex))), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using anotherBrush As New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.AnotherTable(colorIndex)))
+                            graph.FillRectangle(anotherBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         graph.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     End If
 
@@ -185,6 +191,7 @@ Public Class RainbowEffectPropertyControl
                         Dim effectName As String = settingView.userEffectList(viewObject.UserColorFlags(colorIndex)).EffectName()
                         Dim brush As New SolidBrush(Common.ToBackColor(fontcolor))
                         Common.drawStringTopCenter(graph, myFont, brush, effectName, e.CellBounds.X + (e.CellBounds.Width / 2), e.CellBounds.Y + 5)
+                        brush.Dispose()
                     End If
                     ' Background is left out so the default painter does not cover the swatch.
                     ' Handled stops a second paint pass.
@@ -199,9 +206,13 @@ Public Class RainbowEffectPropertyControl
         ' selection highlight. Odd rows use the alternating style.
         If selectFlag Then
             If e.RowIndex Mod 2 = 0 Then
-                graph.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                Using rowBrush As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                    graph.FillRectangle(rowBrush, e.CellBounds)
+                End Using
             Else
-                graph.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                Using altBrush As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    graph.FillRectangle(altBrush, e.CellBounds)
+                End Using
             End If
             If e.RowIndex <= CELL_STR_TABLE.Length - 1 Then
                 graph.DrawString(CELL_STR_TABLE(e.RowIndex), DataGridView.DefaultCellStyle.Font, Brushes.Black, New Point(e.CellBounds.X + 1, e.CellBounds.Y + 4))
@@ -215,6 +226,7 @@ Public Class RainbowEffectPropertyControl
             e.Paint(e.ClipBounds, paintParts)
             e.Handled = True
         End If
+        myFont.Dispose()
     End Sub
 
     ''' <summary>
