@@ -145,10 +145,14 @@ Public Class RandomFlashEffectPropertyControl
         If isSelectedPainting Then
             'セルを塗りつぶす
             If e.RowIndex Mod 2 = 0 Then
-                g.FillRectangle(New SolidBrush(Me.DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                Using bgBrush As New SolidBrush(Me.DataGridView.DefaultCellStyle.BackColor)
+                    g.FillRectangle(bgBrush, e.CellBounds)
+                End Using
 
             Else
-                g.FillRectangle(New SolidBrush(Me.DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                Using bgBrush As New SolidBrush(Me.DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    g.FillRectangle(bgBrush, e.CellBounds)
+                End Using
             End If
             '文字列を描画する
             g.DrawString(CELL_STR_TABLE(e.RowIndex), _
@@ -213,7 +217,7 @@ Public Class RandomFlashEffectPropertyControl
             Try
                 Dim newVal As String
 
-                newVal = Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                newVal = If(IsDBNull(Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value)
                 ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
                 If newVal = "" Then newVal = Nothing : Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' An emptied cell counts as an error and the old value is put back.
