@@ -250,11 +250,11 @@ Public Class RdmControl
             ms_width = newCircleTime / 360
 
             'スクロールバーの調整
+            '   それまでのスクロールバーの位置を表示する時間に変換する
+            setNum = graphScrollBar.Value * (tmp_circleTime / 4) / (newCircleTime / 4)
+
             '   最大値を修正
             graphScrollBar.Maximum = (timeline_end - newCircleTime) / (newCircleTime / 4)
-
-            '   それまでのスクロールバーの位置を表示する時間に変換する
-            setNum = tmp_circleTime / (newCircleTime / 4)
 
             '   スクロールバーの最大数を超えないようにする
             graphScrollBar.Value = IIf(graphScrollBar.Maximum < setNum, graphScrollBar.Maximum, setNum)
@@ -470,6 +470,7 @@ Public Class RdmControl
         rdmEventTimeLineCanvas.ResumeLayout()
 
         eventTimeLineList.Remove(obj)
+        obj.Dispose()
 
         '全体サイズ更新
         rdmEventTimeLineCanvas.Size = New Size(rdmEventTimeLineCanvas.Width, height * eventTimeLineList.Count)
@@ -657,6 +658,7 @@ Public Class RdmControl
             For k = 0 To main.RdmDeviceList(1).Count - 1
                 device = main.RdmDeviceList(1)(k)
                 If device.equialUid(uidString) Then
+                    dgv.Rows.Item(i).Cells(2).Value = device.DeviceLabel
                     dgv.Rows.Item(i).Cells(5).Value = device.InTuAddress
                     dgv.Rows.Item(i).Cells(6).Value = device.getConnectStatusString
                     dgv.Rows.Item(i).Cells(7).Value = device.getInTuStatusString
