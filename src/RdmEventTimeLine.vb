@@ -788,7 +788,7 @@ Public Class RdmEventTimeLine
             temp = StrConv(t2, VbStrConv.Narrow)
             If encord.GetByteCount(temp) = 1 Then
                 ret = ret & temp
-            Else
+            ElseIf i <= selectStart Then
                 beforCount += 1
             End If
         Next
@@ -1255,7 +1255,7 @@ Public Class RdmEventTimeLine
 
             If loopIntervalTime > 1 Then
 
-                totalNum += (loopIntervalTime - If(fineLoopNum > 0, 1, 0)) * Me.eventLoopList(j).Count
+                totalNum += (loopIntervalTime - 1) * Me.eventLoopList(j).Count
 
             End If
 
