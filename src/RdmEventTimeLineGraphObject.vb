@@ -145,7 +145,7 @@ Public Class RdmEventTimeLineGraphObject
                     ' With Ctrl held, the dialog opens at the quarter containing the first event.
                     ' Example: a start of 9000 with circleTime 3600 gives 9000 / 900, which is
                     ' scroll 10.
-                    eventSetting.graphScrollBar.Value = CInt(Me.eventTimeLine.eventObjectList.Item(0).StartTime / (Me.circleTime / 4))
+                    eventSetting.graphScrollBar.Value = CInt(Math.Floor(Me.eventTimeLine.eventObjectList.Item(0).StartTime / (Me.circleTime / 4)))
                     eventSetting.EventTimeLineGraphObject.setGraphScrollBarValue(eventSetting.graphScrollBar.Value, Me.main.graphHScrollBar.Maximum)
                 Else
                     eventSetting.graphScrollBar.Value = Me.eventCtrl.graphScrollBar.Value
@@ -731,7 +731,9 @@ Public Class RdmEventTimeLineGraphObject
                     Me.mouseHistoryObject.parameterBuffer(prmIdx + 6) = 0
                     prmIdx += (1 + 1 + 1 + 1 + 1 + 1 + 1)
                 Next
-                Me.eventSetting.addUndoObject(Me.mouseHistoryObject)
+                If Not (Me.ctrlMode = 2 And e.Button <> Windows.Forms.MouseButtons.Right) OrElse eventTimeLine.isOverPatternNum(0, Nothing) Then
+                    Me.eventSetting.addUndoObject(Me.mouseHistoryObject)
+                End If
             End If
         End If
 
@@ -820,7 +822,9 @@ Public Class RdmEventTimeLineGraphObject
             If Me.viewObjectTypeList(i) = 1 Then
                 ' Loop repeats (type 1) are drawn inset by penWidth, so they show as a thinner
                 ' ring inside the real objects.
-                g.FillPie(New SolidBrush(obj.FillColor), New Rectangle(cRect.X + penWidth, cRect.Y + penWidth, cRect.Width - penWidth * 2, cRect.Height - penWidth * 2), getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
+                Using fillBrush As New SolidBrush(obj.FillColor)
+                    g.FillPie(fillBrush, New Rectangle(cRect.X + penWidth, cRect.Y + penWidth, cRect.Width - penWidth * 2, cRect.Height - penWidth * 2), getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
+                End Using
 
                 If Me.ctrlMode = 2 Then
                     ' The outline uses the inverted fill colour so that it shows on any segment
@@ -829,15 +833,19 @@ Public Class RdmEventTimeLineGraphObject
                     g.DrawPie(afterp, New Rectangle(cRect.X + 5, cRect.Y + 5, cRect.Width - 10, cRect.Height - 10), getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
 
                     g.DrawPie(afterp, New Rectangle(CInt((Me.graphAreaPanel.Width \ 2) - Me.graphAreaPanel.Width / 4 - 6), CInt((Me.graphAreaPanel.Height \ 2) - Me.graphAreaPanel.Height / 4 - 6), (Me.graphAreaPanel.Width \ 2) + 12, (Me.graphAreaPanel.Height \ 2) + 12), getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
+                    afterp.Dispose()
                 End If
 
             Else
-                g.FillPie(New SolidBrush(obj.FillColor), cRect, getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
+                Using fillBrush As New SolidBrush(obj.FillColor)
+                    g.FillPie(fillBrush, cRect, getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
+                End Using
                 If Me.ctrlMode = 2 Then
                     afterp = New Pen(Color.FromArgb(255 - obj.FillColor.R, 255 - obj.FillColor.G, 255 - obj.FillColor.B), 3)
                     g.DrawPie(afterp, New Rectangle(cRect.X + 5, cRect.Y + 5, cRect.Width - 10, cRect.Height - 10), getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
 
                     g.DrawPie(afterp, New Rectangle(CInt((Me.graphAreaPanel.Width \ 2) - Me.graphAreaPanel.Width / 4 - 6), CInt((Me.graphAreaPanel.Height \ 2) - Me.graphAreaPanel.Height / 4 - 6), (Me.graphAreaPanel.Width \ 2) + 12, (Me.graphAreaPanel.Height \ 2) + 12), getAngleOfDrawing(Me.viewObjectPieParamList(i).StartAngle), Me.viewObjectPieParamList(i).AngleSize)
+                    afterp.Dispose()
                 End If
             End If
             obj = Nothing
@@ -850,6 +858,7 @@ Public Class RdmEventTimeLineGraphObject
                 g.DrawPie(afterp, New Rectangle(cRect.X + 5, cRect.Y + 5, cRect.Width - 10, cRect.Height - 10), getAngleOfDrawing(Me.viewObjectPieParamList(selectIndex).StartAngle), Me.viewObjectPieParamList(selectIndex).AngleSize)
 
                 g.DrawPie(afterp, New Rectangle(CInt((Me.graphAreaPanel.Width \ 2) - Me.graphAreaPanel.Width / 4 - 6), CInt((Me.graphAreaPanel.Height \ 2) - Me.graphAreaPanel.Height / 4 - 6), (Me.graphAreaPanel.Width \ 2) + 12, (Me.graphAreaPanel.Height \ 2) + 12), getAngleOfDrawing(Me.viewObjectPieParamList(selectIndex).StartAngle), Me.viewObjectPieParamList(selectIndex).AngleSize)
+                afterp.Dispose()
             End If
         End If
         If Me.preSelectObjectId <> -1 Then
@@ -860,6 +869,7 @@ Public Class RdmEventTimeLineGraphObject
                     g.DrawPie(afterp, New Rectangle(cRect.X + 5, cRect.Y + 5, cRect.Width - 10, cRect.Height - 10), getAngleOfDrawing(Me.viewObjectPieParamList(preSelectIndex).StartAngle), Me.viewObjectPieParamList(preSelectIndex).AngleSize)
 
                     g.DrawPie(afterp, New Rectangle(CInt((Me.graphAreaPanel.Width \ 2) - Me.graphAreaPanel.Width / 4 - 6), CInt((Me.graphAreaPanel.Height \ 2) - Me.graphAreaPanel.Height / 4 - 6), (Me.graphAreaPanel.Width \ 2) + 12, (Me.graphAreaPanel.Height \ 2) + 12), getAngleOfDrawing(Me.viewObjectPieParamList(preSelectIndex).StartAngle), Me.viewObjectPieParamList(preSelectIndex).AngleSize)
+                    afterp.Dispose()
                 End With
             End If
         End If
@@ -883,6 +893,7 @@ Public Class RdmEventTimeLineGraphObject
                 afterp = New Pen(Brushes.Blue, 3)
                 g.DrawPie(afterp, New Rectangle(cRect.X + 5, cRect.Y + 5, cRect.Width - 10, cRect.Height - 10), getAngleOfDrawing(startAngle), sweepAngle)
                 g.DrawPie(afterp, New Rectangle(CInt((Me.graphAreaPanel.Width \ 2) - Me.graphAreaPanel.Width / 4 - 6), CInt((Me.graphAreaPanel.Height \ 2) - Me.graphAreaPanel.Height / 4 - 6), (Me.graphAreaPanel.Width \ 2) + 12, (Me.graphAreaPanel.Height \ 2) + 12), getAngleOfDrawing(startAngle), sweepAngle)
+                afterp.Dispose()
             End If
         End If
 
@@ -907,7 +918,9 @@ Public Class RdmEventTimeLineGraphObject
                 Else
                     sweepAngle = 360 - startAngle
                 End If
-                g.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), cRect, getAngleOfDrawing(startAngle), sweepAngle)
+                Using rangeBrush As New SolidBrush(Color.FromArgb(48, Color.Blue))
+                    g.FillPie(rangeBrush, cRect, getAngleOfDrawing(startAngle), sweepAngle)
+                End Using
             End If
         End If
 
@@ -915,6 +928,7 @@ Public Class RdmEventTimeLineGraphObject
         pn = New Pen(Color.LightGray, If(Me.ctrlMode = 2, 8, 8))
 
         g.DrawEllipse(pn, cRect)
+        pn.Dispose()
         g.FillEllipse(Brushes.LightGray, New Rectangle(CInt((Me.graphAreaPanel.Width \ 2) - Me.graphAreaPanel.Width / 4 - 5), CInt((Me.graphAreaPanel.Height \ 2) - Me.graphAreaPanel.Height / 4 - 5), (Me.graphAreaPanel.Width \ 2) + 10, (Me.graphAreaPanel.Height \ 2) + 10))
 
         If Me.ctrlMode = 2 Then
@@ -935,6 +949,7 @@ Public Class RdmEventTimeLineGraphObject
         g.DrawLine(pn, New Point(CInt(Me.graphAreaPanel.Width / 2), CInt(Me.graphAreaPanel.Height / 2)), New Point(Me.graphAreaPanel.Width, CInt(Me.graphAreaPanel.Height / 2)))
         g.DrawLine(pn, New Point(CInt(Me.graphAreaPanel.Width / 2), CInt(Me.graphAreaPanel.Height / 2)), New Point(CInt(Me.graphAreaPanel.Width / 2), Me.graphAreaPanel.Height))
         g.DrawLine(pn, New Point(CInt(Me.graphAreaPanel.Width / 2), CInt(Me.graphAreaPanel.Height / 2)), New Point(0, CInt(Me.graphAreaPanel.Height / 2)))
+        pn.Dispose()
 
         '4つの目印
         g.FillPie(Brushes.Black, cRect, 30, 1)
@@ -954,13 +969,14 @@ Public Class RdmEventTimeLineGraphObject
                 ' takes the inverted colour of the object under it, or red when there is none.
                 If .simulateTotalCounter >= circleStartTime And .simulateTotalCounter < circleEndTime Then
                     sb = Brushes.Red
-                    obj = getContaintsViewObject(.simulateTotalCounter)
+                    obj = getContaintsViewObject(.simulateTotalCounter - circleStartTime)
                     If obj IsNot Nothing Then
                         sb = New SolidBrush(Color.FromArgb(255 - obj.FillColor.R, 255 - obj.FillColor.G, 255 - obj.FillColor.B))
                     End If
                     objSa = (.simulateTotalCounter - Me.getCircleStartTime()) / Me.ms_width
 
                     g.FillPie(sb, cRect, getAngleOfDrawing(objSa), 1)
+                    If obj IsNot Nothing Then sb.Dispose()
                 End If
             End With
         End If
@@ -1006,7 +1022,7 @@ Public Class RdmEventTimeLineGraphObject
             ' The marks and labels are scaled by the main window's width and height magnification.
             Dim pn As Pen = New Pen(Color.Black, 5)
 
-            g.DrawLine(pn, New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Width / 2)), New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 20 * Me.main.windowHeightMag))))
+            g.DrawLine(pn, New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2)), New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 20 * Me.main.windowHeightMag))))
             g.DrawLine(pn, New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 20 * Me.main.windowHeightMag))), New Point(CInt(Me.graphAreaBasePanel.Width / 2 - (40 * Me.main.windowWidthMag)), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 60 * Me.main.windowHeightMag))))
             Dim p(2) As PointF
             p(0).X = (Me.graphAreaBasePanel.Width \ 2) - 7
@@ -1077,6 +1093,8 @@ Public Class RdmEventTimeLineGraphObject
 
         End If
 
+        mojiFont10.Dispose()
+        mojiFont12.Dispose()
     End Sub
     ''' <summary>
     ''' Each scroll step is a quarter circle. Example: scroll 5 with circleTime 3600 gives 4500. The
@@ -1782,8 +1800,8 @@ Public Class RdmEventTimeLineGraphObject
         For i = 0 To (Me.rangeObjectList.Count - 1)
             Me.eventCtrl.copyEventObjectList.Add(Me.eventTimeLine.eventObjectList(Me.rangeObjectList(i)))
         Next
-        ' The copied length is taken from the drag markers, not from the objects.
-        Me.eventCtrl.copyDuration = Math.Max(Me.rangeStart, Me.rangeEnd) - Math.Min(Me.rangeStart, Me.rangeEnd)
+        ' The copied length spans from the first range object's start to the last one's end.
+        Me.eventCtrl.copyDuration = Me.eventTimeLine.eventObjectList(Me.rangeObjectList(Me.rangeObjectList.Count - 1)).EndTime - Me.eventTimeLine.eventObjectList(Me.rangeObjectList(0)).StartTime
     End Sub
 
     Private Sub selectCopy()
@@ -2003,6 +2021,9 @@ Public Class RdmEventTimeLineGraphObject
                 If Me.eventTimeLine.checkEventObjectTimeIntersects(setTimeCodeDlg.getTimeCode, setTimeCodeDlg.getTimeCode + Me.eventTimeLine.eventObjectList(Me.selectObjectId).Duration, Me.selectObjectId) = True Then
                     '時間が重なっているオブジェクトが存在する場合
                     showOkDialog("", "指定した時間は他のオブジェクトと重なります。")
+                    If objectInLoopGroup.Count > 0 Then
+                        Me.eventTimeLine.eventLoopList.Insert(j1, New List(Of Integer)(New Integer() {Me.selectObjectId}))
+                    End If
                     Return
                 End If
                 Me.eventTimeLine.eventObjectList.Item(Me.selectObjectId).StartTime = setTimeCodeDlg.getTimeCode
