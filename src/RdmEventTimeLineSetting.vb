@@ -368,10 +368,12 @@ Public Class RdmEventTimeLineSetting
 
     Private Sub EventProgramListPanel_Paint(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles EventProgramListPanel.Paint
         Dim g As Graphics = e.Graphics
-        Dim ft As New Font("MS UI Gothic", 9)
+        Using ft As New Font("MS UI Gothic", 9)
         g.FillRectangle(Brushes.LightGray, 0, 0, g.ClipBounds.Width, g.ClipBounds.Height)
         If (listSelectedIndex <> -1) Then
-            g.FillRectangle(New SolidBrush(Color.FromArgb(51, 153, 255)), 0, listSelectedIndex * LIST_HEIGHT, g.ClipBounds.Width, LIST_HEIGHT)
+            Using selBrush As New SolidBrush(Color.FromArgb(51, 153, 255))
+                g.FillRectangle(selBrush, 0, listSelectedIndex * LIST_HEIGHT, g.ClipBounds.Width, LIST_HEIGHT)
+            End Using
         End If
 
         For i As Integer = 0 To 2
@@ -381,6 +383,7 @@ Public Class RdmEventTimeLineSetting
                 g.DrawString(Def.RdmCommandName(i), ft, Brushes.Black, 3, 1 + i * LIST_HEIGHT)
             End If
         Next
+        End Using
     End Sub
 
     Private Sub EventProgramListPanel_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles EventProgramListPanel.MouseDown
