@@ -44,7 +44,9 @@ Public Class SetupObjectOffsetWindow
         Dim g As Graphics = e.Graphics
 
         Dim col As Color = getColor()
-        g.FillRectangle(New SolidBrush(col), g.VisibleClipBounds)
+        Using brush As New SolidBrush(col)
+            g.FillRectangle(brush, g.VisibleClipBounds)
+        End Using
 
         ' Width - 1 and Height - 1 because DrawRectangle covers one pixel more than the given
         ' size; without this the right and bottom border fall outside the panel.
