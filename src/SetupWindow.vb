@@ -159,7 +159,7 @@ Public Class SetupWindow
         setupTabInputCanvas.Controls.AddRange(input_TypeComboBoxs)
         setupTabInputCanvas.Controls.AddRange(input_SelectNameComboBoxs)
         setupTabInputCanvas.Controls.AddRange(input_PlayOption)
-        setupTabInput.ResumeLayout()
+        setupTabInputCanvas.ResumeLayout()
 
         For i As Integer = 0 To PORT_MAX - 1
             output_ModeComboBoxs(i) = New ComboBox
@@ -751,7 +751,7 @@ Public Class SetupWindow
                 useAreaSettingQ = (buffer(p) = 1)
                 p += 1
             End If
-            switchAreaSettingControlEnabled(True)
+            switchAreaSettingControlEnabled(UseAreaSettingCheckBox.Checked)
             ' Versions 19 and 20 hold eight values with no enable bytes. Only Common.byteToInt32
             ' moves p in these lines, so each call must consume one value.
             If version <= 20 Then
@@ -814,7 +814,7 @@ Public Class SetupWindow
         For i As Integer = 0 To PORT_MAX - 1
             input_ModeComboBoxs(i).SelectedIndex = 0
             input_TypeComboBoxs(i).SelectedIndex = 0
-            input_SelectNameComboBoxs(i).SelectedIndex = 0
+            input_SelectNameComboBoxs(i).SelectedIndex = If(input_SelectNameComboBoxs(i).Items.Count > 0, 0, -1)
             Select Case buffer(p)
                 Case &H0
                     input_ModeComboBoxs(i).SelectedIndex = 0
@@ -1210,6 +1210,7 @@ Public Class SetupWindow
     End Sub
     Public Sub removeSceneName(ByVal index As Integer)
         sceneNameList.RemoveAt(index)
+        updateInputNameList()
     End Sub
     Public Function getLastEnableAreaNo() As Integer
         Return 0
