@@ -161,12 +161,14 @@ Public Class SimpleColorEffectPropertyControl
                     p = True
                 End If
                 If p Then
-                    g.FillRectangle( _
-                                 New SolidBrush(c), _
-                                 e.CellBounds.X, _
-                                 e.CellBounds.Y, _
-                                 e.CellBounds.Width - 2, _
-                                 e.CellBounds.Height - 2)
+                    Using br As New SolidBrush(c)
+                        g.FillRectangle( _
+                                     br, _
+                                     e.CellBounds.X, _
+                                     e.CellBounds.Y, _
+                                     e.CellBounds.Width - 2, _
+                                     e.CellBounds.Height - 2)
+                    End Using
                     g.DrawRectangle( _
                                    Pens.White, _
                                    e.CellBounds.X, _
@@ -193,13 +195,13 @@ Public Class SimpleColorEffectPropertyControl
                 Next
                 If b Then
                     If ((c2) Mod 2 = 0) Then
-                        g.FillRectangle( _
-                                     New SolidBrush(DataGridView.DefaultCellStyle.BackColor), _
-                                     e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     Else
-                        g.FillRectangle( _
-                                     New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), _
-                                     e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     End If
                     g.DrawString( _
                                  CELL_STR_TABLE(e.RowIndex), _
@@ -226,13 +228,13 @@ Public Class SimpleColorEffectPropertyControl
                         ' and the second the alternating one, matching how the grid itself
                         ' stripes.
                         If ((c2) Mod 2 = 0) Then
-                            g.FillRectangle( _
-                                         New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), _
-                                         e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         Else
-                            g.FillRectangle( _
-                                         New SolidBrush(DataGridView.DefaultCellStyle.BackColor), _
-                                         e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         End If
                         pp = e.PaintParts And Not DataGridViewPaintParts.Background
                         e.Paint(e.ClipBounds, pp)
@@ -397,6 +399,9 @@ Public Class SimpleColorEffectPropertyControl
                         End If
                     End If
                 Catch ex As OverflowException
+                    Common.showOkDialog("", "入力されたデータが不正です。")
+                    errorflag = True
+                Catch ex As InvalidCastException
                     Common.showOkDialog("", "入力されたデータが不正です。")
                     errorflag = True
                 End Try
