@@ -79,10 +79,12 @@ Public Class StateViewWindow
         If flag Then
             Me.sendTimer.Start()
         Else
-            ' The controller is told to stop monitoring before polling stops. A tick already in
-            ' progress can still finish after this.
-            main.SendMonitorState(False)
+            ' Polling stops first. The controller is then told to stop monitoring under the same
+            ' lock, so a tick already in progress finishes first and a later one sends nothing.
             Me.sendTimer.Stop()
+            SyncLock main.syncObj
+                main.SendMonitorState(False)
+            End SyncLock
             Me.beforSceneMax = -1
             Me.beforPatternMax = -1
         End If
@@ -107,6 +109,7 @@ Public Class StateViewWindow
 
         '色の描画
         g.FillRectangle(brush, 0, 0, canvas.Width, canvas.Height)
+        brush.Dispose()
         '枠の描画
         g.DrawRectangle(Pens.Black, 0, 0, canvas.Width - 1, canvas.Height - 1)
     End Sub
@@ -118,9 +121,12 @@ Public Class StateViewWindow
         ' Cells are 40 px with a 4 px margin on each side. For example, a width of 355 gives (355
         ' - 8) \ 40 = 8 columns and 1024 / 8 = 128 rows.
         Dim columnMaz As Integer = (Me.DmxViewCanvas.Width - 8) \ widthMargin
-        ' The division is floating-point and CInt rounds. With 7 columns, 146.29 + 1 gives 147
+        If columnMaz = 0 Then
+            columnMaz = 1
+        End If
+        ' Integer division plus one for a partial row. With 7 columns, 146 + 1 gives 147
         ' rows (1029 cells).
-        Dim lineMax As Integer = CInt(1024 / columnMaz + If(1024 Mod columnMaz = 0, 0, 1))
+        Dim lineMax As Integer = CInt(1024 \ columnMaz + If(1024 Mod columnMaz = 0, 0, 1))
         Dim itemSize As New Drawing.Rectangle(4, 4, widthMargin * columnMaz, widthMargin * lineMax)
         Dim startX As Integer = itemSize.X
         Dim startY As Integer = itemSize.Y
@@ -161,6 +167,7 @@ Public Class StateViewWindow
             End If
         Next
 
+        font.Dispose()
     End Sub
     Private Sub DmxViewCanvas_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles DmxViewCanvas.Resize
         Me.updateDmxViewCanvasSize()
@@ -173,7 +180,7 @@ Public Class StateViewWindow
         If columnMaz = 0 Then
             columnMaz = 1
         End If
-        Dim lineMax As Integer = CInt(1024 / columnMaz + If(1024 Mod columnMaz = 0, 0, 1))
+        Dim lineMax As Integer = CInt(1024 \ columnMaz + If(1024 Mod columnMaz = 0, 0, 1))
         ' Setting Size raises Resize again. The second pass computes the same height, so nothing
         ' changes and it stops. The outer panel scrolls the tall canvas.
         Me.DmxViewCanvas.Size = New System.Drawing.Size(Me.DmxViewCanvas.Width, widthMargin * lineMax + 8)
@@ -240,8 +247,8 @@ Public Class StateViewWindow
     End Sub
 
     ''' <summary>
-    ''' All four name lists are rebuilt from the type chosen in TypeComboBox_0. Entries are the
-    ''' numbers 1..count.
+    ''' Each name list is rebuilt from the type chosen in its own area's TypeComboBox. Entries are
+    ''' the numbers 1..count.
     ''' </summary>
     Public Sub updateNameComboBox()
         If Me.InvokeRequired Then
@@ -249,48 +256,38 @@ Public Class StateViewWindow
             Return
         End If
         Dim i As Integer
+        Dim idx As Integer
+        Dim count As Integer
+        Dim p() As Control
+        Dim typeCb As ComboBox, nameCb As ComboBox
 
-        Select Case Me.TypeComboBox_0.SelectedIndex
-            Case 0
-                '前回と同一値ならスキップ
-                If Me.beforPatternMax = Me.controllerPatternMax Then Exit Select '最新の状態を反映
-                Me.NameComboBox_0.Items.Clear()
-                Me.NameComboBox_1.Items.Clear()
-                Me.NameComboBox_2.Items.Clear()
-                Me.NameComboBox_3.Items.Clear()
-                For i = 0 To Me.controllerPatternMax - 1
-                    Me.NameComboBox_0.Items.Add(i + 1)
-                    Me.NameComboBox_1.Items.Add(i + 1)
-                    Me.NameComboBox_2.Items.Add(i + 1)
-                    Me.NameComboBox_3.Items.Add(i + 1)
-                Next
-                If Me.NameComboBox_0.Items.Count > 0 Then
-                    Me.NameComboBox_0.SelectedIndex = 0
-                    Me.NameComboBox_1.SelectedIndex = 0
-                    Me.NameComboBox_2.SelectedIndex = 0
-                    Me.NameComboBox_3.SelectedIndex = 0
-                End If
-            Case 1
-                '前回の最大値と同一値なら無視
-                If Me.beforSceneMax = Me.controllerSceneMax Then Exit Select '最新の状態を反映
-                Me.NameComboBox_0.Items.Clear()
-                Me.NameComboBox_1.Items.Clear()
-                Me.NameComboBox_2.Items.Clear()
-                Me.NameComboBox_3.Items.Clear()
-                For i = 0 To Me.controllerSceneMax - 1
-                    Me.NameComboBox_0.Items.Add(i + 1)
-                    Me.NameComboBox_1.Items.Add(i + 1)
-                    Me.NameComboBox_2.Items.Add(i + 1)
-                    Me.NameComboBox_3.Items.Add(i + 1)
-                Next
-                If Me.NameComboBox_0.Items.Count > 0 Then
-                    Me.NameComboBox_0.SelectedIndex = 0
-                    Me.NameComboBox_1.SelectedIndex = 0
-                    Me.NameComboBox_2.SelectedIndex = 0
-                    Me.NameComboBox_3.SelectedIndex = 0
-                End If
-            Case Else
-        End Select
+        For idx = 0 To 3
+            p = Me.Controls.Find("TypeComboBox_" & idx, True)
+            typeCb = DirectCast(p(0), ComboBox)
+            p = Me.Controls.Find("NameComboBox_" & idx, True)
+            nameCb = DirectCast(p(0), ComboBox)
+
+            Select Case typeCb.SelectedIndex
+                Case 0
+                    '前回と同一値ならスキップ
+                    If Me.beforPatternMax = Me.controllerPatternMax Then Continue For '最新の状態を反映
+                    count = Me.controllerPatternMax
+                Case 1
+                    '前回の最大値と同一値なら無視
+                    If Me.beforSceneMax = Me.controllerSceneMax Then Continue For '最新の状態を反映
+                    count = Me.controllerSceneMax
+                Case Else
+                    Continue For
+            End Select
+
+            nameCb.Items.Clear()
+            For i = 0 To count - 1
+                nameCb.Items.Add(i + 1)
+            Next
+            If nameCb.Items.Count > 0 Then
+                nameCb.SelectedIndex = 0
+            End If
+        Next
     End Sub
 
     Public Sub updateButtonString()
@@ -338,8 +335,8 @@ Public Class StateViewWindow
         ' The area index comes from the name suffix, as with the lamps.
         idx = Integer.Parse(cb.Name.Split("_")(1))
 
-        ' This may rebuild every list from area 0's type. This area's list is then rebuilt from
-        ' its own type.
+        ' This may rebuild every list from its own area's type. This area's list is then rebuilt
+        ' from its own type.
         Me.updateNameComboBox()
 
         p = Me.Controls.Find("NameComboBox_" & idx, True)
@@ -468,6 +465,8 @@ Public Class StateViewWindow
         If Not (main.myDeviceDetected Or main.fConnectEther) Then Return
 
         SyncLock main.syncObj
+            ' A tick raised just as polling stopped sends nothing.
+            If Not Me.sendTimer.Enabled Then Return
             '送信
             main.SendMonitorState(True)
 
@@ -528,7 +527,7 @@ Public Class StateViewWindow
 
             typeComboBox.Enabled = True
             nameComboBox.Enabled = True
-            stateComboBox.Enabled = False
+            stateComboBox.Enabled = typeComboBox.SelectedIndex = 1
         End If
     End Sub
 
