@@ -157,12 +157,14 @@ Public Class SwitchEffectPropertyControl
             '選択されている
             If e.RowIndex Mod 2 = 0 Then
                 '偶数行なので、デフォルトのセルスタイルの背景色
-                g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor),
-                    e.CellBounds)
+                Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                    g.FillRectangle(br, e.CellBounds)
+                End Using
             Else
                 '奇数行なのでAlternatingRowの背景色
-                g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor),
-                                e.CellBounds)
+                Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    g.FillRectangle(br, e.CellBounds)
+                End Using
             End If
             '文字を描く
             '背景色を変更したので文字色も変える
@@ -293,10 +295,13 @@ Public Class SwitchEffectPropertyControl
                             ' An end edit keeps Duration and moves the start, so end minus
                             ' Duration must not go below 0. An end of 50 with Duration 80 would
                             ' start at -30.
-                            If programList.checkColorObjectTimeIntersects(viewObject.StartTime, Common.timeCodeStringToInteger(value_str, main.time_punc), viewObjectId) Then
+                            If programList.checkColorObjectTimeIntersects(Common.timeCodeStringToInteger(value_str, main.time_punc) - viewObject.Duration, Common.timeCodeStringToInteger(value_str, main.time_punc), viewObjectId) Then
                                 Common.showOkDialog("", "指定された時間には既にデータが存在します。")
                                 bRollbackFlag = True
                             ElseIf Common.timeCodeStringToInteger(value_str, main.time_punc) - viewObject.Duration < 0 Then
+                                Common.showOkDialog("", "指定された時間は配置可能な時間ではありません。")
+                                bRollbackFlag = True
+                            ElseIf Common.timeCodeStringToInteger(value_str, main.time_punc) > settingView.timeline_len Then
                                 Common.showOkDialog("", "指定された時間は配置可能な時間ではありません。")
                                 bRollbackFlag = True
                             End If
