@@ -303,6 +303,9 @@ Public Class UserSimpleColorEffectBasePropertyControl
             Catch ex As OverflowException
                 Common.showOkDialog("", "入力されたデータが不正です。")
                 modify_flg = True
+            Catch ex As InvalidCastException
+                Common.showOkDialog("", "入力されたデータが不正です。")
+                modify_flg = True
             End Try
 
             If modify_flg = True Then
@@ -549,6 +552,8 @@ Public Class UserSimpleColorEffectBasePropertyControl
             ' fInputpropertyCtrl.
             If dgv.CurrentCell.OwningColumn.Name = "Column2" Then
                 '入力時のイベントを追加
+                RemoveHandler tb.KeyPress, AddressOf DataGridViewTextBox_KeyPress
+                RemoveHandler tb.TextChanged, AddressOf DataGridViewTextBox_TextChanged
                 AddHandler tb.KeyPress, AddressOf DataGridViewTextBox_KeyPress
                 AddHandler tb.TextChanged, AddressOf DataGridViewTextBox_TextChanged
                 settingView.fInputpropertyCtrl = True
@@ -690,11 +695,13 @@ Public Class UserSimpleColorEffectBasePropertyControl
             End If
             If isDrawPalette = True Then
                 ' Width and height minus 2 leave the grid line between cells visible.
-                g.FillRectangle(New SolidBrush(c), _
-                              e.CellBounds.X, _
-                              e.CellBounds.Y, _
-                              e.CellBounds.Width - 2, _
-                              e.CellBounds.Height - 2)
+                Using br As New SolidBrush(c)
+                    g.FillRectangle(br, _
+                                  e.CellBounds.X, _
+                                  e.CellBounds.Y, _
+                                  e.CellBounds.Width - 2, _
+                                  e.CellBounds.Height - 2)
+                End Using
                 g.DrawRectangle(System.Drawing.Pens.White, _
                               e.CellBounds.X, _
                               e.CellBounds.Y, _
@@ -719,11 +726,13 @@ Public Class UserSimpleColorEffectBasePropertyControl
 
             If isDrawBackColor = True Then
                 If cntVisibleRow Mod 2 = 0 Then
-                    g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), _
-                                    e.CellBounds)
+                    Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                        g.FillRectangle(br, e.CellBounds)
+                    End Using
                 Else
-                    g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), _
-                                    e.CellBounds)
+                    Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                        g.FillRectangle(br, e.CellBounds)
+                    End Using
                 End If
                 ' The label comes from CELL_STR_TABLE, not from the cell's value, so row
                 ' e.RowIndex must have an entry in the table.
@@ -748,11 +757,13 @@ Public Class UserSimpleColorEffectBasePropertyControl
 
                 If isDrawBackColor2 = True Then
                     If cntVisibleRow Mod 2 = 0 Then
-                        g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), _
-                                        e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     Else
-                        g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), _
-                                        e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     End If
 
                     paintParts = e.PaintParts And Not DataGridViewPaintParts.Background
