@@ -130,18 +130,24 @@ Public Class UserSimpleColorEffectPropertyControl
                 If f Then
                     ' The swatch is drawn 2 pixels short of the cell width and height, with a
                     ' white outline.
-                    g.FillRectangle(New SolidBrush(userColor), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using swatchBrush As New SolidBrush(userColor)
+                        g.FillRectangle(swatchBrush, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
                     g.DrawRectangle(Pens.White, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
 
                     ' The inner 10-by-10 square is centered in the cell. For a 100-by-21 cell at
                     ' 0,0 it starts at 45,5.
                     If Common.getPaletteType(programList.groupType) = 4 Then
                         'Sat値
-                        g.FillRectangle(New SolidBrush(Common.getColorFromLavel(System.Drawing.Color.White, viewObject.BaseColor.G)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using satBrush As New SolidBrush(Common.getColorFromLavel(System.Drawing.Color.White, viewObject.BaseColor.G))
+                            g.FillRectangle(satBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     ElseIf Common.getPaletteType(programList.groupType) = 1 And (programList.anotherType <> -1) Then
                         'RGBブロックの場合黄色参照
-                        g.FillRectangle(New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.Another)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using anotherBrush As New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.Another))
+                            g.FillRectangle(anotherBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     End If
 
@@ -159,9 +165,13 @@ Public Class UserSimpleColorEffectPropertyControl
             ' Even rows use the default back color and odd rows use the alternating gray set in
             ' the designer, so the repaint matches the row stripe.
             If e.RowIndex Mod 2 = 0 Then
-                g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                Using backBrush As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                    g.FillRectangle(backBrush, e.CellBounds)
+                End Using
             Else
-                g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                Using altBackBrush As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    g.FillRectangle(altBackBrush, e.CellBounds)
+                End Using
             End If
             g.DrawString(CELL_STR_TABLE(e.RowIndex), (DataGridView.DefaultCellStyle.Font), Brushes.Black, New Point(e.CellBounds.X + 1, e.CellBounds.Y + 4))
 
@@ -232,7 +242,7 @@ Public Class UserSimpleColorEffectPropertyControl
             '----------------------------
             Try
                 ' An empty cell gives Nothing and goes straight to the restore path.
-                Dim strValue As String = DataGridView.Rows(selectRow).Cells(selectColumn).Value
+                Dim strValue As String = TryCast(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
                 ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
                 If strValue = "" Then strValue = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
 
