@@ -124,6 +124,7 @@ Public Class RgwColorPalette
         Dim ps2 As Point() = {New Point(componentRect - 6, rgBarPoint), New Point(componentRect, rgBarPoint - 6), New Point(componentRect, rgBarPoint + 6)}
         B.Color = Color.White
         g.FillPolygon(B, ps2)
+        B.Dispose()
     End Sub
 
     Private Sub WhiteBar_Paint(ByVal sender As System.Object, _
@@ -148,6 +149,8 @@ Public Class RgwColorPalette
         Dim ps2 As Point() = {New Point(componentRect - 6, wBarPoint), New Point(componentRect, wBarPoint - 6), New Point(componentRect, wBarPoint + 6)}
         B.Color = Color.White
         g.FillPolygon(B, ps2)
+        B.Dispose()
+        gradient.Dispose()
     End Sub
     Private Sub RedGreenBar_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) _
         Handles RedGreenBar.MouseDown
@@ -405,12 +408,16 @@ Public Class RgwColorPalette
             For i As Integer = 0 To history.Count - 1
 
                 col = getHistoryColor(i)
-                g.FillRectangle(New SolidBrush(col), 2 + i * 15, 2, 10, 10)
+                Using br As New SolidBrush(col)
+                    g.FillRectangle(br, 2 + i * 15, 2, 10, 10)
+                End Using
 
                 colN = history(i)(3)
                 ' The inner 5×5 square shows the white level as grey over the R/G swatch.
                 col = Color.FromArgb(colN, colN, colN)
-                g.FillRectangle(New SolidBrush(col), 2 + i * 15 + 3, 5, 5, 5)
+                Using br As New SolidBrush(col)
+                    g.FillRectangle(br, 2 + i * 15 + 3, 5, 5, 5)
+                End Using
 
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next
@@ -453,11 +460,15 @@ Public Class RgwColorPalette
             For i As Integer = 0 To userColorList.Count - 1
 
                 col = getUserColor(i)
-                g.FillRectangle(New SolidBrush(col), 2 + i * 15, 2, 10, 10)
+                Using br As New SolidBrush(col)
+                    g.FillRectangle(br, 2 + i * 15, 2, 10, 10)
+                End Using
 
                 colN = userColorList(i)(3)
                 col = Color.FromArgb(colN, colN, colN)
-                g.FillRectangle(New SolidBrush(col), 2 + i * 15 + 3, 5, 5, 5)
+                Using br As New SolidBrush(col)
+                    g.FillRectangle(br, 2 + i * 15 + 3, 5, 5, 5)
+                End Using
 
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next
@@ -777,7 +788,7 @@ Public Class RgwColorPalette
                 Call updateSubUpDown()
                 Exit Sub
             ElseIf ptr(i) > minColor Then
-                subBarPoint = SUBBAR_HEIGHT - (i - 1)
+                subBarPoint = SUBBAR_HEIGHT - 1 - (i - 1)
                 If subBarPoint < 0 Then
                     subBarPoint = 0
                 End If
@@ -791,7 +802,7 @@ Public Class RgwColorPalette
             End If
         Next
         For i = 0 To ptr.Length - 1
-            If ptr(i) = minSub Then
+            If Math.Max(ptr(i), minColor) - Math.Min(ptr(i), minColor) = minSub Then
                 subBarPoint = SUBBAR_HEIGHT - i
                 Call updateSubUpDown()
                 Exit Sub
