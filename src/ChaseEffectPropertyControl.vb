@@ -332,7 +332,7 @@ Public Class ChaseEffectPropertyControl
             If Not IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value) Then
                 inputText = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
             End If
-            ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+            ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
             If inputText = "" Then inputText = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
             ' An empty cell counts as a rejected edit, and the previous value is put back.
             If inputText Is Nothing Then
