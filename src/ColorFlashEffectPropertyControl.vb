@@ -191,15 +191,21 @@ Public Class ColorFlashEffectPropertyControl
                 End If
                 If foreFlag Then
                     ' Width and height are cut by 2 so the swatch sits inside the grid lines.
-                    g.FillRectangle(New SolidBrush(cellColor), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using swatchBrush As New SolidBrush(cellColor)
+                        g.FillRectangle(swatchBrush, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
                     g.DrawRectangle(Pens.White, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
 
                     If paletteType = PALETTE_TYPE.UW Then
                         cellColor = Common.getColorFromLavel(Color.White, viewObject.BaseColor.G)
-                        g.FillRectangle(New SolidBrush(cellColor), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using innerBrush As New SolidBrush(cellColor)
+                            g.FillRectangle(innerBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     ElseIf (paletteType = PALETTE_TYPE.FULL And programList.anotherType <> -1) Or paletteType = PALETTE_TYPE.RGW Then
-                        g.FillRectangle(New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.Another)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using anotherBrush As New SolidBrush(Common.getAnotherColor(programList.anotherType, viewObject.Another))
+                            g.FillRectangle(anotherBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     End If
                     ' UserColorFlag indexes settingView.userEffectList; -1 means no saved colour
@@ -209,6 +215,7 @@ Public Class ColorFlashEffectPropertyControl
                         strName = settingView.userEffectList(viewObject.UserColorFlag).EffectName
                         sb = New SolidBrush(Common.ToBackColor(cellColor))
                         Common.drawStringTopCenter(g, stringFont, sb, strName, e.CellBounds.X + e.CellBounds.Width / 2, e.CellBounds.Y + 5)
+                        sb.Dispose()
                     End If
                     ' The background is already drawn, so only the remaining parts are painted,
                     ' and the event is marked handled to stop the grid painting over the swatch.
@@ -230,9 +237,13 @@ Public Class ColorFlashEffectPropertyControl
 
                 If flag Then
                     If ((cnt Mod 2) = 0) Then
-                        g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     Else
-                        g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     End If
                     ' The label text is drawn from CELL_STR_TABLE by row index, not from the cell
                     ' value.
@@ -253,9 +264,13 @@ Public Class ColorFlashEffectPropertyControl
                     End If
                     If paintFlag Then
                         If ((cnt Mod 2) = 0) Then
-                            g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         Else
-                            g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         End If
                         Dim paintParts As DataGridViewPaintParts = e.PaintParts And Not DataGridViewPaintParts.Background
                         e.Paint(e.ClipBounds, paintParts)
@@ -264,6 +279,7 @@ Public Class ColorFlashEffectPropertyControl
                 End If
             End If
         End If
+        stringFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -315,8 +331,8 @@ Public Class ColorFlashEffectPropertyControl
 
             DataGridView.UpdateCellValue(selectColumn, selectRow)
             Try
-                tempData = DataGridView.Rows(selectRow).Cells(selectColumn).Value
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                tempData = If(IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, DataGridView.Rows(selectRow).Cells(selectColumn).Value)
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If tempData = "" Then tempData = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 If tempData Is Nothing Then
                     errorFlag = True
@@ -424,6 +440,9 @@ Public Class ColorFlashEffectPropertyControl
             Catch ex As OverflowException
                 ' A typed number too large for Integer lands here and is treated like any other
                 ' invalid entry.
+                Common.showOkDialog("", "入力されたデータが不正です。")
+                errorFlag = True
+            Catch ex As InvalidCastException
                 Common.showOkDialog("", "入力されたデータが不正です。")
                 errorFlag = True
             End Try
