@@ -364,21 +364,21 @@ Public Class ColorPaletteWindow
         End If
 
         If e.KeyCode = Keys.PageUp Then
-            keycodes = keycodes Xor K_P_UP
+            keycodes = keycodes And Not K_P_UP
         ElseIf e.KeyCode = Keys.PageDown Then
-            keycodes = keycodes Xor K_P_DOWN
+            keycodes = keycodes And Not K_P_DOWN
         End If
 
         If e.KeyCode = Keys.Up Then
-            keycodes = keycodes Xor K_UP
+            keycodes = keycodes And Not K_UP
         ElseIf e.KeyCode = Keys.Down Then
-            keycodes = keycodes Xor K_DOWN
+            keycodes = keycodes And Not K_DOWN
         End If
 
         If e.KeyCode = Keys.Right Then
-            keycodes = keycodes Xor K_RIGHT
+            keycodes = keycodes And Not K_RIGHT
         ElseIf e.KeyCode = Keys.Left Then
-            keycodes = keycodes Xor K_LEFT
+            keycodes = keycodes And Not K_LEFT
         End If
     End Sub
 
