@@ -285,6 +285,7 @@ Public Class Common
         sf.LineAlignment = StringAlignment.Center
 
         g.DrawString(str, ft, brush, x, y, sf)
+        sf.Dispose()
     End Sub
 
     ''' <summary>
