@@ -209,10 +209,10 @@ Public Class EventControl
         If e.NewValue Mod num_punc > 0 Then
             e.NewValue -= (CInt(e.NewValue) Mod num_punc)
         End If
-        Me.viewMainProgramTimeLine.setGraphScrollBarValue(Me.graphScrollBar.Value, Me.graphScrollBar.Maximum)
+        Me.viewMainProgramTimeLine.setGraphScrollBarValue(e.NewValue, Me.graphScrollBar.Maximum)
         Dim i As Integer
         For i = 0 To Me.eventTimeLineList.Count - 1
-            Me.eventTimeLineList.Item(i).setGraphScrollBarValue(Me.graphScrollBar.Value, Me.graphScrollBar.Maximum)
+            Me.eventTimeLineList.Item(i).setGraphScrollBarValue(e.NewValue, Me.graphScrollBar.Maximum)
         Next
 
         refreshView()
@@ -914,10 +914,10 @@ Public Class EventControl
         If e.NewValue Mod num_punc > 0 Then
             e.NewValue -= (CInt(e.NewValue) Mod num_punc)
         End If
-        Me.viewMainProgramTimeLine.setGraphScrollBarValue(Me.graphScrollBar.Value, Me.graphScrollBar.Maximum)
+        Me.viewMainProgramTimeLine.setGraphScrollBarValue(e.NewValue, Me.graphScrollBar.Maximum)
         Dim i As Integer
         For i = 0 To Me.eventTimeLineList.Count - 1
-            Me.eventTimeLineList.Item(i).setGraphScrollBarValue(Me.graphScrollBar.Value, Me.graphScrollBar.Maximum)
+            Me.eventTimeLineList.Item(i).setGraphScrollBarValue(e.NewValue, Me.graphScrollBar.Maximum)
         Next
         refreshView()
     End Sub
@@ -1907,7 +1907,7 @@ Public Class EventControl
                         sceneCounter = sceneCounter + 1
                         main.sendChaseEffectData(loopOffset, sendData, offset, readEnableCount, sceneCounter, packetSize)
                         offset = offset + readEnableCount
-                        loopOffset = loopOffset + 1
+                        If sceneCounter >= packetSize Then loopOffset = loopOffset + 1
                         main.startTimeoutTimer()
                         mode = mode + 1
                     Case 14
@@ -2442,6 +2442,12 @@ Public Class EventControl
                 Exit While
             End Try
         End While
+
+        If timeOut And Me.fSimulateStartNoError Then
+            ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+            Me.fSimulateStartNoError = False
+        End If
+
         ' Resets whichever button began this run: magnification 1 is normal play, 2 is fast play.
         If Not Me.fSimulateStartNoError Then
             If Me.simulateMagnification = 1 Then
