@@ -201,8 +201,8 @@ Partial Class eventObjectPropertyControl
 
             '入力冒頭nullチェック
             Try
-                beforeTimeCodeStr = DataGridView.Rows(selectRow).Cells(selectColumn).Value
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                beforeTimeCodeStr = If(IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, DataGridView.Rows(selectRow).Cells(selectColumn).Value)
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If beforeTimeCodeStr = "" Then beforeTimeCodeStr = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' A cell that was emptied reads back as Nothing and counts as bad input.
                 If beforeTimeCodeStr Is Nothing Then
