@@ -803,7 +803,7 @@ Partial Public Class EventTimeLine
             '半角文字だけ結合
             If sjisEnc.GetByteCount(addstr) = 1 Then
                 retStr += addstr
-            Else
+            ElseIf i <= position Then
                 cnt = cnt + 1 '取り除かれた文字
             End If
         Next
