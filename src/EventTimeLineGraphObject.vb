@@ -591,7 +591,9 @@ Public Class EventTimeLineGraphObject
                     bufferIndex += 7
                 Next
 
-                eventSetting.addUndoObject(mouseHistoryObject)
+                If Not (ctrlMode = 2 And Not (e.Button = Windows.Forms.MouseButtons.Right)) OrElse eventTimeLine.isOverPatternNum(0, Nothing) Then
+                    eventSetting.addUndoObject(mouseHistoryObject)
+                End If
             End If
         End If
 
@@ -730,6 +732,7 @@ Public Class EventTimeLineGraphObject
                 edgePen = New Pen(Brushes.Red, 3.0F)
                 g.DrawPie(edgePen, New Rectangle(graphRect.X + 5, graphRect.Y + 5, graphRect.Width - 10, graphRect.Height - 10), Common.getAngleOfDrawing(viewObjectPieParamList(viewIndex).StartAngle), viewObjectPieParamList(viewIndex).AngleSize)
                 g.DrawPie(edgePen, New Rectangle(CInt((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 6), CInt((graphAreaPanel.Height >> 1) - graphAreaPanel.Height / 4 - 6), (graphAreaPanel.Width >> 1) + 12, (graphAreaPanel.Height >> 1) + 12), Common.getAngleOfDrawing(viewObjectPieParamList(viewIndex).StartAngle), viewObjectPieParamList(viewIndex).AngleSize)
+                edgePen.Dispose()
             End If
         End If
 
@@ -741,6 +744,7 @@ Public Class EventTimeLineGraphObject
                 edgePen = New Pen(Color.FromArgb(255 - preSelectObject.FillColor.R, 255 - preSelectObject.FillColor.G, 255 - preSelectObject.FillColor.B), 3.0F)
                 g.DrawPie(edgePen, New Rectangle(graphRect.X + 5, graphRect.Y + 5, graphRect.Width - 10, graphRect.Height - 10), Common.getAngleOfDrawing(viewObjectPieParamList(viewIndex).StartAngle), viewObjectPieParamList(viewIndex).AngleSize)
                 g.DrawPie(edgePen, New Rectangle(CInt((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 6), CInt((graphAreaPanel.Height >> 1) - graphAreaPanel.Height / 4 - 6), (graphAreaPanel.Width >> 1) + 12, (graphAreaPanel.Height >> 1) + 12), Common.getAngleOfDrawing(viewObjectPieParamList(viewIndex).StartAngle), viewObjectPieParamList(viewIndex).AngleSize)
+                edgePen.Dispose()
                 preSelectObject = Nothing
             End If
         End If
@@ -772,6 +776,7 @@ Public Class EventTimeLineGraphObject
                 edgePen = New Pen(Brushes.Blue, 3.0F)
                 g.DrawPie(edgePen, New Rectangle(graphRect.X + 5, graphRect.Y + 5, graphRect.Width - 10, graphRect.Height - 10), Common.getAngleOfDrawing(startAngle), sweepAngle)
                 g.DrawPie(edgePen, New Rectangle(CInt((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 6), CInt((graphAreaPanel.Height >> 1) - graphAreaPanel.Height / 4 - 6), (graphAreaPanel.Width >> 1) + 12, (graphAreaPanel.Height >> 1) + 12), Common.getAngleOfDrawing(startAngle), sweepAngle)
+                edgePen.Dispose()
             End If
         End If
 
@@ -790,17 +795,22 @@ Public Class EventTimeLineGraphObject
 
                 If rangeEnd > getCircleStartTime() And rangeEnd < getCircleStartTime() + circleTime Then
                     sweepAngle = (rangeEnd - getCircleStartTime()) / ms_width - startAngle
+                ElseIf rangeStart > rangeEnd Then
+                    sweepAngle = -startAngle
                 Else
                     sweepAngle = 360 - startAngle
                 End If
 
                 ' An alpha of 48 keeps the objects under the drag range visible.
-                g.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), graphRect, Common.getAngleOfDrawing(startAngle), sweepAngle)
+                Using rangeBrush As New SolidBrush(Color.FromArgb(48, Color.Blue))
+                    g.FillPie(rangeBrush, graphRect, Common.getAngleOfDrawing(startAngle), sweepAngle)
+                End Using
             End If
         End If
 
         framePen = New Pen(Color.LightGray, If(ctrlMode = 2, 8, 8))
         g.DrawEllipse(framePen, graphRect)
+        framePen.Dispose()
 
         ' Filling the centre over the pies makes the objects appear as a ring. The later fill at
         ' the end restores the inner disc on top of the markers.
@@ -823,6 +833,7 @@ Public Class EventTimeLineGraphObject
         g.DrawLine(axisPen, New Point(CInt(graphAreaPanel.Width / 2), CInt(graphAreaPanel.Height / 2)), New Point(graphAreaPanel.Width, CInt(graphAreaPanel.Height / 2)))
         g.DrawLine(axisPen, New Point(CInt(graphAreaPanel.Width / 2), CInt(graphAreaPanel.Height / 2)), New Point(CInt(graphAreaPanel.Width / 2), graphAreaPanel.Height))
         g.DrawLine(axisPen, New Point(CInt(graphAreaPanel.Width / 2), CInt(graphAreaPanel.Height / 2)), New Point(0, CInt(graphAreaPanel.Height / 2)))
+        axisPen.Dispose()
 
         ' Tick marks every 30 degrees. The four axis directions are left out because the axis
         ' lines already mark them.
@@ -848,6 +859,7 @@ Public Class EventTimeLineGraphObject
                         End If
                         startAngle = (.simulateTotalCounter - getCircleStartTime()) / ms_width
                         g.FillPie(markBrush, graphRect, Common.getAngleOfDrawing(startAngle), 1.0F)
+                        If settingSimObject IsNot Nothing Then markBrush.Dispose()
                     End If
                 End With
             End If
@@ -861,6 +873,7 @@ Public Class EventTimeLineGraphObject
                     End If
                     startAngle = (.simulateTotalCounter - getCircleStartTime()) / ms_width
                     g.FillPie(markBrush, graphRect, Common.getAngleOfDrawing(startAngle), 1.0F)
+                    If ctrlSimObject IsNot Nothing Then markBrush.Dispose()
                 End If
 
                 If .SimulationControlPanel.getAbuttonStatus() AndAlso (.simulate_A_point >= graphStartTime And .simulate_A_point < graphEndTime) Then
@@ -893,6 +906,7 @@ Public Class EventTimeLineGraphObject
                     End If
                     startAngle = (.simulateTotalCounter - getCircleStartTime()) / ms_width
                     g.FillPie(markBrush, graphRect, Common.getAngleOfDrawing(startAngle), 2.0F)
+                    If viewSimObject IsNot Nothing Then markBrush.Dispose()
                 End If
             End With
         End If
@@ -950,6 +964,7 @@ Public Class EventTimeLineGraphObject
             Dim linePen As Pen = New Pen(Color.Black, 5.0F)
             g.DrawLine(linePen, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2), New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)))
             g.DrawLine(linePen, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)), New Point(graphAreaBasePanel.Width / 2 - 40 * main.windowWidthMag, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 60 * main.windowHeightMag)))
+            linePen.Dispose()
 
             Dim pnts(2) As PointF
             pnts(0).X = (graphAreaBasePanel.Width >> 1) - 7
