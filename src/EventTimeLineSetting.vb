@@ -332,8 +332,8 @@ Public Class EventTimeLineSetting
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub graphScrollBar_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles graphScrollBar.Scroll
-        eventTimeline.setGraphScrollBarValue(graphScrollBar.Value, graphScrollBar.Maximum)
-        EventTimeLineGraphObject.setGraphScrollBarValue(graphScrollBar.Value, graphScrollBar.Maximum)
+        eventTimeline.setGraphScrollBarValue(e.NewValue, graphScrollBar.Maximum)
+        EventTimeLineGraphObject.setGraphScrollBarValue(e.NewValue, graphScrollBar.Maximum)
 
         refreshView()
     End Sub
