@@ -374,6 +374,7 @@ Partial Public Class MainForm
         '選択解除
         fTemplateView = True
         TemplateViewButton.Text = "非表示"
+        If setupBgImage IsNot Nothing Then setupBgImage.Dispose()
         setupBgImage = Nothing
 
         'プログラムの再設定
@@ -467,8 +468,8 @@ Partial Public Class MainForm
         If Me.ProgramNameTextBox.Modified = False Then Return
 
         ' Each character is narrowed to half-width and kept only if it is one byte in Shift_JIS.
-        ' Dropped characters pull the caret back: "AあB" with the caret at 3 becomes "AB" with the
-        ' caret at 2.
+        ' Dropped characters before the caret pull it back: "AあB" with the caret at 3 becomes
+        ' "AB" with the caret at 2.
         For i = 1 To strMenu.Length
             tmpStr = Mid(strMenu, i, 1)
             ' 半角に統一
@@ -476,7 +477,7 @@ Partial Public Class MainForm
 
             If fileStringJis.GetByteCount(tmpStr) = 1 Then
                 str = str & tmpStr
-            Else
+            ElseIf i <= posi Then
                 count += 1
             End If
         Next
