@@ -564,6 +564,7 @@ Partial Public Class MainForm
         Dim dir As String = filePath.Substring(0, filePath.LastIndexOf("\"c))
         If Common.showOkCancelDialog("", "背景画像を削除します。" + vbCrLf + "よろしいですか？") = DialogResult.OK Then
             System.IO.File.Delete(dir + "\setupBG")
+            If setupBgImage IsNot Nothing Then setupBgImage.Dispose()
             setupBgImage = Nothing
         End If
         setupCanvas.Refresh()
@@ -631,10 +632,14 @@ Partial Public Class MainForm
         readFile(filePath, -1)
         Try
             If Not analyzeProjectData(byteBuffer.toArray()) Then
+                filePath = "無題"
+                updateFormTitle()
                 Common.showOkDialog("エラー", "ファイルの読み込みに失敗しました。")
                 Return
             End If
         Catch ex As Exception
+            filePath = "無題"
+            updateFormTitle()
             Common.showOkDialog("エラー", "ファイルの読み込みに失敗しました。")
             Return
         End Try
