@@ -418,6 +418,7 @@ Cmp:
                             Else
                                 ConnectErrorMessage = "エラーが発生しました。コントローラ、SDカードの確認を行って下さい。"
                                 error_flag = True
+                                GoTo Cmp
                             End If
                         ElseIf connectType = 1 Then
                             sendEtherGetControllerStatus()
@@ -894,10 +895,11 @@ Cmp:
                         End If
 
                     Case 7
-                        ' The pause is longer than in the other workers, and no timeout timer is
-                        ' started for this request.
+                        ' The pause is longer than in the other workers.
                         Thread.Sleep(1000)
                         sendGetRdmDeviceInfo(rdmUniverse)
+                        connectFinished = False
+                        startTimeoutTimer()
                         [step] += 1
 
                     Case 8
