@@ -459,7 +459,7 @@ Partial Public Class MainForm
 
         ' Queued replies are dropped so a later exchange does not read answers from this
         ' connection.
-        etherReceiveCueList.Clear() '16.08.10
+        clearEtherReceiveCue() '16.08.10
 
     End Sub
 
