@@ -606,9 +606,8 @@ Partial Public Class MainForm
             Me.fixtureSimulateFillColorList(connectGroup) = Color.Black
             Me.fixtureSimulateFillColorAnotherList(connectGroup) = 0
         Next
-        ' While playing, playback restarts from simulate_A_point. When stopped,
-        ' setSimulateStartStatus(False) replaces this with 0 unless the A button is on.
-        Me.simulateTotalCounter = Me.simulate_A_point
+        ' Playback restarts from simulate_A_point when the A button is on, otherwise from 0.
+        Me.simulateTotalCounter = If(Me.SimulationControlPanel.getAbuttonStatus, Me.simulate_A_point, 0)
         Me.setSimulateStartStatus(Me.isSimulate)
 
         Me.SimulationControlPanel.updateTimeCode(Me.simulateTotalCounter, Me.time_punc)
