@@ -232,25 +232,33 @@ Partial Public Class MainForm
                     ' tint is drawn after the red one, so a fixture in both shows both layers.
                     If groupList(activeGroup).items.IndexOf(setupCanvasObjects(i)) >= 0 Then
                         simulateFillColor = Color.FromArgb(47, Color.Red)
-                        graphic.FillRectangle(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 그리기
+                        Using fillBrush As New SolidBrush(simulateFillColor)
+                            graphic.FillRectangle(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 그리기
+                        End Using
                     End If
                     If Not rangeSetupObjects.IndexOf(setupCanvasObjects(i)) < 0 Then
                         simulateFillColor = Color.FromArgb(47, Color.Blue)
-                        graphic.FillRectangle(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 그리기
+                        Using fillBrush As New SolidBrush(simulateFillColor)
+                            graphic.FillRectangle(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 그리기
+                        End Using
                     End If
                 ElseIf mainMode = 1 Then
                     For j = 0 To setupCanvasGroupingObjects.Count - 1
                         '해당 오브젝트가 어느 한 그룹에서라도 선택된 상태라면
                         If setupCanvasGroupingObjects(j).IndexOf(i) <> -1 And setupCanvasGroupingObjects(j).IndexOf(canvasClickObjectArrayIndex) <> -1 Then
                             simulateFillColor = Color.FromArgb(47, Color.Blue)
-                            graphic.FillRectangle(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                            Using fillBrush As New SolidBrush(simulateFillColor)
+                                graphic.FillRectangle(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                            End Using
                             isDrawing = False
                         End If
                     Next
                     If isDrawing = True Then
                         If i = canvasClickObjectArrayIndex Then
                             simulateFillColor = Color.FromArgb(47, Color.Blue)
-                            graphic.FillRectangle(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                            Using fillBrush As New SolidBrush(simulateFillColor)
+                                graphic.FillRectangle(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                            End Using
                         End If
                     End If
                 ElseIf mainMode = 3 Then
@@ -273,19 +281,27 @@ Partial Public Class MainForm
                                     ' white centre dot.
                                     If attr = 5 Then
                                         Dim fillRGBWColor As Color = getColorFromLavel(getUmberColor, simulateFillColor.R)
-                                        graphic.FillEllipse(New SolidBrush(fillRGBWColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                        Using fillBrush As New SolidBrush(fillRGBWColor)
+                                            graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                        End Using
 
                                         fillRGBWColor = getColorFromLavel(Color.White, simulateFillColor.G)
                                         Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
                                         ' The 16 pixel dot is offset by half the image width on
                                         ' both axes, so it is centred only on square images; width
                                         ' 48 places it from 16 to 32.
-                                        graphic.FillEllipse(New SolidBrush(fillRGBWColor), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                        Using fillBrush As New SolidBrush(fillRGBWColor)
+                                            graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                        End Using
                                     Else
-                                        graphic.FillEllipse(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                        Using fillBrush As New SolidBrush(simulateFillColor)
+                                            graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                        End Using
                                         If isUVW Then
                                             Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                            graphic.FillEllipse(New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother)), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                            Using fillBrush As New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother))
+                                                graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                            End Using
                                         End If
                                     End If
                                     Exit For
@@ -296,16 +312,24 @@ Partial Public Class MainForm
                             Dim isUVW As Boolean = (attr = 1 Or attr = 4)
                             If attr = 5 Then
                                 Dim fillRGBWColor As Color = getColorFromLavel(getUmberColor, simulateFillColor.R)
-                                graphic.FillEllipse(New SolidBrush(fillRGBWColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                Using fillBrush As New SolidBrush(fillRGBWColor)
+                                    graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                End Using
 
                                 fillRGBWColor = getColorFromLavel(Color.White, simulateFillColor.G)
                                 Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                graphic.FillEllipse(New SolidBrush(fillRGBWColor), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                Using fillBrush As New SolidBrush(fillRGBWColor)
+                                    graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                End Using
                             Else
-                                graphic.FillEllipse(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                Using fillBrush As New SolidBrush(simulateFillColor)
+                                    graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                End Using
                                 If isUVW Then
                                     Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                    graphic.FillEllipse(New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother)), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                    Using fillBrush As New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother))
+                                        graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                    End Using
                                 End If
                             End If
                         End If
@@ -317,16 +341,24 @@ Partial Public Class MainForm
                             Dim isUVW As Boolean = (attr = 1 Or attr = 4)
                             If attr = 5 Then
                                 Dim fillRGBWColor As Color = getColorFromLavel(getUmberColor(), simulateFillColor.R)
-                                graphic.FillEllipse(New SolidBrush(fillRGBWColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                Using fillBrush As New SolidBrush(fillRGBWColor)
+                                    graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                End Using
 
                                 fillRGBWColor = getColorFromLavel(Color.White, simulateFillColor.G)
                                 Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                graphic.FillEllipse(New SolidBrush(fillRGBWColor), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                Using fillBrush As New SolidBrush(fillRGBWColor)
+                                    graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                End Using
                             Else
-                                graphic.FillEllipse(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupCanvasObjects(i).itemId).Width, setupObjectImages(setupCanvasObjects(i).itemId).Height) ' 이미지 드로우
+                                Using fillBrush As New SolidBrush(simulateFillColor)
+                                    graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupCanvasObjects(i).itemId).Width, setupObjectImages(setupCanvasObjects(i).itemId).Height) ' 이미지 드로우
+                                End Using
                                 If isUVW Then
                                     Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                    graphic.FillEllipse(New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother)), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                    Using fillBrush As New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother))
+                                        graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                    End Using
                                 End If
                             End If
                         End If
@@ -338,16 +370,24 @@ Partial Public Class MainForm
                             Dim isUVW As Boolean = (attr = 1 Or attr = 4)
                             If attr = 5 Then
                                 Dim fillRGBWColor As Color = getColorFromLavel(getUmberColor(), simulateFillColor.R)
-                                graphic.FillEllipse(New SolidBrush(fillRGBWColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                Using fillBrush As New SolidBrush(fillRGBWColor)
+                                    graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height) ' 이미지 드로우
+                                End Using
 
                                 fillRGBWColor = getColorFromLavel(Color.White, simulateFillColor.G)
                                 Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                graphic.FillEllipse(New SolidBrush(fillRGBWColor), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                Using fillBrush As New SolidBrush(fillRGBWColor)
+                                    graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                End Using
                             Else
-                                graphic.FillEllipse(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupCanvasObjects(i).itemId).Width, setupObjectImages(setupCanvasObjects(i).itemId).Height) ' 이미지 드로우
+                                Using fillBrush As New SolidBrush(simulateFillColor)
+                                    graphic.FillEllipse(fillBrush, 0, 0, setupObjectImages(setupCanvasObjects(i).itemId).Width, setupObjectImages(setupCanvasObjects(i).itemId).Height) ' 이미지 드로우
+                                End Using
                                 If isUVW Then
                                     Dim wid As Integer = setupObjectImages(setupObject.itemId).Width
-                                    graphic.FillEllipse(New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother)), (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                    Using fillBrush As New SolidBrush(Color.FromArgb(simulateFillAnother, simulateFillAnother, simulateFillAnother))
+                                        graphic.FillEllipse(fillBrush, (wid >> 1) - 8, (wid >> 1) - 8, 16, 16)
+                                    End Using
                                 End If
                             End If
                         End If
@@ -377,7 +417,9 @@ Partial Public Class MainForm
                             End If
                         End If
                         If simulateFillColor <> Nothing Then
-                            graphic.FillRectangle(New SolidBrush(simulateFillColor), 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height)
+                            Using fillBrush As New SolidBrush(simulateFillColor)
+                                graphic.FillRectangle(fillBrush, 0, 0, setupObjectImages(setupObject.itemId).Width, setupObjectImages(setupObject.itemId).Height)
+                            End Using
                         End If
                     End If
                 End If
@@ -396,7 +438,9 @@ Partial Public Class MainForm
                 Dim startY As Integer = Math.Min(rangeRectPt_one.Y, rangeRectPt_two.Y)
                 Dim width As Integer = Math.Max(rangeRectPt_one.X, rangeRectPt_two.X) - startX
                 Dim height As Integer = Math.Max(rangeRectPt_one.Y, rangeRectPt_two.Y) - startY
-                graphic.FillRectangle(New SolidBrush(Color.FromArgb(47, Color.Blue)), New Rectangle(startX, startY, width, height))
+                Using fillBrush As New SolidBrush(Color.FromArgb(47, Color.Blue))
+                    graphic.FillRectangle(fillBrush, New Rectangle(startX, startY, width, height))
+                End Using
             End If
             ' One is subtracted because a 1 pixel pen at x = Width would fall outside the panel.
             graphic.DrawRectangle(Pens.Black, 0, 0, setupCanvas.Width - 1, setupCanvas.Height - 1)
