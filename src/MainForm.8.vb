@@ -815,12 +815,12 @@ Partial Public Class MainForm
             tempCh = Mid(currentText, loopCount, 1)
             ' Full-width characters are narrowed first, so full-width letters and digits survive
             ' as half-width. Anything still two bytes in Shift_JIS is dropped, and the caret moves
-            ' left once per dropped character.
+            ' left once per dropped character before it.
             tempCh = StrConv(tempCh, VbStrConv.Narrow)
             If (enc.GetByteCount(tempCh) = 1) Then
                 '1バイト(半角)の場合
                 newText = newText & tempCh
-            Else
+            ElseIf loopCount <= currentCursorPos Then
                 '2バイト(全角)の場合
                 minusPos = minusPos + 1
             End If
