@@ -240,9 +240,9 @@ Partial Public Class ProgramTimeLine
                 If My.Computer.Keyboard.CtrlKeyDown And colorObjectList.Count > 0 Then
 
                     ' One scroll step is a quarter cycle. Example: circleTime 960 and StartTime
-                    ' 1200 give 1200 / 240 = 5. The Double is rounded on assignment, and the value
-                    ' must lie within the scrollbar's range.
-                    programTimeLineSetting.graphScrollBar.Value = colorObjectList(0).StartTime / (circleTime / 4)
+                    ' 1200 give 1200 / 240 = 5. The quotient is rounded down to a whole step, and
+                    ' the value must lie within the scrollbar's range.
+                    programTimeLineSetting.graphScrollBar.Value = CInt(Math.Floor(colorObjectList(0).StartTime / (circleTime / 4)))
                     programTimeLineSetting.programTimeLine.setGraphScrollBarValue(programTimeLineSetting.graphScrollBar.Value, main.graphHScrollBar.Maximum)
                 Else
                     programTimeLineSetting.graphScrollBar.Value = main.graphHScrollBar.Value
