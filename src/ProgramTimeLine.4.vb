@@ -247,7 +247,7 @@ Partial Public Class ProgramTimeLine
                             ElseIf e.Button = MouseButtons.Right Then
                                 If .simulationControlPanel.getBbuttonStatus() Then
                                     'ドラッグ中にポップアップ表示させない
-                                    Me.graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
+                                    If Me.graphAreaPanel.ContextMenuStrip Is Me.graphAreaPanelContextMenuStrip Then Me.graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
                                     .simulate_B_point = getCircleStartTime() + indexOfTimeLine
                                 End If
                             End If
@@ -266,7 +266,7 @@ Partial Public Class ProgramTimeLine
                             ElseIf e.Button = MouseButtons.Right Then
                                 If .SimulationControlPanel.getBbuttonStatus() Then
                                     'ドラッグ中にポップアップ表示させない
-                                    Me.graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
+                                    If Me.graphAreaPanel.ContextMenuStrip Is Me.graphAreaPanelContextMenuStrip Then Me.graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
                                     .simulate_B_point = getCircleStartTime() + indexOfTimeLine
                                 End If
                             End If
