@@ -325,7 +325,7 @@ Partial Public Class ProgramTimeLine
                     End If
                 End If
                 ' Alpha 48 of 255 leaves the segments visible under the range.
-                g.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), camera_input, Common.getAngleOfDrawing(startAngleSize), tmpAngleSize)
+                fillPieWithColor(g, Color.FromArgb(48, Color.Blue), camera_input, Common.getAngleOfDrawing(startAngleSize), tmpAngleSize)
             End If
         End If
 
@@ -394,12 +394,13 @@ Partial Public Class ProgramTimeLine
                         ' Red when no item covers the playback time, otherwise the inverse of that
                         ' item's colour.
                         simAbrush = Brushes.Red
-                        refObject = getContaintsViewObject(.simulateTotalCounter)
+                        refObject = getContaintsViewObject(.simulateTotalCounter - currentStartPos)
                         If (refObject IsNot Nothing) Then
                             simAbrush = New SolidBrush(Color.FromArgb(255 - refObject.BaseColor.R, 255 - refObject.BaseColor.G, 255 - refObject.BaseColor.B))
                         End If
                         startAngleSize = (.simulateTotalCounter - getCircleStartTime()) / ms_width
                         g.FillPie(simAbrush, camera_input, Common.getAngleOfDrawing(startAngleSize), 1)
+                        If (refObject IsNot Nothing) Then simAbrush.Dispose()
                     End If
                 End With
             End If
@@ -421,12 +422,13 @@ Partial Public Class ProgramTimeLine
                     End If
                     If (.simulateTotalCounter >= currentStartPos) And (.simulateTotalCounter < wpvp) Then
                         simAbrush = Brushes.Red
-                        refObject = getContaintsViewObject(.simulateTotalCounter)
+                        refObject = getContaintsViewObject(.simulateTotalCounter - currentStartPos)
                         If (refObject IsNot Nothing) Then
                             simAbrush = New SolidBrush(Color.FromArgb(255 - refObject.BaseColor.R, 255 - refObject.BaseColor.G, 255 - refObject.BaseColor.B))
                         End If
                         startAngleSize = (.simulateTotalCounter - getCircleStartTime()) / ms_width
                         g.FillPie(simAbrush, camera_input, Common.getAngleOfDrawing(startAngleSize), 1)
+                        If (refObject IsNot Nothing) Then simAbrush.Dispose()
                     End If
                 End With
             Else
@@ -447,12 +449,13 @@ Partial Public Class ProgramTimeLine
                             End If
                             If (.simulateTotalCounter >= currentStartPos) And (.simulateTotalCounter < wpvp) Then
                                 simAbrush = Brushes.Red
-                                refObject = getContaintsViewObject(.simulateTotalCounter)
+                                refObject = getContaintsViewObject(.simulateTotalCounter - currentStartPos)
                                 If (refObject IsNot Nothing) Then
                                     simAbrush = New SolidBrush(Color.FromArgb(255 - refObject.BaseColor.R, 255 - refObject.BaseColor.G, 255 - refObject.BaseColor.B))
                                 End If
                                 startAngleSize = (.simulateTotalCounter - getCircleStartTime()) / ms_width
                                 g.FillPie(simAbrush, camera_input, Common.getAngleOfDrawing(startAngleSize), 2)
+                                If (refObject IsNot Nothing) Then simAbrush.Dispose()
                             End If
                         End With
                     End If
