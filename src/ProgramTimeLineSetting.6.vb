@@ -116,7 +116,7 @@ Partial Public Class ProgramTimeLineSetting
     End Sub
 
     Private Sub graphScrollBar_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles graphScrollBar.Scroll
-        programTimeLine.setGraphScrollBarValue(graphScrollBar.Value, graphScrollBar.Maximum)
+        programTimeLine.setGraphScrollBarValue(e.NewValue, graphScrollBar.Maximum)
         refreshView()
     End Sub
 
