@@ -277,8 +277,8 @@ Public Class RainbowEffectPropertyControl
             ' Commits the edited text to the cell before it is read back below.
             DataGridView.UpdateCellValue(selectColumn, selectRow)
             Try
-                inputNum = CStr(DataGridView.Rows(selectRow).Cells(selectColumn).Value)
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                inputNum = If(IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, CStr(DataGridView.Rows(selectRow).Cells(selectColumn).Value))
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If inputNum = "" Then inputNum = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
 
                 ' A cell left empty reads as Nothing and is rejected, which puts the old value
