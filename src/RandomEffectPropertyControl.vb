@@ -207,6 +207,7 @@ Public Class RandomEffectPropertyControl
         ' Painting can run before setObjectProperty has set programList. Nothing custom is drawn
         ' until then.
         If programList Is Nothing Then
+            st_font.Dispose()
             Return
         End If
 
@@ -231,7 +232,9 @@ Public Class RandomEffectPropertyControl
                 If backColor Then
                     ' The swatch and its border stop 2 pixels short of the cell's right and bottom
                     ' edges.
-                    g.FillRectangle(New SolidBrush(colorVal), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using swatchBrush As New SolidBrush(colorVal)
+                        g.FillRectangle(swatchBrush, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
                     g.DrawRectangle(System.Drawing.Pens.White, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
 
                     If palletType = 4 Then
@@ -239,10 +242,14 @@ Public Class RandomEffectPropertyControl
                         ' for type 4, or the Another colour when the palette uses one.
                         colorVal = getColorFromLavel(System.Drawing.Color.White, viewObject.BaseColor.G)
 
-                        g.FillRectangle(New SolidBrush(colorVal), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using innerBrush As New SolidBrush(colorVal)
+                            g.FillRectangle(innerBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(System.Drawing.Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     ElseIf palletType = 1 And programList.anotherType <> -1 Or palletType = 2 Then
-                        g.FillRectangle(New SolidBrush(getAnotherColor(programList.anotherType, viewObject.Another)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        Using anotherBrush As New SolidBrush(getAnotherColor(programList.anotherType, viewObject.Another))
+                            g.FillRectangle(anotherBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                        End Using
                         g.DrawRectangle(System.Drawing.Pens.Black, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
                     End If
 
@@ -253,6 +260,7 @@ Public Class RandomEffectPropertyControl
                         rgbStr = settingView.userEffectList(viewObject.UserColorFlag).EffectName
                         cellbrush = New System.Drawing.SolidBrush(ToBackColor(colorVal))
                         drawStringTopCenter(g, st_font, cellbrush, rgbStr, e.CellBounds.X + e.CellBounds.Width / 2, e.CellBounds.Y + 5)
+                        cellbrush.Dispose()
                     End If
 
                     ' The background stays as the swatch while the grid paints every other part.
@@ -279,9 +287,13 @@ Public Class RandomEffectPropertyControl
                 ' selection highlight.
                 If selectFlag Then
                     If rowvisibleCount Mod 2 = 0 Then
-                        g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     Else
-                        g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     End If
 
                     g.DrawString(CELL_STR_TABLE(e.RowIndex), Me.DataGridView.DefaultCellStyle.Font, Brushes.Black, New Point(e.CellBounds.X + 1, e.CellBounds.Y + 4))
@@ -300,9 +312,13 @@ Public Class RandomEffectPropertyControl
                     End If
                     If same_color Then
                         If rowvisibleCount Mod 2 = 0 Then
-                            g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         Else
-                            g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         End If
                         Dim paintParts As DataGridViewPaintParts = e.PaintParts And Not DataGridViewPaintParts.Background
                         e.Paint(e.ClipBounds, paintParts)
@@ -311,6 +327,7 @@ Public Class RandomEffectPropertyControl
                 End If
             End If
         End If
+        st_font.Dispose()
     End Sub
 
     Private Sub DataGridView_CellLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEndEdit
@@ -380,8 +397,8 @@ Public Class RandomEffectPropertyControl
 
             DataGridView.UpdateCellValue(selectColumn, selectRow)
             Try
-                str = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                str = If(IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String))
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If str = "" Then str = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' A cell left with no value reads as Nothing, and the old value is put back.
                 If str Is Nothing Then
