@@ -224,7 +224,7 @@ Public Class RdmDeviceObject
         cnt += 10
         InTuAddress = Common.byteToUInt16(dat, cnt, True)
         InTuStatus = dat(cnt) : cnt += 1
-        SubDeviceId = CUShort(Common.byteToInt16(dat, cnt, True))
+        SubDeviceId = Common.byteToUInt16(dat, cnt, True)
         PortID = dat(cnt) : cnt += 1
         ' A freshly read device is never marked for deletion. fChangeUid keeps whatever value it
         ' had.
