@@ -200,8 +200,8 @@ Public Class RdmEventObjectPropertyControl
 
       Try
 
-        textBoxStr = CType(Me.DataGridView.Rows(Me.selectRow).Cells(Me.selectColumn).Value, String)
-        ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+        textBoxStr = If(IsDBNull(Me.DataGridView.Rows(Me.selectRow).Cells(Me.selectColumn).Value), Nothing, CType(Me.DataGridView.Rows(Me.selectRow).Cells(Me.selectColumn).Value, String))
+        ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
         If textBoxStr = "" Then textBoxStr = Nothing : Me.DataGridView.Rows(Me.selectRow).Cells(Me.selectColumn).Value = Nothing
 
         ' A cleared cell yields Nothing and is treated as an input error; the old time goes back.
