@@ -284,7 +284,7 @@ Public Class RdmEventTimeLine
             ' 3, 4, 5}.
             tempNum = 0 : firstNum = 0
 
-            For j As Integer = 0 To Me.eventLoopList(i).Count - 1
+            For j As Integer = Me.eventLoopList(i).Count - 2 To 0 Step -1
                 If j + 1 < Me.eventLoopList(i).Count Then
                     If Me.eventLoopList(i)(j) + 1 <> Me.eventLoopList(i)(j + 1) Then
                         firstNum = Me.eventLoopList(i)(j + 1)
