@@ -916,7 +916,11 @@ Public Class RdmEventTimeLineGraphObject
                 If Me.rangeEnd > Me.getCircleStartTime() And Me.rangeEnd < Me.getCircleStartTime() + Me.circleTime Then
                     sweepAngle = (Me.rangeEnd - Me.getCircleStartTime()) / Me.ms_width - startAngle
                 Else
-                    sweepAngle = 360 - startAngle
+                    If Me.rangeStart > Me.rangeEnd Then
+                        sweepAngle = -startAngle
+                    Else
+                        sweepAngle = 360 - startAngle
+                    End If
                 End If
                 Using rangeBrush As New SolidBrush(Color.FromArgb(48, Color.Blue))
                     g.FillPie(rangeBrush, cRect, getAngleOfDrawing(startAngle), sweepAngle)
@@ -1024,6 +1028,7 @@ Public Class RdmEventTimeLineGraphObject
 
             g.DrawLine(pn, New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2)), New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 20 * Me.main.windowHeightMag))))
             g.DrawLine(pn, New Point(CInt(Me.graphAreaBasePanel.Width / 2), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 20 * Me.main.windowHeightMag))), New Point(CInt(Me.graphAreaBasePanel.Width / 2 - (40 * Me.main.windowWidthMag)), CInt(Me.graphAreaBasePanel.Height / 2 - (Me.graphAreaPanel.Height / 2 + 60 * Me.main.windowHeightMag))))
+            pn.Dispose()
             Dim p(2) As PointF
             p(0).X = (Me.graphAreaBasePanel.Width \ 2) - 7
             p(0).Y = (Me.graphAreaBasePanel.Height \ 2) + (Me.graphAreaPanel.Height \ 2) + 12
