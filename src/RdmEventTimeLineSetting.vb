@@ -226,8 +226,8 @@ Public Class RdmEventTimeLineSetting
     End Sub
 
     Private Sub graphScrollBar_Scroll(sender As System.Object, e As System.Windows.Forms.ScrollEventArgs) Handles graphScrollBar.Scroll
-        eventTimeline.setGraphScrollBarValue(graphScrollBar.Value, graphScrollBar.Maximum)
-        EventTimeLineGraphObject.setGraphScrollBarValue(graphScrollBar.Value, graphScrollBar.Maximum)
+        eventTimeline.setGraphScrollBarValue(e.NewValue, graphScrollBar.Maximum)
+        EventTimeLineGraphObject.setGraphScrollBarValue(e.NewValue, graphScrollBar.Maximum)
         refreshView()
     End Sub
 
@@ -426,8 +426,7 @@ Public Class RdmEventTimeLineSetting
                 EventTimeLineGraphObject.updateIndexOfTimeLine(pt)
                 Me.refreshView()
             Else
-                ' Outside the graph area the offset resets to 0, so a drop there would start at
-                ' the window start.
+                ' Outside the graph area the offset resets to 0; a drop there is not placed.
                 EventTimeLineGraphObject.indexOfTimeLine = 0
             End If
         End If
@@ -450,8 +449,7 @@ Public Class RdmEventTimeLineSetting
         Dim rect As New Rectangle
 
         rect = New Rectangle(0, 0, EventTimeLineGraphObject.graphAreaPanel.Width, EventTimeLineGraphObject.graphAreaPanel.Height)
-        ' The drop test in addEventTimeLineObject uses the bounds of the whole graph control, not
-        ' just graphAreaPanel.
+        ' The drop test in addEventTimeLineObject uses the same graphAreaPanel bounds.
         addEventTimeLineObject()
     End Sub
 
@@ -461,9 +459,9 @@ Public Class RdmEventTimeLineSetting
             Return
         End If
         Dim ptr As New Point
-        ptr = EventTimeLineGraphObject.PointToClient(Cursor.Position)
+        ptr = EventTimeLineGraphObject.graphAreaPanel.PointToClient(Cursor.Position)
         Dim rect As New Rectangle
-        rect = New Rectangle(0, 0, EventTimeLineGraphObject.Width, EventTimeLineGraphObject.Height)
+        rect = New Rectangle(0, 0, EventTimeLineGraphObject.graphAreaPanel.Width, EventTimeLineGraphObject.graphAreaPanel.Height)
         Dim addResult As Integer
         ' The start time uses the offset from the last MouseMove, not the drop point itself.
         Dim startTime As Integer = EventTimeLineGraphObject.getCircleStartTime + EventTimeLineGraphObject.indexOfTimeLine
