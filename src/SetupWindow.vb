@@ -831,7 +831,7 @@ Public Class SetupWindow
                         If (work - 1000 - 1) < patternNameList.Count Then
                             input_SelectNameComboBoxs(i).SelectedIndex = (work - 1000 - 1)
                         Else
-                            input_SelectNameComboBoxs(i).SelectedIndex = 0
+                            input_SelectNameComboBoxs(i).SelectedIndex = If(input_SelectNameComboBoxs(i).Items.Count > 0, 0, -1)
                         End If
                     Else
                         input_TypeComboBoxs(i).SelectedIndex = 0
@@ -840,7 +840,7 @@ Public Class SetupWindow
                         If (work - 1) < sceneNameList.Count Then
                             input_SelectNameComboBoxs(i).SelectedIndex = (work - 1)
                         Else
-                            input_SelectNameComboBoxs(i).SelectedIndex = 0
+                            input_SelectNameComboBoxs(i).SelectedIndex = If(input_SelectNameComboBoxs(i).Items.Count > 0, 0, -1)
                         End If
                         input_PlayOption(i).SelectedIndex = buffer(p + 3)
                     End If
@@ -863,7 +863,7 @@ Public Class SetupWindow
                         If (work - 1000 - 1) < patternNameList.Count Then
                             input_SelectNameComboBoxs(i).SelectedIndex = (work - 1000 - 1)
                         Else
-                            input_SelectNameComboBoxs(i).SelectedIndex = 0
+                            input_SelectNameComboBoxs(i).SelectedIndex = If(input_SelectNameComboBoxs(i).Items.Count > 0, 0, -1)
                         End If
                     Else
                         input_TypeComboBoxs(i).SelectedIndex = 0
@@ -872,7 +872,7 @@ Public Class SetupWindow
                         If (work - 1) < sceneNameList.Count Then
                             input_SelectNameComboBoxs(i).SelectedIndex = (work - 1)
                         Else
-                            input_SelectNameComboBoxs(i).SelectedIndex = 0
+                            input_SelectNameComboBoxs(i).SelectedIndex = If(input_SelectNameComboBoxs(i).Items.Count > 0, 0, -1)
                         End If
                         input_PlayOption(i).SelectedIndex = buffer(p + 3)
                     End If
