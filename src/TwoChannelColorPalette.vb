@@ -134,6 +134,7 @@ Public Class TwoChannelColorPalette
         Dim ps2 As Point() = {New Point(w - 6, firstBarPoint), New Point(w, firstBarPoint - 6), New Point(w, firstBarPoint + 6)}
         brush.Color = Color.White
         g.FillPolygon(brush, ps2)
+        brush.Dispose()
     End Sub
     Private Sub SecondColorBar_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles SecondColorBar.Paint
         Dim g As Graphics = e.Graphics
@@ -148,6 +149,8 @@ Public Class TwoChannelColorPalette
         Dim p2 As Point() = {New Point(w - 6, secondBarPoint), New Point(w, secondBarPoint - 6), New Point(w, secondBarPoint + 6)}
         brush.Color = Color.White
         g.FillPolygon(brush, p2)
+        brush.Dispose()
+        b.Dispose()
     End Sub
 
     Private Sub FirstColorBar_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles FirstColorBar.MouseDown
@@ -361,11 +364,15 @@ Public Class TwoChannelColorPalette
         If history.Count > 0 Then
             For index As Integer = 0 To history.Count - 1
                 c = getHistoryColorFirst(index)
-                g.FillRectangle(New SolidBrush(c), 2 + index * 15, 2, 10, 10)
+                Using sb As New SolidBrush(c)
+                    g.FillRectangle(sb, 2 + index * 15, 2, 10, 10)
+                End Using
                 c = getHistoryColorSecond(index)
                 ' Inner 5 px square, inset 3 px, shows the second channel inside the first-channel
                 ' swatch.
-                g.FillRectangle(New SolidBrush(c), 2 + index * 15 + 3, 5, 5, 5)
+                Using sb As New SolidBrush(c)
+                    g.FillRectangle(sb, 2 + index * 15 + 3, 5, 5, 5)
+                End Using
                 g.DrawRectangle(Pens.Black, 2 + index * 15, 2, 10, 10)
             Next
         End If
@@ -399,9 +406,13 @@ Public Class TwoChannelColorPalette
         If userColorList.Count > 0 Then
             For index As Integer = 0 To userColorList.Count - 1
                 c = getUserColorFirst(index)
-                g.FillRectangle(New SolidBrush(c), 2 + index * 15, 2, 10, 10)
+                Using sb As New SolidBrush(c)
+                    g.FillRectangle(sb, 2 + index * 15, 2, 10, 10)
+                End Using
                 c = getUserColorSecond(index)
-                g.FillRectangle(New SolidBrush(c), 2 + index * 15 + 3, 5, 5, 5)
+                Using sb As New SolidBrush(c)
+                    g.FillRectangle(sb, 2 + index * 15 + 3, 5, 5, 5)
+                End Using
                 g.DrawRectangle(Pens.Black, 2 + index * 15, 2, 10, 10)
             Next
         End If
