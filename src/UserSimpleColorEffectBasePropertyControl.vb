@@ -259,7 +259,7 @@ Public Class UserSimpleColorEffectBasePropertyControl
             Try
                 With DataGridView
                     input_str = .Rows(selectRow).Cells(selectColumn).Value
-                    ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                    ' Mono reads an emptied cell as "" (taken as Nothing); .NET reads DBNull, caught below.
                     If input_str = "" Then input_str = Nothing : .Rows(selectRow).Cells(selectColumn).Value = Nothing
 
                     ' Empty input reverts to the old value, so the name cannot be cleared and a
@@ -621,7 +621,7 @@ Public Class UserSimpleColorEffectBasePropertyControl
             If enc.GetByteCount(c) = 1 Then
                 '半角
                 s = s + c
-            Else
+            ElseIf i <= selStart Then
                 '全角
                 hanCnt += 1
 
@@ -629,8 +629,8 @@ Public Class UserSimpleColorEffectBasePropertyControl
         Next
 
         tb.Text = s
-        ' The caret moves back one place per dropped character. For example, typing "1漢" with the
-        ' caret at 2 leaves "1" and the caret at 1.
+        ' The caret moves back one place per dropped character before it. For example, typing
+        ' "1漢" with the caret at 2 leaves "1" and the caret at 1.
         tb.SelectionStart = selStart - hanCnt
 
     End Sub
@@ -726,11 +726,11 @@ Public Class UserSimpleColorEffectBasePropertyControl
 
             If isDrawBackColor = True Then
                 If cntVisibleRow Mod 2 = 0 Then
-                    Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                    Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
                         g.FillRectangle(br, e.CellBounds)
                     End Using
                 Else
-                    Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
                         g.FillRectangle(br, e.CellBounds)
                     End Using
                 End If
