@@ -353,8 +353,10 @@ Public Class WaveEffectPropertyControl
                 ' cell.
                 If fColor Then
                     '全体を塗りつぶす
-                    g.FillRectangle( _
-                        New SolidBrush(fillColor), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using swatchBrush As New SolidBrush(fillColor)
+                        g.FillRectangle( _
+                            swatchBrush, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
 
                     '枠を描く
                     g.DrawRectangle( _
@@ -365,15 +367,19 @@ Public Class WaveEffectPropertyControl
                     If e.RowIndex = 9 Then
                         If paletteType = 4 Then
                             fillColor = getColorFromLavel(Color.White, viewObject.MoveColor.G)
-                            g.FillRectangle( _
-                                New SolidBrush(fillColor), (e.CellBounds.X + (e.CellBounds.Width >> 1) - 5), (e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5), 10, 10)
+                            Using innerBrush As New SolidBrush(fillColor)
+                                g.FillRectangle( _
+                                    innerBrush, (e.CellBounds.X + (e.CellBounds.Width >> 1) - 5), (e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5), 10, 10)
+                            End Using
                             '枠を描く
                             g.DrawRectangle( _
                                 Pens.Black, (e.CellBounds.X + (e.CellBounds.Width >> 1) - 5), (e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5), 10, 10)
                         ElseIf (paletteType = 1 And programList.anotherType <> -1) Or paletteType = 2 Then
                             '全体を塗りつぶす
-                            g.FillRectangle( _
-                                New SolidBrush(getAnotherColor(programList.anotherType, viewObject.MoveColorAnother)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                            Using anotherBrush As New SolidBrush(getAnotherColor(programList.anotherType, viewObject.MoveColorAnother))
+                                g.FillRectangle( _
+                                    anotherBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                            End Using
 
                             '枠を描く
                             g.DrawRectangle( _
@@ -388,21 +394,26 @@ Public Class WaveEffectPropertyControl
                             Dim name As String = settingView.userEffectList(viewObject.MoveColorUserColor).EffectName
                             Dim brush As SolidBrush = New SolidBrush(ToBackColor(fillColor))
                             Common.drawStringTopCenter(g, font, brush, name, (e.CellBounds.X + (e.CellBounds.Width) / 2), e.CellBounds.Y + 5)
+                            brush.Dispose()
                         End If
 
                     ElseIf e.RowIndex = 14 Then
                         'after color
                         If paletteType = 4 Then
                             fillColor = getColorFromLavel(Color.White, viewObject.AfterColor.G)
-                            g.FillRectangle( _
-                                New SolidBrush(fillColor), (e.CellBounds.X + (e.CellBounds.Width >> 1) - 5), (e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5), 10, 10)
+                            Using innerBrush As New SolidBrush(fillColor)
+                                g.FillRectangle( _
+                                    innerBrush, (e.CellBounds.X + (e.CellBounds.Width >> 1) - 5), (e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5), 10, 10)
+                            End Using
                             '枠を描く
                             g.DrawRectangle( _
                                 Pens.Black, (e.CellBounds.X + (e.CellBounds.Width >> 1) - 5), (e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5), 10, 10)
                         ElseIf (paletteType = 1 And programList.anotherType <> -1) Or paletteType = 2 Then
                             '全体を塗りつぶす
-                            g.FillRectangle( _
-                                New SolidBrush(getAnotherColor(programList.anotherType, viewObject.AfterColorAnother)), e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                            Using anotherBrush As New SolidBrush(getAnotherColor(programList.anotherType, viewObject.AfterColorAnother))
+                                g.FillRectangle( _
+                                    anotherBrush, e.CellBounds.X + (e.CellBounds.Width >> 1) - 5, e.CellBounds.Y + (e.CellBounds.Height >> 1) - 5, 10, 10)
+                            End Using
 
                             '枠を描く
                             g.DrawRectangle( _
@@ -412,6 +423,7 @@ Public Class WaveEffectPropertyControl
                             Dim name As String = settingView.userEffectList(viewObject.AfterColorUserColor).EffectName
                             Dim brush As SolidBrush = New SolidBrush(ToBackColor(fillColor))
                             Common.drawStringTopCenter(g, font, brush, name, (e.CellBounds.X + (e.CellBounds.Width) / 2), e.CellBounds.Y + 5)
+                            brush.Dispose()
                         End If
                     End If
 
@@ -445,13 +457,15 @@ Public Class WaveEffectPropertyControl
                     ' from CELL_STR_TABLE. ContentForeground is excluded below so the text is not
                     ' drawn twice.
                     If count Mod 2 = 0 Then
-                        'オリジナルの選択されていない時の背景色
-                        g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
-                    Else
                         '行の背景色(奇数行)
-                        g.FillRectangle( _
-                            New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), _
-                            e.CellBounds)
+                        Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
+                    Else
+                        'オリジナルの選択されていない時の背景色
+                        Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                            g.FillRectangle(br, e.CellBounds)
+                        End Using
                     End If
 
                     '文字を描く
@@ -485,12 +499,14 @@ Public Class WaveEffectPropertyControl
                         ' gets the alternating grey (224,224,224) set in the designer.
                         If count Mod 2 = 0 Then
                             '行の背景色(奇数行)
-                            g.FillRectangle( _
-                                New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), _
-                                e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         Else
                             'オリジナルの選択されていない時の背景色
-                            g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                            Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                                g.FillRectangle(br, e.CellBounds)
+                            End Using
                         End If
 
                         '背景以外が描画されるようにする (フォーカスは描画されない)
@@ -505,6 +521,7 @@ Public Class WaveEffectPropertyControl
                 End If
             End If
         End If
+        font.Dispose()
     End Sub
     ''' <summary>
     ''' DataGridViewのセル変更終了イベント
@@ -594,8 +611,8 @@ Public Class WaveEffectPropertyControl
             DataGridView.UpdateCellValue(CInt(selectColumn), CInt(selectRow))
 
             Try
-                str = DataGridView.Rows(CInt(selectRow)).Cells(CInt(selectColumn)).Value
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                str = If(IsDBNull(DataGridView.Rows(CInt(selectRow)).Cells(CInt(selectColumn)).Value), Nothing, DataGridView.Rows(CInt(selectRow)).Cells(CInt(selectColumn)).Value)
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If str = "" Then str = Nothing : DataGridView.Rows(CInt(selectRow)).Cells(CInt(selectColumn)).Value = Nothing
                 ' A committed cell with no value counts as an error and reverts.
                 If str Is Nothing Then
@@ -791,6 +808,9 @@ Public Class WaveEffectPropertyControl
                 End If
             Catch ex As OverflowException
                 '入力された値がオーバーフローしているとき
+                Common.showOkDialog("", "入力されたデータが不正です。")
+                fError = True
+            Catch ex As InvalidCastException
                 Common.showOkDialog("", "入力されたデータが不正です。")
                 fError = True
             End Try
