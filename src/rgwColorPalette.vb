@@ -780,11 +780,11 @@ Public Class RgwColorPalette
 
         End If
 
-        ' The first row whose value equals the channel places the marker at SUBBAR_HEIGHT - i.
+        ' The first row whose value equals the channel places the marker at SUBBAR_HEIGHT - 1 - i.
         For i = 0 To ptr.Length - 1
 
             If ptr(i) = minColor Then
-                subBarPoint = SUBBAR_HEIGHT - i
+                subBarPoint = SUBBAR_HEIGHT - 1 - i
                 Call updateSubUpDown()
                 Exit Sub
             ElseIf ptr(i) > minColor Then
@@ -803,7 +803,7 @@ Public Class RgwColorPalette
         Next
         For i = 0 To ptr.Length - 1
             If Math.Max(ptr(i), minColor) - Math.Min(ptr(i), minColor) = minSub Then
-                subBarPoint = SUBBAR_HEIGHT - i
+                subBarPoint = SUBBAR_HEIGHT - 1 - i
                 Call updateSubUpDown()
                 Exit Sub
             End If
