@@ -1,5 +1,6 @@
 ' EventControl, the scene tab: the day's base time (DayAcrossSettingWindow) changes only when every
-' scene still fits the day, and the scene rows are laid out to the canvas and painted.
+' scene still fits the day, a scene loop takes in the objects put between its members after the
+' sort, and the scene rows are laid out to the canvas and painted.
 Public Class EventControlTests
 
     Private Shared Function Time(s As String) As Integer
@@ -53,6 +54,26 @@ Public Class EventControlTests
             Assert.DoesNotContain(seen, Function(s) s.Contains("上記原因により"))
             Assert.Equal(Def.DayAcrossMode.ZERO, CType(ec.dayAcrossMode, Def.DayAcrossMode))
             Assert.Equal(Time("21:00:00.0"), scene.eventObjectList(0).StartTime)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SceneLoopTakesInEveryObjectPutBetweenItsMembers()
+        Using main = LoadedMain()
+            Dim ec As EventControl = Member(main, "EventControl")
+            Dim scene = ec.eventTimeLineList(0)
+            For Each start In {0, 300, 600}
+                Assert.Equal(0, scene.addEventObject(New EventObject(start, start + 100, "NEW PATTERN", 0), False))
+            Next
+            scene.eventLoopList.Add(New List(Of Integer) From {0, 1, 2})
+            ' Two objects in each gap, as a paste of several objects puts them.
+            For Each start In {120, 200, 420, 500}
+                scene.eventObjectList.Add(New EventObject(start, start + 50, "NEW PATTERN", 0))
+            Next
+            scene.fSort = True
+            scene.sortEventObjectList()
+
+            Assert.Equal({0, 1, 2, 3, 4, 5, 6}, scene.eventLoopList.Single())
         End Using
     End Sub
 

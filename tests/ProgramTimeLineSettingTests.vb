@@ -219,6 +219,45 @@ Public Class ProgramTimeLineSettingTests
     End Sub
 
     <Fact>
+    Public Sub OneChannelLevelChosenForAColourFlashIsUndone()
+        Dim flash As New ColorFlashEffect(0, 1000)
+        ' A dimmer fixture: its group picks levels on the one-channel palette.
+        InEditor(2, {flash}, Sub(ed)
+                                 Pick(ed)
+                                 Dim before = {flash.BaseColor.ToArgb(), flash.Another}
+                                 Dim area As Control = Member(Member(ed, "programTimeLine"), "graphAreaPanel")
+                                 Answering(Sub() Raise(area, "OnDoubleClick", EventArgs.Empty),
+                                           Sub(f) If TypeOf f Is OneChannelColorPalette Then DirectCast(Member(f, "AnotherUpDown"), NumericUpDown).Value = 100)
+                                 Assert.Equal(100, flash.Another)
+
+                                 Undo(ed)
+                                 Assert.Equal(before, {flash.BaseColor.ToArgb(), flash.Another})
+                             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UserColourRemovedFromALoopedPatternComesBackWithUndo()
+        Dim placed As New UserSimpleColorEffect(0, 1000) With {.UserEffectIndex = 0}
+        Dim red As New UserSimpleColorEffectBase With {.EffectName = "red", .BaseColor = Color.FromArgb(255, 0, 0)}
+        InEditor(0, {placed}, Sub(ed)
+                                  Pick(ed)
+                                  DirectCast(Member(Member(ed, "programTimeLine"), "graphAreaPanelContextMenuStrip_ObjectLoop"), ToolStripItem).PerformClick()
+                                  ' The user colour's swatch, then 削除, turning the placed colour into a simple colour.
+                                  Dim swatches As Control = Member(ed, "userEffectPanel")
+                                  Cursor.Position = swatches.PointToScreen(New Point(35, 35))
+                                  Mouse(swatches, "OnMouseDown", 35, 35)
+                                  Answering(Sub() CallPrivate(ed, "removeUserEffectButton_Click", Nothing, EventArgs.Empty),
+                                            Sub(f) If TypeOf f Is UserEffectBaseRemoveWindow Then DirectCast(Member(f, "deleteModeRadioButton_1"), RadioButton).Checked = True)
+                                  Dim ring As ProgramTimeLine = Member(ed, "programTimeLine")
+                                  Assert.IsType(Of SimpleColorEffect)(ring.colorObjectList.Single())
+
+                                  Undo(ed)
+                                  Assert.Same(placed, ring.colorObjectList.Single())
+                                  Assert.Equal("red", ed.userEffectList.Single().EffectName)
+                              End Sub, red)
+    End Sub
+
+    <Fact>
     Public Sub UserColourChosenForARandomEffectIsUndoneAndRedone()
         Dim random As New RandomEffect(0, 1000)
         Dim red As New UserSimpleColorEffectBase With {.EffectName = "red", .BaseColor = Color.FromArgb(255, 0, 0)}
