@@ -170,23 +170,23 @@ Partial Public Class ProgramTimeLine
         ' indices do not step by one, such as [5, 3] after reordering, is dropped and the label
         ' refreshed.
         For y As Integer = colorLoopList.Count - 1 To 0 Step -1
-            Dim findFuckingShit As Integer
+            Dim previousIndex As Integer
             If colorLoopList(y).Count = 0 Then
                 colorLoopList.RemoveAt(y)
                 Continue For
             End If
             For x As Integer = 0 To colorLoopList(y).Count - 1
                 If x = 0 Then
-                    findFuckingShit = colorLoopList(y)(x)
+                    previousIndex = colorLoopList(y)(x)
                 Else
-                    If colorLoopList(y)(x) <> findFuckingShit + 1 Then
+                    If colorLoopList(y)(x) <> previousIndex + 1 Then
                         colorLoopList.RemoveAt(y)
                         If Not parrent Is Nothing Then
                             parrent.updateLoopSettingLabel()
                         End If
                         Exit For
                     End If
-                    findFuckingShit += 1
+                    previousIndex += 1
                 End If
             Next
         Next
