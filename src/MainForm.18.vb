@@ -207,7 +207,7 @@ Partial Public Class MainForm
                 ' parameterBuffer gets three entries per object, in this order: index in
                 ' setupCanvasObjects, original ARGB, new ARGB. The undo side reads them back in
                 ' triples.
-                undo.controlType = 3
+                undo.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_COLOR_OFFSET
                 For index = 0 To rangeSetupObjects.Count - 1
                     orgColor = rangeSetupObjects(index).colorOffset
                     newColor = wd.getColor

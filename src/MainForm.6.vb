@@ -296,7 +296,7 @@ Partial Public Class MainForm
             Next
             If mvFlg Then
                 Dim obj As New UnRedoObject
-                obj.controlType = 2
+                obj.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_MOVE
                 obj.objectBuffer.AddRange(rangeSetupObjects)
                 For i As Integer = 0 To rangeSetupObjects.Count() - 1
                     ' Each fixture adds five values in this order: canvas index, old X, new X, old
@@ -669,7 +669,7 @@ Partial Public Class MainForm
             If mvFlg Then
                 Dim obj As New UnRedoObject
                 If grabGroupingFixtureIndex = -1 Then
-                    obj.controlType = 4
+                    obj.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
                     obj.objectBuffer.Add(rangeSetupObjects.Item(0))
                     obj.parameterBuffer.Add(rangeSetupObjects.Item(0).arrayIndex)
                     obj.parameterBuffer.Add(rangeSetupObjects.Item(0).addrIndex)
@@ -681,7 +681,7 @@ Partial Public Class MainForm
                     ' starting from the first member's arrayIndex, and all of them go into one
                     ' undo step.
                     For i = 0 To setupCanvasGroupingObjects.Item(grabGroupingFixtureIndex).Count() - 1
-                        obj.controlType = 4
+                        obj.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
                         obj.objectBuffer.Add(setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i))
                         obj.parameterBuffer.Add(setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i).arrayIndex)
                         obj.parameterBuffer.Add(setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i).addrIndex)

@@ -114,7 +114,7 @@ Partial Public Class MainForm
             fixtureSimulateFillColorList.Add(Color.White)
             fixtureSimulateFillColorAnotherList.Add(0)
 
-            tempUnRedoObject.controlType = 0
+            tempUnRedoObject.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_SET
             tempUnRedoObject.objectBuffer.Add(item)
             tempUnRedoObject.parameterBuffer.Add(setupCanvasObjects.Count - 1)
 
@@ -232,7 +232,7 @@ Partial Public Class MainForm
             ' uses entry 0 as the group's address.
             setupCanvasGroupingObjects.Add(groupList)
 
-            tempUnRedoObject.controlType = 0
+            tempUnRedoObject.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_SET
             tempUnRedoObject.objectBuffer.AddRange(itemList)
             ' The undo entry records the position of the last of the four objects.
             tempUnRedoObject.parameterBuffer.Add(setupCanvasObjects.Count - 1)
@@ -461,7 +461,7 @@ Partial Public Class MainForm
                 tempUnRedoObject = New UnRedoObject
                 If grabGroupingFixtureIndex = -1 Then
 
-                    tempUnRedoObject.controlType = 4
+                    tempUnRedoObject.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
                     tempUnRedoObject.objectBuffer.Add(tempObject)
                     tempUnRedoObject.parameterBuffer.Add(tempObject.arrayIndex)
 
@@ -476,7 +476,7 @@ Partial Public Class MainForm
                         setupCanvasObjects(patchGrabObject.arrayIndex).addrIndex = 0
                     End If
                 Else
-                    tempUnRedoObject.controlType = 4
+                    tempUnRedoObject.controlType = MAIN_UNREDO_CTRL_TYPE.FIXTURE_DMX_ADDR
                     For grabGroupingItemCount As Integer = 0 To setupCanvasGroupingObjects(grabGroupingFixtureIndex).Count - 1
                         setupCanvasObjects(setupCanvasGroupingObjects(grabGroupingFixtureIndex)(grabGroupingItemCount)).addrIndex = patchGrabObject.addrIndex + grabGroupingItemCount
                         ' Undo gets one triplet per member: array index, old address, new address.
