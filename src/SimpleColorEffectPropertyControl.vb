@@ -301,8 +301,8 @@ Public Class SimpleColorEffectPropertyControl
             With DataGridView
                 .UpdateCellValue(selectColumn, selectRow)
                 Try
-                    currentValue = DataGridView.Rows(selectRow).Cells(selectColumn).Value
-                    ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                    currentValue = If(IsDBNull(DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, DataGridView.Rows(selectRow).Cells(selectColumn).Value)
+                    ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                     If currentValue = "" Then currentValue = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                     If currentValue Is Nothing Then
                         errorflag = True

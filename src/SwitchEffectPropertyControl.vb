@@ -233,8 +233,8 @@ Public Class SwitchEffectPropertyControl
 
             Try
 
-                strHoldValue = DataGridView.Rows.Item(selectRow).Cells(selectColumn).Value
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                strHoldValue = If(IsDBNull(DataGridView.Rows.Item(selectRow).Cells(selectColumn).Value), Nothing, DataGridView.Rows.Item(selectRow).Cells(selectColumn).Value)
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If strHoldValue = "" Then strHoldValue = Nothing : DataGridView.Rows.Item(selectRow).Cells(selectColumn).Value = Nothing
                 If strHoldValue Is Nothing Then
                     bRollbackFlag = True
