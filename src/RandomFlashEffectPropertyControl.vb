@@ -218,7 +218,7 @@ Public Class RandomFlashEffectPropertyControl
                 Dim newVal As String
 
                 newVal = If(IsDBNull(Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value), Nothing, Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value)
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If newVal = "" Then newVal = Nothing : Me.DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
                 ' An emptied cell counts as an error and the old value is put back.
                 If newVal Is Nothing Then

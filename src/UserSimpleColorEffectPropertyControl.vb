@@ -243,7 +243,7 @@ Public Class UserSimpleColorEffectPropertyControl
             Try
                 ' An empty cell gives Nothing and goes straight to the restore path.
                 Dim strValue As String = TryCast(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
-                ' Mono reads an emptied cell as ""; it is taken as Nothing, as .NET gives it.
+                ' An emptied cell reads as DBNull on .NET and "" under Mono; both are taken as Nothing.
                 If strValue = "" Then strValue = Nothing : DataGridView.Rows(selectRow).Cells(selectColumn).Value = Nothing
 
                 If strValue Is Nothing Then

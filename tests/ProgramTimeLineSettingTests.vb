@@ -85,8 +85,8 @@ Public Class ProgramTimeLineSettingTests
     Private Shared Sub Edit(ed As ProgramTimeLineSetting, control As String, row As Integer, value As String)
         Dim grid As DataGridView = Member(Member(ed, control), "DataGridView")
         grid.CurrentCell = grid(1, row)
-        ' Mono raises CellEnter before the selection reaches the cell (being mended elsewhere);
-        ' raised again, the grid reads the row as on Windows.
+        ' Mono raises CellEnter before the selection reaches the cell; raised again, the grid reads
+        ' the row as on Windows.
         Raise(grid, "OnCellEnter", New DataGridViewCellEventArgs(1, row))
         grid(1, row).Value = value
         Raise(grid, "OnCellEndEdit", New DataGridViewCellEventArgs(1, row))
