@@ -1,255 +1,227 @@
-Partial Public Class ProgramTimeLine
-    Inherits UserControl
+Partial Public Class ProgramTimeLineSetting
+    Inherits System.Windows.Forms.Form
 
-    Private Sub graphAreaPanel_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles graphAreaPanel.MouseUp
-        Dim obj As Object
-        Dim range As Rectangle
-        Dim temp As Rectangle
-        Dim i As Integer
-        Dim j As Integer
-        Dim rstart As Integer
-        Dim rend As Integer
-        Dim fFadeValueChanged As Boolean
+    ''' <summary>
+    ''' Values are looked up by position.
+    ''' </summary>
+    Dim AnotherPickupLevelTables() As Integer = {20, 40, 60, 80, 100, 0}
+    ''' <summary>
+    ''' Pairs with SwPickupLevelStrTables by index: 255 is shown as "ON" and 0 as "OFF".
+    ''' </summary>
+    Dim SwPickupLevelTables() As Integer = {255, 0}
+    Dim SwPickupLevelStrTables() As String = {"ON", "OFF"}
 
-        fFadeValueChanged = False
-        ' A forced mouse-up is swallowed once. The flag is cleared and the method returns early,
-        ' so the timers, cursor clip, range and grab list are all left as they were.
-        If fForcingMouseUp Then
-            fForcingMouseUp = False
-            Exit Sub
-        End If
 
-        main.AutoScrollUpTimer.Enabled = False
-        main.AutoScrollDownTimer.Enabled = False
-        ' Rectangle.Empty lifts any cursor confinement, so the pointer can leave the panel again.
-        Cursor.Clip = Rectangle.Empty
-        Cursor.Current = Cursors.Default
+    Public programTimeLineColorObjectBackUp As New List(Of Object)
+    Public colorLoopListBackup As New List(Of List(Of Integer))
+    Public userEffectList As New List(Of Object)
+    Public userEffectCommands As New List(Of Integer)
+    Public userEffectParameters As New List(Of String)
+    Public userEffectAddObjectList As New List(Of Object)
 
-        If fDragging Then
-            rstart = Math.Min(rangeStart, rangeEnd)
-            rend = Math.Max(rangeStart, rangeEnd)
-            grabObjectsLength = 0
-            ' A value of -1 means no range was marked. The selection is skipped unless both ends
-            ' are set.
-            If rstart > -1 And rend > -1 Then
-                range = New Rectangle(rstart, 0, rend - rstart, 10)
-                For i = 0 To colorObjectList.Count - 1
-                    obj = colorObjectList.Item(i)
-                    ' An object is selected only if it lies wholly inside the range, with touching
-                    ' ends allowed. Both rectangles share the same vertical band, so only the time
-                    ' axis decides.
-                    temp = New Rectangle(obj.StartTime, 3, obj.EndTime - obj.StartTime, 6)
-                    If range.Contains(temp) Then
-                        ' Indices into colorObjectList are appended here. Nothing in this method
-                        ' clears the list first.
-                        rangeObjectList.Add(i)
-                    End If
-                    obj = Nothing
-                Next
+
+
+    Private UserEffectIndexList As New List(Of List(Of Integer))
+
+    Public undoList As New List(Of UnRedoObject)
+    Public redoList As New List(Of UnRedoObject)
+
+    ''' <summary>
+    ''' Builds the editor for one program timeline. It takes pgTl's effect and loop lists and keeps
+    ''' separate backup copies of both.
+    ''' </summary>
+    Public Sub New(ByVal _main As MainForm, ByVal patternId As Integer, ByVal pgTl As ProgramTimeLine)
+        ' この呼び出しはデザイナーで必要です。
+        InitializeComponent()
+        fCancel = False
+        timeline_start = _main.timeline_start
+        timeline_end = _main.timeline_end
+        timeline_len = _main.timeline_len
+        simulateCurrentColor = Color.Black
+        simulateCurrentAnother = 0
+        firstFadeColor = Color.Black
+        isSimulate = False
+        ' -1 means no library item is selected or grabbed and no canvas item is grabbed.
+        setupLibraryItemSelectIndex = -1
+        setupLibraryItemGrabIndex = -1
+        setupCanvasItemGrabIndex = -1
+        main = _main
+        myPatternId = patternId
+        programTimeLine.setMain(_main)
+        programTimeLine.setParrentObject(Me)
+        programTimeLine.setName(pgTl.myName)
+        programTimeLine.setId(pgTl.myId)
+
+        programTimeLine.createSimulateFixtures()
+
+        SimpleColorObjectPropertyControl.setParam(main, Me)
+        RandomFlashEffectPropertyControl.setParam(main, Me)
+        ColorFlashEffectPropertyControl.setParam(main, Me)
+        UserSimpleColorEffectBasePropertyControl.setParam(main, Me)
+        UserSimpleColorEffectPropertyControl.setParam(main, Me)
+        RainbowEffectPropertyControl.setParam(main, Me)
+        ChaseEffectPropertyControl.setParam(main, Me)
+        SwitchEffectPropertyControl.setParam(main, Me)
+        RandomEffectPropertyControl.setParam(main, Me)
+        WaveEffectPropertyControl.setParam(main, Me)
+
+        activeTimelineLabel.Text = "00:00:00.00"
+
+        ' The backups below are taken after these assignments, so they record the program as it
+        ' was loaded.
+        programTimeLine.colorObjectList = pgTl.colorObjectList
+        programTimeLine.colorLoopList = pgTl.colorLoopList
+
+        programTimeLine.setMs_width(2400)
+        programTimeLine.setNum_punc(10)
+        programTimeLine.Size = New Size(710 * main.windowWidthMag, 530 * main.windowHeightMag)
+        ' The timeline cannot be made smaller than its scaled starting size.
+        programTimeLine.MinimumSize = programTimeLine.Size
+        programTimeLine.Location = New Point(268 * main.windowWidthMag, 72 * main.windowHeightMag)
+        programTimeLine.setCtrlMode(2)
+        programTimeLine.nameLabel.Visible = False
+        groupNameLabel.Text = programTimeLine.myName
+        rightTimeMoveButton.Location = New Point(565 * main.windowWidthMag, 175 * main.windowHeightMag)
+        leftTimeMoveButton.Location = New Point(532 * main.windowWidthMag, 175 * main.windowHeightMag)
+
+        Dim tmp As Point
+        tmp = New Point(programTimeLine.Location)
+
+        ' Centres the simulation panel over the timeline's graph area, measured from the
+        ' timeline's form location plus the graph area's offset inside it.
+        simulationControlPanel.Location = New Point(tmp.X + programTimeLine.graphAreaPanel.Location.X + programTimeLine.graphAreaPanel.Width / 2 - simulationControlPanel.Width / 2, tmp.Y + programTimeLine.graphAreaPanel.Location.Y + programTimeLine.graphAreaPanel.Height / 2 - simulationControlPanel.Height / 2)
+        simulationControlPanel.updateTimeCode(0, main.time_punc)
+
+
+        grabColorPanel = New customPanel
+        grabColorPanel.Size = New Size(20 * main.windowWidthMag, 20 * main.windowHeightMag)
+        AddHandler grabColorPanel.Paint, AddressOf grabColorPanel_paint
+        grabColorPanel.Visible = False
+
+        grabItemPanel = New customPanel
+        AddHandler grabItemPanel.Paint, AddressOf grabItemPanel_paint
+        grabItemPanel.Visible = False
+
+        ' Adding the three controls inside Suspend/ResumeLayout gives a single layout pass.
+        Me.SuspendLayout()
+        Me.Controls.Add(programTimeLine)
+        Me.Controls.Add(grabColorPanel)
+        Me.Controls.Add(grabItemPanel)
+        Me.ResumeLayout()
+
+        ft = New Font("MS UI Gothic", 8)
+        ' Image.FromFile throws if palette.png is missing next to the executable, and the file
+        ' stays locked while palette_icon is alive.
+        palette_icon = Image.FromFile(IO.Path.Combine(Common.GetExePath(), "palette.png"))
+        ' The palette is scaled once to the select panel's current size. A later resize of that
+        ' panel does not redraw this bitmap.
+        palette_bmp = New Bitmap(simpleColorEffectSelectPanel.Width, simpleColorEffectSelectPanel.Height)
+        Dim a_g As Graphics = Graphics.FromImage(palette_bmp)
+        a_g.DrawImage(palette_icon, 0, 0, palette_bmp.Width, palette_bmp.Height)
+        a_g.Dispose()
+
+
+        TimePatternButton_7.Checked = True
+
+        userEffectSelectIndex = -1
+
+        programTimeLineColorObjectBackUp.Clear()
+        ' Each effect is rebuilt through its own type's constructor. An object whose type matches
+        ' no case is left out, so the backup can hold fewer items than colorObjectList.
+        For i As Integer = 0 To programTimeLine.colorObjectList.Count - 1
+            Dim tmp2 As Object = Nothing
+            Select Case Common.getEffectType(programTimeLine.colorObjectList(i))
+                Case EFFECT_TYPE.SIMPLE
+                    tmp2 = New SimpleColorEffect(CType(programTimeLine.colorObjectList(i), SimpleColorEffect))
+                Case EFFECT_TYPE.RANDOM_FLASH
+                    tmp2 = New RandomFlashEffect(CType(programTimeLine.colorObjectList(i), RandomFlashEffect))
+                Case EFFECT_TYPE.COLOR_FLASH
+                    tmp2 = New ColorFlashEffect(CType(programTimeLine.colorObjectList(i), ColorFlashEffect))
+                Case EFFECT_TYPE.USER_SIMPLE
+                    tmp2 = New UserSimpleColorEffect(CType(programTimeLine.colorObjectList(i), UserSimpleColorEffect))
+                Case EFFECT_TYPE.RAINBOW
+                    tmp2 = New RainbowEffect(CType(programTimeLine.colorObjectList(i), RainbowEffect))
+                Case EFFECT_TYPE.CHASE
+                    tmp2 = New ChaseEffect(CType(programTimeLine.colorObjectList(i), ChaseEffect))
+                Case EFFECT_TYPE.WAVE
+                    tmp2 = New WaveEffect(CType(programTimeLine.colorObjectList(i), WaveEffect))
+                Case EFFECT_TYPE.RANDOM
+                    tmp2 = New RandomEffect(CType(programTimeLine.colorObjectList(i), RandomEffect))
+            End Select
+            If Not tmp2 Is Nothing Then
+                programTimeLineColorObjectBackUp.Add(tmp2)
             End If
-        End If
-        fDragging = False
-        rangeStart = -1
-        rangeEnd = -1
+        Next
 
-        If grabObjectIdList.Count > 0 Then
-            If fChangeObjectLength Then
-                ' This loop is bounded by the fade list but also indexes grabObjectIdList with the
-                ' same i, so the two lists must stay parallel and of equal length.
-                For i = 0 To grabObjectFadePercentageList.Count - 1
-                    obj = colorObjectList.Item(grabObjectIdList.Item(i))
-                    If getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.CHASE Then
-                        obj.updateFadeTime()
-                    Else
-                        ' The fade is kept as a percentage of Duration. For example, Duration 2000
-                        ' at 25 gives FadeInTime 500. A stored percentage of 0 leaves the fade as
-                        ' it is.
-                        If grabObjectFadePercentageList.Item(i) > 0 AndAlso (getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.SIMPLE Or getEffectType(colorObjectList.Item(grabObjectIdList.Item(i))) = EFFECT_TYPE.USER_SIMPLE) Then
-                            'fadeinにアクセスすると自動計算されるので、durationを変更する前にフェード率をかけておく
-                            obj.FadeInTime = (obj.Duration / 100) * grabObjectFadePercentageList.Item(i)
-                        End If
-                    End If
-                    obj = Nothing
-                Next
-                fChangeObjectLength = False
+        userEffectList.Clear()
+        ' Only the user effects registered for this timeline's group type are copied, each into a
+        ' new base object.
+        For i As Integer = 0 To main.userEffectList(programTimeLine.groupType).Count - 1
+            Dim userEffect As Object = Nothing
+            userEffect = New UserSimpleColorEffectBase(main.userEffectList(programTimeLine.groupType)(i))
+            userEffectList.Add(userEffect)
+        Next
+
+        userEffectCommands.Clear()
+        userEffectParameters.Clear()
+        userEffectAddObjectList.Clear()
+
+
+        colorLoopListBackup.Clear()
+
+        Dim tmp_coloLoopList As New List(Of Integer)
+        ' Each inner list is copied element by element, so later edits to colorLoopList leave this
+        ' backup unchanged. Empty inner lists are skipped, so a backup index need not match the
+        ' same index in colorLoopList.
+        For i As Integer = 0 To programTimeLine.colorLoopList.Count - 1
+            tmp_coloLoopList = New List(Of Integer)
+            For k As Integer = 0 To programTimeLine.colorLoopList(i).Count - 1
+                tmp_coloLoopList.Add(programTimeLine.colorLoopList(i)(k))
+            Next
+            If tmp_coloLoopList.Count > 0 Then
+                colorLoopListBackup.Add(tmp_coloLoopList)
             End If
+        Next
 
-            ' parameterBuffer holds 7 slots per grabbed object, starting at j. The old start, end
-            ' and fade are at j+1, j+3 and j+5, and the new values go to j+2, j+4 and j+6. For the
-            ' second object, j is 7, so its old start is at 8 and its new start at 9.
-            j = 0
-            For i = 0 To grabObjectIdList.Count - 1
-                obj = colorObjectList.Item(grabObjectIdList.Item(i))
-                ' The scan stops at the first difference. Any change to start, end or fade sets
-                ' the flag, not only a fade change.
-                If obj.StartTime <> mouseHistoryObject.parameterBuffer.Item(j + 1) Then
-                    fFadeValueChanged = True
-                    Exit For
-                End If
-                If obj.EndTime <> mouseHistoryObject.parameterBuffer.Item(j + 3) Then
-                    fFadeValueChanged = True
-                    Exit For
-                End If
-                If obj.FadeInTime <> mouseHistoryObject.parameterBuffer.Item(j + 5) Then
-                    fFadeValueChanged = True
-                    Exit For
-                End If
-                obj = Nothing
-                j = j + 7
-            Next
+        ' Runs after userEffectList is filled and the command and parameter lists are emptied, so
+        ' it sees the loaded state.
+        updateUserEffectPanelSize()
+        updateUserEffectParameter(False)
 
-            ' An undo entry is recorded only when something actually moved. A plain click adds
-            ' nothing to the history.
-            If fFadeValueChanged Then
-                j = 0
-                For i = 0 To grabObjectIdList.Count - 1
-                    mouseHistoryObject.parameterBuffer(j + 2) = colorObjectList.Item(grabObjectIdList.Item(i)).StartTime
-                    mouseHistoryObject.parameterBuffer(j + 4) = colorObjectList.Item(grabObjectIdList.Item(i)).EndTime
-                    mouseHistoryObject.parameterBuffer(j + 6) = colorObjectList.Item(grabObjectIdList.Item(i)).FadeInTime
-                    j = j + 7
-                Next
-                ' The property view can show only one object, so a multi-object grab clears it
-                ' instead.
-                If grabObjectIdList.Count = 1 Then
-                    setObjectProperty(colorObjectList.Item(grabObjectIdList.Item(0)), Me, grabObjectIdList.Item(0))
+        ''チェイスエフェクトの数
+        chaseEffectNum = 0
 
-                Else
-                    Call clearObjectProperty()
-                End If
+        simulationControlPanel.setLoopEnabled(True)
 
-                parrent.addUndoObject(mouseHistoryObject)
-            End If
-        End If
-        ' The grab list is emptied whether or not an undo entry was recorded.
-        grabObjectIdList.Clear()
-        If rangeStart = rangeEnd Then
-            rangeStart = -1
-            rangeEnd = -1
+        programTimeLine.updatePanelSize()
+
+
+        ' Index 2 is removed before index 1 because removing 1 first would shift the later tab
+        ' down and the wrong tab would go.
+        If Common.getPaletteType(programTimeLine.groupType) = PALETTE_TYPE.SW Then
+            'パレットが一色しか登録できないグループ
+            PatternSubTabCtrl.TabPages.RemoveAt(2)
+            PatternSubTabCtrl.TabPages.RemoveAt(1)
+
+        ElseIf Common.getPaletteType(programTimeLine.groupType) = PALETTE_TYPE.ONE Then
+            'パレットが複数登録できないエフェクト
+            RandomFlashSelectPanel.Visible = False
+            RainbowSelectPanel.Visible = False
+            ' With the random flash and rainbow panels hidden, the remaining panels are moved to
+            ' close the gaps. These positions are not multiplied by the window magnification,
+            ' unlike the other locations here.
+            ColorFlashSelectPanel.Location = New Point(10, 7)
+            ChaseSelectPanel.Location = New Point(87, 7)
+
         End If
 
+        ' Shows the simulation start state, black with 0, as set at the top of the constructor.
+        setSimulateColor(simulateCurrentColor, simulateCurrentAnother)
 
-        ' The context menu is reattached on every mouse-up that gets this far.
-        graphAreaPanel.ContextMenuStrip = graphAreaPanelContextMenuStrip
-        Call main.resetProgramPanelOutGrabObjectParam()
-        Call updateColorObjectFadeParameter(False)
-        Call refreshView()
-    End Sub
-
-    Private Sub graphAreaBasePanel_Paint(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles graphAreaBasePanel.Paint
-        Dim g As Graphics
-        Dim timeString As String
-        Dim i As Integer
-        Dim boxRegion(2) As PointF
-        Dim circleTimeString() As String
-        Dim boxHeight As Integer
-        Dim boxWidth As Integer
-        Dim measureFont As Font
-        g = e.Graphics
-        measureFont = New Font("MS UI Gothic", 12)
-        boxRegion(0) = New PointF(0, 0)
-        boxRegion(1) = New PointF(0, 0)
-        boxRegion(2) = New PointF(0, 0)
-        Dim normalFont = New Font("MS UI Gothic", 14)
-
-        timeString = ""
-
-        ' The background is filled first so the labels and arrows draw over it.
-        g.FillRectangle(Brushes.LightGray, New Rectangle(0, 0, graphAreaBasePanel.Width, graphAreaBasePanel.Height))
-
-        If ctrlMode = 1 Then
-            ' The label reads as end/start, where the end is start + circleTime.
-            timeString = timeCodeIntegerToString(getCircleStartTime() + circleTime, main.time_punc, "H:m:s", False)
-            timeString = timeString + "/"
-            timeString = timeString + timeCodeIntegerToString(getCircleStartTime(), main.time_punc, "H:m:s", False)
-            boxWidth = g.MeasureString(timeString, measureFont).Width
-            ' This centres the text. For a 400 px panel and 120 px text, x = 200 - 60 = 140.
-            g.DrawString(timeString, measureFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - boxWidth / 2, 0))
-
-            timeString = ""
-            circleTimeString = getUnitsTimeCodeString(getCircleStartTime() + (circleTime >> 1), main.time_punc, True, "H:m:s:f")
-            For i = 0 To circleTimeString.Count - 1
-                timeString = timeString + circleTimeString(i)
-            Next
-            boxWidth = g.MeasureString(timeString, measureFont).Width
-            g.DrawString(timeString, measureFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - (boxWidth >> 1), graphAreaBasePanel.Height - measureFont.Height))
+        updateProjectEffectNumLabel()
+        updateLoopSettingLabel()
 
 
-        ElseIf ctrlMode = 2 Then
-            Dim p As New Pen(Color.Black, 5)
-            g.DrawLine(p, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2), New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)))
-            g.DrawLine(p, New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * main.windowHeightMag)), New Point(graphAreaBasePanel.Width / 2 - 40 * main.windowWidthMag, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 60 * main.windowHeightMag)))
-            p.Dispose()
-
-            '矢印
-            boxRegion(0).X = (graphAreaBasePanel.Width >> 1) - 7
-            boxRegion(0).Y = (graphAreaBasePanel.Height >> 1) + (graphAreaPanel.Height >> 1) + 12
-            boxRegion(1).X = boxRegion(0).X + 15
-            boxRegion(1).Y = boxRegion(0).Y
-            boxRegion(2).X = graphAreaBasePanel.Width >> 1
-            boxRegion(2).Y = (graphAreaBasePanel.Height >> 1) + (graphAreaPanel.Height >> 1)
-            ' Each triangle's apex touches the edge of graphAreaPanel, so the arrows point inward
-            ' at the circle. This one sits below it, and the next two sit 15 px outside the right
-            ' and left edges.
-            g.FillPolygon(Brushes.Black, boxRegion)
-            boxRegion(0).X = (graphAreaBasePanel.Width >> 1) + (graphAreaPanel.Width >> 1)
-            boxRegion(0).Y = (graphAreaBasePanel.Height >> 1)
-            boxRegion(1).X = boxRegion(0).X + 15
-            boxRegion(1).Y = boxRegion(0).Y - 6
-            boxRegion(2).X = boxRegion(1).X
-            boxRegion(2).Y = boxRegion(1).Y + 12
-            g.FillPolygon(Brushes.Black, boxRegion)
-            boxRegion(0).X = (graphAreaBasePanel.Width >> 1) - (graphAreaPanel.Width >> 1)
-            boxRegion(0).Y = (graphAreaBasePanel.Height >> 1)
-            boxRegion(1).X = boxRegion(0).X - 15
-            boxRegion(1).Y = boxRegion(0).Y + 6
-            boxRegion(2).X = boxRegion(1).X
-            boxRegion(2).Y = boxRegion(1).Y - 12
-            g.FillPolygon(Brushes.Black, boxRegion)
-
-            '時間
-            timeString = timeCodeIntegerToString(getCircleStartTime() + circleTime, main.time_punc, "H:m:s" + If(circleTime = 30, ".f", ""), False)
-            boxWidth = g.MeasureString(timeString, normalFont).Width
-            ' The end label finishes 25*mag left of centre and the start label begins 5*mag left
-            ' of it, so the two sit side by side at the top.
-            g.DrawString(timeString, normalFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - (25 * main.windowWidthMag + boxWidth), (graphAreaBasePanel.Height >> 1) - (graphAreaPanel.Height >> 1) - 50 * main.windowHeightMag))
-
-            timeString = timeCodeIntegerToString(getCircleStartTime(), main.time_punc, "H:m:s" + If(circleTime = 30, ".f", ""), False)
-            boxWidth = g.MeasureString(timeString, normalFont).Width
-            g.DrawString(timeString, normalFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - (5 * main.windowWidthMag), (graphAreaBasePanel.Height >> 1) - (graphAreaPanel.Height >> 1) - 50 * main.windowHeightMag))
-
-            timeString = timeCodeIntegerToString(getCircleStartTime() + (circleTime / 4), main.time_punc, "H:m:s" + If(circleTime = 30, ".f", ""), False)
-            ' Each ":" part is drawn on its own line, stacked and centred on the panel's middle.
-            ' For 3 parts with a font height of 19, boxHeight = 66, so the first line starts 33 px
-            ' above the middle.
-            circleTimeString = timeString.Split(":")
-            boxHeight = (normalFont.Height + 3) * circleTimeString.Count
-            For i = 0 To circleTimeString.Count - 1
-                If i = 0 Then
-                    circleTimeString(i) = " " + circleTimeString(i)
-                Else
-                    circleTimeString(i) = ":" + circleTimeString(i)
-                End If
-                g.DrawString(circleTimeString(i), normalFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) + (graphAreaPanel.Width >> 1) + 15, (graphAreaBasePanel.Height >> 1) - (boxHeight >> 1) + (normalFont.Height + 3) * i))
-            Next
-
-            timeString = timeCodeIntegerToString(getCircleStartTime() + (circleTime >> 1), main.time_punc, "H:m:s" + If(circleTime = 30, ".f", ""), False)
-            boxWidth = g.MeasureString(timeString, normalFont).Width
-            g.DrawString(timeString, normalFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - (boxWidth >> 1), (graphAreaBasePanel.Height >> 1) + (graphAreaPanel.Height >> 1) + 12))
-
-            timeString = timeCodeIntegerToString(getCircleStartTime() + (circleTime / 4) * 3, main.time_punc, "H:m:s" + If(circleTime = 30, ".f", ""), False)
-            boxHeight = (normalFont.Height + 3) * circleTimeString.Count
-            circleTimeString = timeString.Split(":")
-            For i = 0 To circleTimeString.Count - 1
-                If i = 0 Then
-                    circleTimeString(i) = " " + circleTimeString(i)
-                Else
-                    circleTimeString(i) = ":" + circleTimeString(i)
-                End If
-                g.DrawString(circleTimeString(i), normalFont, Brushes.Black, New PointF((graphAreaBasePanel.Width >> 1) - (graphAreaPanel.Width >> 1) - 15 - 25, (graphAreaBasePanel.Height >> 1) - (boxHeight >> 1) + (normalFont.Height + 3) * i))
-            Next
-        End If
-        measureFont.Dispose()
-        normalFont.Dispose()
     End Sub
 
 End Class
