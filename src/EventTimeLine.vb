@@ -325,7 +325,7 @@ Partial Public Class EventTimeLine
             Dim nearIndex As Integer = 0
             'ループ情報内で欠損しているオブジェクトを補充
             For i As Integer = eventLoopList(e).Count - 2 To 0 Step -1
-                If i + 1 < eventLoopList(e).Count AndAlso eventLoopList(e)(i) + 1 <> eventLoopList(e)(i + 1) Then
+                If eventLoopList(e)(i) + 1 <> eventLoopList(e)(i + 1) Then
                     nearIndex = eventLoopList(e)(i + 1)
                     diffNum = 0
                     Do

@@ -156,7 +156,7 @@ Partial Public Class ProgramTimeLine
             xProduct = 0
             tempxProduct = 0
             For x As Integer = colorLoopList(y).Count - 2 To 0 Step -1
-                If x + 1 < colorLoopList(y).Count AndAlso colorLoopList(y)(x) + 1 <> colorLoopList(y)(x + 1) Then
+                If colorLoopList(y)(x) + 1 <> colorLoopList(y)(x + 1) Then
                     tempxProduct = colorLoopList(y)(x + 1)
                     xProduct = 0
                     Do

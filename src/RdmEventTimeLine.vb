@@ -285,15 +285,13 @@ Public Class RdmEventTimeLine
             tempNum = 0 : firstNum = 0
 
             For j As Integer = Me.eventLoopList(i).Count - 2 To 0 Step -1
-                If j + 1 < Me.eventLoopList(i).Count Then
-                    If Me.eventLoopList(i)(j) + 1 <> Me.eventLoopList(i)(j + 1) Then
-                        firstNum = Me.eventLoopList(i)(j + 1)
-                        tempNum = 0
-                        Do
-                            Me.eventLoopList(i).Insert(j + 1 + tempNum, Me.eventLoopList(i)(j) + (1 + tempNum))
-                            tempNum += 1
-                        Loop Until Me.eventLoopList(i)(j + 1) + tempNum >= firstNum
-                    End If
+                If Me.eventLoopList(i)(j) + 1 <> Me.eventLoopList(i)(j + 1) Then
+                    firstNum = Me.eventLoopList(i)(j + 1)
+                    tempNum = 0
+                    Do
+                        Me.eventLoopList(i).Insert(j + 1 + tempNum, Me.eventLoopList(i)(j) + (1 + tempNum))
+                        tempNum += 1
+                    Loop Until Me.eventLoopList(i)(j + 1) + tempNum >= firstNum
                 End If
             Next
 
