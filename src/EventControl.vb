@@ -584,9 +584,9 @@ Public Class EventControl
 
     ''' <summary>
     ''' Drop handler for a program dragged from the program panel. The object starts at the scroll
-    ''' value times time_punc plus the step under the cursor: Value 3, time_punc 10 and step 7 give
-    ''' 37. It ends one duration later. isGrabProgram is always cleared. If the cursor has left the
-    ''' row, nothing is placed.
+    ''' value times a quarter circle plus the step under the cursor: Value 3, circle 40 and step 7
+    ''' give 37. It ends one duration later. isGrabProgram is always cleared. If the cursor has
+    ''' left the row, nothing is placed.
     ''' </summary>
     Public Sub addEventTimeLineObject()
         If Me.isGrabProgram = False Or Me.indexOfTimeLineList = -1 Then
@@ -604,7 +604,7 @@ Public Class EventControl
         Dim pp As Point = evl.eventTimeLineGraphObject.PointToClient(System.Windows.Forms.Cursor.Position)
         Dim r As Rectangle = New Rectangle(0, 0, evl.eventTimeLineGraphObject.Width, evl.eventTimeLineGraphObject.Height)
 
-        index = CInt(Me.graphScrollBar.Value * Me.time_punc + Me.indexOfTimeLine)
+        index = CInt(Me.graphScrollBar.Value * (Me.viewMainProgramTimeLine.getCircleTime() / 4) + Me.indexOfTimeLine)
         If r.Contains(pp) Then
             makeDuration = Me.main.getProgramTimeLineDuration(Me.grabProgramIndex)
             makeTitle = Me.main.programTimeLineNameList(Me.grabProgramIndex)
@@ -1389,9 +1389,10 @@ Public Class EventControl
         Me.fSimulateUpdate = True
 
         ' If the counter is outside the visible circle, the view jumps to the step that holds it.
-        ' For example, counter 7000 with circle 2400 gives 7000 \ 600 = 11.
+        ' For example, counter 7000 with circle 2400 gives 7000 \ 600 = 11. In the last circle of
+        ' the day the view stops at Maximum.
         If Me.simulateTotalCounter < viewMainProgramTimeLine.getCircleStartTime Or Me.simulateTotalCounter > (Me.graphScrollBar.Value + 4) * (Me.viewMainProgramTimeLine.getCircleTime / 4) Then
-            Me.graphScrollBar.Value = CInt(Me.simulateTotalCounter \ CLng(Me.viewMainProgramTimeLine.getCircleTime / 4))
+            Me.graphScrollBar.Value = System.Math.Min(Me.graphScrollBar.Maximum, CInt(Me.simulateTotalCounter \ CLng(Me.viewMainProgramTimeLine.getCircleTime / 4)))
         End If
 
         Me.viewMainProgramTimeLine.setGraphScrollBarValue(Me.graphScrollBar.Value, Me.graphScrollBar.Maximum)
@@ -1623,8 +1624,14 @@ Public Class EventControl
                             If readData(1) = &H0 Then
                                 'Applicationに戻りGROUPデータ転送を行う
                                 mode = mode + 1
+                                readEnableErrorCount = 0
                             Else
                                 '機器からNGが帰ってきた場合
+                                readEnableErrorCount = readEnableErrorCount + 1
+                                If readEnableErrorCount > 200 Then
+                                    timeOut = True
+                                    Exit While
+                                End If
                             End If
                         ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
                             ' Ether polling pattern shared by states 2, 5, 7, 10, 14, 17, 19, 22,
@@ -1684,6 +1691,13 @@ Public Class EventControl
                                     mode = mode + 1
                                 Else
                                     mode = mode - 1
+                                End If
+                                readEnableErrorCount = 0
+                            Else
+                                readEnableErrorCount = readEnableErrorCount + 1
+                                If readEnableErrorCount > 200 Then
+                                    timeOut = True
+                                    Exit While
                                 End If
                             End If
                         ElseIf main.connectType = Def.CONNECT_TYPE.LAN Then
@@ -2085,8 +2099,9 @@ Public Class EventControl
                         End If
                     Case 18
                         waveEffectCount = 0
-                        For i = 0 To Me.eventTimeLineList(Me.simulateSceneId).primaryObjectList.Count - 1
-                            programIndex = CInt(Me.eventTimeLineList(Me.simulateSceneId).primaryObjectList(i).Index)
+                        ' The programs of state 15, each once, so the count matches waveEffectNum.
+                        For i = 0 To waveProgramList.Count - 1
+                            programIndex = waveProgramList(i)
                             'プログラムタイムライン毎にイベントを配置
                             Dim j, k As Integer
                             For j = 0 To Me.main.programTimeLineListBase(programIndex).Count - 1
@@ -2279,8 +2294,8 @@ Public Class EventControl
                         End If
                     Case 23
                         randomEffectCount = 0
-                        For i = 0 To Me.eventTimeLineList(Me.simulateSceneId).primaryObjectList.Count - 1
-                            programIndex = CInt(Me.eventTimeLineList(Me.simulateSceneId).primaryObjectList(i).Index)
+                        For i = 0 To waveProgramList.Count - 1
+                            programIndex = waveProgramList(i)
                             'プログラムタイムライン毎にイベントを配置
                             Dim j, k As Integer
                             For j = 0 To Me.main.programTimeLineListBase(programIndex).Count - 1
@@ -2790,20 +2805,20 @@ Public Class EventControl
         'スタートタイムがかぶる出力をバッティングとして処理する為作成
         Dim conflictList As List(Of Integer) = New List(Of Integer)
         ' Each entry not yet dropped drops any later entry whose rectangle lies inside its own.
-        ' The rectangle width is the end minute, not the length, so the tested span runs from
-        ' start to start plus end. An entry that is already dropped cannot drop others.
+        ' The rectangle runs from the start minute over the scene's length. An entry that is
+        ' already dropped cannot drop others.
         For i = 0 To output.Count - 1
             If Not (conflictList.IndexOf(output.Item(i)) <> -1) Then
                 st0 = (Me.eventTimeLineList(output.Item(i)).startTimeHour * 60) + Me.eventTimeLineList(output.Item(i)).startTimeMin
                 ed = st0 + (Me.eventTimeLineList(output.Item(i)).endTimeHour * 60) + Me.eventTimeLineList(output.Item(i)).endTimeMin
                 Dim rec, rec2 As Rectangle
-                rec = New Rectangle(st0, 0, ed, 1)
+                rec = New Rectangle(st0, 0, ed - st0, 1)
                 For j = i To output.Count - 1
                     If i <> j Then
                         If Not (conflictList.IndexOf(output.Item(j)) <> -1) Then
                             st1 = (Me.eventTimeLineList(output.Item(j)).startTimeHour * 60) + Me.eventTimeLineList(output.Item(j)).startTimeMin
                             ed = st1 + (Me.eventTimeLineList(output.Item(j)).endTimeHour * 60) + Me.eventTimeLineList(output.Item(j)).endTimeMin
-                            rec2 = New Rectangle(st1, 0, ed, 1)
+                            rec2 = New Rectangle(st1, 0, ed - st1, 1)
                             If Not ((rec.Contains(rec2)) Or (rec.Equals(rec2))) Then
                                 Continue For
                             End If

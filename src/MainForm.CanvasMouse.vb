@@ -685,9 +685,10 @@ Partial Public Class MainForm
                         obj.objectBuffer.Add(setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i))
                         obj.parameterBuffer.Add(setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i).arrayIndex)
                         obj.parameterBuffer.Add(setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i).addrIndex)
-                        obj.parameterBuffer.Add(addrIndex)
+                        obj.parameterBuffer.Add(addrIndex + i)
                         setupCanvasObjects.Item(rangeSetupObjects.Item(0).arrayIndex + i).addrIndex = addrIndex + i
                     Next
+                    Call addUndoObject(obj)
                 End If
                 Call rangeSetupObjects.Clear()
                 Call rangeSetupObjectBeforeCoords.Clear()

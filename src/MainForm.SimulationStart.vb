@@ -88,13 +88,20 @@ Partial Public Class MainForm
                         startTimeoutTimer()
                         status += 1
                     Case 2
-                        ' Over USB this step repeats until byte 1 reads 0 or the connection check
-                        ' below sees the device is gone.
+                        ' Over USB this step repeats until byte 1 reads 0, for up to 200 not-ready
+                        ' reads, or until the connection check below sees the device is gone.
                         If connectType = CONNECT_TYPE.USB Then
                             ReDim readData(5)
                             myWinUsbDevice.Do_Control_Read_Transfer(readData, 1, 0, 0, readData.Length)
                             If readData(1) = 0 Then
                                 status += 1
+                                retryCnt = 0
+                            Else
+                                retryCnt += 1
+                                If retryCnt > 200 Then
+                                    isError = True
+                                    Exit Do
+                                End If
                             End If
                         ElseIf connectType = CONNECT_TYPE.LAN Then
                             updateEtherReceiveData()
@@ -159,6 +166,13 @@ Partial Public Class MainForm
                                     status += 1
                                 Else
                                     status -= 1
+                                End If
+                                retryCnt = 0
+                            Else
+                                retryCnt += 1
+                                If retryCnt > 200 Then
+                                    isError = True
+                                    Exit Do
                                 End If
                             End If
                         ElseIf connectType = CONNECT_TYPE.LAN Then

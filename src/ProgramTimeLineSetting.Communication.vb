@@ -187,9 +187,19 @@ Partial Public Class ProgramTimeLineSetting
                             ' ReDim gives a fresh six-element buffer for each poll.
                             ReDim readData(5)
                             main.sendReadTransfer(readData, 1, 0, 0, CType(readData.Length, UInt16))
-                            ' Until byte 1 reads zero, this step simply repeats on the next pass.
+                            ' Until byte 1 reads zero, this step repeats on the next pass, up to
+                            ' 200 times.
                             If readData(1) = 0 Then
                                 step_index = step_index + 1
+                                sleepCount = 0
+                            Else
+                                sleepCount = sleepCount + 1
+                                If (sleepCount > 200) Then
+                                    errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
+                                    Exit Do
+                                End If
                             End If
 
                         ElseIf main.connectType = 1 Then
@@ -269,7 +279,15 @@ Partial Public Class ProgramTimeLineSetting
                                 Else
                                     step_index = step_index - 1
                                 End If
-
+                                sleepCount = 0
+                            Else
+                                sleepCount = sleepCount + 1
+                                If (sleepCount > 200) Then
+                                    errorCheck = True
+                                    ConnectErrorMessage = "シミュレート開始通信に失敗しました。"
+                                    fSimulateStartNoError = False
+                                    Exit Do
+                                End If
                             End If
 
                         ElseIf main.connectType = 1 Then

@@ -1370,7 +1370,7 @@ Public Class WaveEffectPropertyControl
 
     Private Sub DataGridView_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGridView.SelectionChanged
         ' A name cell cannot stay current, so clicking a property name clears the current cell.
-        If DataGridView.CurrentCell.ColumnIndex = 0 Then
+        If DataGridView.CurrentCell IsNot Nothing AndAlso DataGridView.CurrentCell.ColumnIndex = 0 Then
             DataGridView.CurrentCell = Nothing
         End If
     End Sub

@@ -121,6 +121,66 @@ Public Class ControllerConnectionTests
         End Using
     End Sub
 
+    ' Checks the scene's only row and plays it, as the scene tab's play button does; returns the dialogs.
+    Private Shared Function PlayScene(main As MainForm) As List(Of String)
+        Dim ec As EventControl = Member(main, "EventControl")
+        DirectCast(Member(ec.eventTimeLineList(0), "selectCheckBox"), CheckBox).Checked = True
+        Dim worker As ComponentModel.BackgroundWorker = Member(ec, "backgroundWorker")
+        Return AnswerDialogs(Sub()
+                                 Raise(Member(Member(ec, "SimulationControlPanel"), "playButton"), "OnClick", EventArgs.Empty)
+                                 Pump(Function() Not worker.IsBusy, 120)
+                             End Sub)
+    End Function
+
+    <Fact>
+    Public Sub SceneWithAPatternPlacedTwiceSendsTheWaveAndRandomOfEveryPattern()
+        Using main = Connected(False)
+            Dim g = AddGroupOfFixtures(main, 0, 3)
+            main.addNewProgramList(True)
+            Dim waves = {New WaveEffect(0, 500) With {.MoveColor = Color.Red}, New WaveEffect(0, 500) With {.MoveColor = Color.Blue}}
+            Dim randoms = {New RandomEffect(600, 900) With {.BaseColor = Color.Red}, New RandomEffect(600, 900) With {.BaseColor = Color.Blue}}
+            For p = 0 To 1
+                main.programTimeLineListBase(p)(g).colorObjectList.AddRange({waves(p), randoms(p)})
+            Next
+            ' Pattern 1, pattern 1 again, then pattern 2.
+            Dim scene = DirectCast(Member(main, "EventControl"), EventControl).eventTimeLineList(0)
+            For Each placed In {({0, 0}), ({1000, 0}), ({2000, 1})}
+                Assert.Equal(0, scene.addEventObject(New EventObject(placed(0), placed(0) + 900, "P", placed(1)), False))
+            Next
+
+            PlayScene(main)
+
+            Assert.Equal(waves(1).EffectData.ToArray(), Stored("sim", "SW_2.bin"))
+            Assert.Equal(randoms(1).EffectData.ToArray(), Stored("sim", "SM_2.bin"))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub ControllerNotReadyForTheGroupsFailsTheSimulationStart(scene As Boolean)
+        Using main = Connected(False)
+            For k = 0 To 99
+                AddGroupOfFixtures(main, 3 * k)
+            Next
+            main.programTimeLineListBase(0)(0).colorObjectList.Add(New SimpleColorEffect(0, 500))
+            DirectCast(Member(main, "EventControl"), EventControl).eventTimeLineList(0).addEventObject(New EventObject(0, 500, "P", 0), False)
+            ' The controller stops answering ready once the first group has reached it.
+            Dim watcher As New Threading.Thread(Sub()
+                                                    While Not File.Exists(Path.Combine(controllerDir, "sim", "GS_1.bin"))
+                                                        Threading.Thread.Sleep(1)
+                                                    End While
+                                                    ControllerModel.NotReady = True
+                                                End Sub) With {.IsBackground = True}
+            watcher.Start()
+
+            Dim seen = If(scene, PlayScene(main), Job(main, "backgroundWorker", Sub() Raise(Member(Member(main, "SimulationControlPanel"), "playButton"), "OnClick", EventArgs.Empty)))
+
+            Assert.True(ControllerModel.NotReady)
+            Assert.Contains("シミュレート開始通信に失敗しました。", seen.Last())
+        End Using
+    End Sub
+
     <Theory>
     <InlineData(False)>
     <InlineData(True)>

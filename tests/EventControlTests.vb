@@ -1,6 +1,7 @@
 ' EventControl, the scene tab: the day's base time (DayAcrossSettingWindow) changes only when every
 ' scene still fits the day, a scene loop takes in the objects put between its members after the
-' sort, and the scene rows are laid out to the canvas and painted.
+' sort, a timed scene inside another is left out, play from the day's last circle shows it, and the
+' scene rows are laid out to the canvas and painted.
 Public Class EventControlTests
 
     Private Shared Function Time(s As String) As Integer
@@ -74,6 +75,44 @@ Public Class EventControlTests
             scene.sortEventObjectList()
 
             Assert.Equal({0, 1, 2, 3, 4, 5, 6}, scene.eventLoopList.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TimedSceneInsideAnEarlierOneOnTheSameDayIsLeftOut()
+        Using main = LoadedMain()
+            Dim ec As EventControl = Member(main, "EventControl")
+            ec.addNewEventTimeLine()
+            ' On 5 May: 01:00 for two hours, and 02:00 for half an hour, inside the first.
+            For Each s In {({0, 1, 2, 0}), ({1, 2, 0, 30})}
+                With ec.eventTimeLineList(s(0))
+                    .fUseCalender = True
+                    .fUseTimeControl = True
+                    .startMonth = 4 : .endMonth = 4
+                    .startDay = 4 : .endDay = 4
+                    .startTimeHour = s(1) : .startTimeMin = 0
+                    .endTimeHour = s(2) : .endTimeMin = s(3)
+                End With
+            Next
+
+            Assert.Equal({0}, ec.findTimeEventList(0, New Date(2024, 5, 5)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlayFromTheLastCircleOfTheDayShowsThatCircle()
+        Using main = LoadedMain()
+            main.alwaysSimulate = False
+            Dim ec As EventControl = Member(main, "EventControl")
+            Dim scene = ec.eventTimeLineList(0)
+            Assert.Equal(0, scene.addEventObject(New EventObject(0, 100, "NEW PATTERN", 0), False))
+            DirectCast(Member(scene, "selectCheckBox"), CheckBox).Checked = True
+            ec.simulateTotalCounter = CInt(Member(ec, "timeline_end")) - 10
+
+            Raise(Member(Member(ec, "SimulationControlPanel"), "playButton"), "OnClick", EventArgs.Empty)
+
+            Dim bar As ScrollBar = Member(ec, "graphScrollBar")
+            Assert.Equal(bar.Maximum, bar.Value)
         End Using
     End Sub
 

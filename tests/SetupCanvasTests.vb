@@ -1,7 +1,8 @@
 ' MainForm's setup tab and patch, through their own controls and mouse events: the library's
 ' fixtures dragged onto the canvas, moved, range-selected and deleted, their colour offset set from the
 ' context menu, the template image moved, auto patch, the selected fixture lit on the stand-in
-' controller (USB), the patch tab's tooltip, and the area page's areas in the export.
+' controller (USB), the patch tab's tooltip, a grouping dropped on the patch map, and the area page's
+' areas in the export.
 Public Class SetupCanvasTests
     Inherits ControllerTestBase
 
@@ -167,6 +168,30 @@ Public Class SetupCanvasTests
             Mouse(canvas, "OnMouseMove", CInt(105 * scale), CInt(105 * scale))
 
             Assert.Contains("dmx univ:2" & vbCrLf & "dmx addr:1" & vbCrLf, DirectCast(Member(main, "itemCanvasToolTip"), ToolTip).GetToolTip(canvas))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PatchMap_GroupingDroppedOnACellTakesConsecutiveAddressesAndUndoRedoKeepsThem()
+        Using main = LoadedMain()
+            Dim scale As Double = Member(main, "setupDrawingScale")
+            ' A grouping of four one-channel fixtures in a row, as the library's grouping item puts it.
+            Dim members = Enumerable.Range(0, 4).Select(Function(k) AddFixture(main, 100 + 40 * k, 100)).ToList()
+            members.ForEach(Sub(m) m.itemId = 4)
+            main.setupCanvasGroupingObjects.Add(New List(Of Integer) From {0, 1, 2, 3})
+            DirectCast(Member(main, "MainCtrlTab"), TabControl).SelectedIndex = 1
+            Dim canvas As Control = Member(main, "itemCanvas")
+
+            ' The last member pressed, released over the patch map's third cell (address index 2).
+            Mouse(canvas, "OnMouseDown", CInt(225 * scale), CInt(105 * scale))
+            Cursor.Position = DirectCast(Member(main, "patchCanvas_One"), Control).PointToScreen(New Point(125, 45))
+            Mouse(canvas, "OnMouseUp", CInt(225 * scale), CInt(105 * scale))
+
+            Assert.Equal({2, 3, 4, 5}, members.Select(Function(m) m.addrIndex))
+            main.runUndo()
+            Assert.Equal({-1, -1, -1, -1}, members.Select(Function(m) m.addrIndex))
+            main.runRedo()
+            Assert.Equal({2, 3, 4, 5}, members.Select(Function(m) m.addrIndex))
         End Using
     End Sub
 
