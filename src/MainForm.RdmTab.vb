@@ -127,12 +127,7 @@ Partial Public Class MainForm
             End If
 
         Next i
-        Try
-            writeCsvFile(exportFilePath, csvStr)
-        Catch ex As Exception
-            Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
-            Exit Sub
-        End Try
+        If Not writeCsvFile(exportFilePath, csvStr) Then Exit Sub
 
         exportFilePath = Me.filePath.Substring(0, Me.filePath.LastIndexOf("\"c)) + "\ColorController_pattern_scene.csv"
         csvStr = "DMX制御種別,系統番号,DMX回路番号,DMX回路名称,ON時BMP,OFF時BMP,エラー時BMP,途中再生指定,エリアD属性" + vbCrLf
@@ -164,27 +159,25 @@ Partial Public Class MainForm
             csvStr += ("143,1," & e0 + 1 & ",""" & programTimeLineNameList(e0) & """,""" & onDeviceCode & """,""" & offDeviceCode & """,""" & errorDeviceCode & """,1," & If(targetArea = 0, 1, targetArea) & vbCrLf)
         Next
 
-        Try
-            writeCsvFile(exportFilePath, csvStr)
-        Catch ex As Exception
-            Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
-            Exit Sub
-        End Try
+        If Not writeCsvFile(exportFilePath, csvStr) Then Exit Sub
 
         Common.showOkDialog("", "CSV出力が完了しました。")
     End Sub
 
-    Private Sub writeCsvFile(path As String, str As String)
+    ''' <summary>
+    ''' Writes str to path. A failure is reported here and gives False.
+    ''' </summary>
+    Private Function writeCsvFile(path As String, str As String) As Boolean
         Dim sw As BinaryWriter = Nothing
         Dim stream As System.IO.Stream = Nothing
         Dim flag As Boolean = False
 
-        If File.Exists(path) = False Then
-            Using fs = File.Create(path)
-            End Using
-        End If
-
         Try
+            If File.Exists(path) = False Then
+                Using fs = File.Create(path)
+                End Using
+            End If
+
             ' FileMode.Create truncates an existing file, so each export fully replaces the
             ' earlier one.
             stream = File.Open(path, FileMode.Create)
@@ -198,13 +191,14 @@ Partial Public Class MainForm
             End If
 
         Catch ex As Exception
-            ' Write errors are passed on to the caller.
-            Throw
+            Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
+            Return False
         Finally
             If Not stream Is Nothing Then stream.Close()
             If Not sw Is Nothing Then sw.Close()
         End Try
-    End Sub
+        Return True
+    End Function
 
     Private Function getPatternTargetArea(index As Integer) As Integer
         '格納されている全てのタイムラインが、どの区画に対して送信を行っているかを調べる
@@ -517,11 +511,7 @@ Partial Public Class MainForm
             For Each row As DataGridViewRow In dgv.Rows
                 csvStr += String.Join(",", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) If(c.ColumnIndex = RdmControl.CELLS.NAME, """" & c.Value & """", c.Value))) & vbCrLf
             Next
-            Try
-                writeCsvFile(dialog.FileName, csvStr)
-            Catch ex As Exception
-                Common.showOkDialog("", "CSV出力に失敗しました。" & vbCrLf & ex.Message)
-            End Try
+            writeCsvFile(dialog.FileName, csvStr)
         End Using
     End Sub
 
